@@ -1,4 +1,4 @@
-Imports UHMI
+Imports UHMIClient.UHMI
 
 Partial Friend Class Prophecy
 
@@ -798,10 +798,10 @@ Partial Friend Class Prophecy
 
         Public ReadOnly Property FirstTime(ByVal bByteArray() As Byte) As Long
             Get
-                ' The 8-byte field at 48 ends at byte 56. It is read only when Header.Status for
-                ' this buffer is at least 56. Otherwise the value for DateTime.MinValue is
-                ' returned instead of reading the bytes.
-                If Header.Status(bByteArray) >= 56 Then
+                ' The 8-byte field at 48 ends at byte 56. It is read only when the reply is at
+                ' least 56 bytes long (Header's default MsgLength). Otherwise the value for
+                ' DateTime.MinValue is returned instead of reading the bytes.
+                If Header(bByteArray) >= 56 Then
                     FirstTime = BitConverter.ToInt64(bByteArray, 48)
                 Else
                     FirstTime = ToFileTime(System.DateTime.MinValue)

@@ -195,6 +195,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
         ''' <summary>
         ''' The reply holds 8 bytes per tag from offset 34: an Int32 status, then an Int32 tag id.
         ''' </summary>
@@ -234,6 +240,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
     End Class
 
     Private Class ProphecyGetClientEvent
@@ -248,6 +260,12 @@ Partial Friend Class Prophecy
         End Function
 
         Default Public ReadOnly Property Status(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
             Get
                 Return (System.BitConverter.ToInt32(bByteArray, 28))
             End Get
@@ -414,6 +432,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
     End Class
 
     Private Class ProphecySnapshotInfo
@@ -440,6 +464,12 @@ Partial Friend Class Prophecy
         End Function
 
         Default Public ReadOnly Property Status(ByVal bByteArray() As Byte) As Integer 'n/a
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
             Get
                 Return (System.BitConverter.ToInt32(bByteArray, 28))
             End Get
@@ -554,6 +584,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
         ''' <summary>
         ''' Same field offsets as a ProphecySnapshotInfo record, but for a single record based at
         ''' 32, since this reply carries no count.
@@ -653,6 +689,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
         ''' <summary>
         ''' Reply layout: Int64 file handle at 32, Int64 file size at 40.
         ''' </summary>
@@ -696,6 +738,12 @@ Partial Friend Class Prophecy
             End Get
         End Property
 
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
         Public ReadOnly Property Bytes(ByVal bByteArray() As Byte) As Integer
             Get
                 Return (System.BitConverter.ToInt32(bByteArray, 32))
@@ -721,6 +769,12 @@ Partial Friend Class Prophecy
         End Function
 
         Default Public ReadOnly Property Status(ByVal bByteArray() As Byte) As Integer
+            Get
+                Return (System.BitConverter.ToInt32(bByteArray, 28))
+            End Get
+        End Property
+
+        Public ReadOnly Property FunctionStatus(ByVal bByteArray() As Byte) As Integer
             Get
                 Return (System.BitConverter.ToInt32(bByteArray, 28))
             End Get

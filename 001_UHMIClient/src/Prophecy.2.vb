@@ -5,20 +5,6 @@ Imports System.Net.Sockets
 
 Partial Friend Class Prophecy
 
-
-
-#Region "NT Utility Library"
-
-    ''' <summary>
-    ''' The data size is passed by reference so the library can report how many bytes it
-    ''' handled.
-    ''' </summary>
-    Private Declare Function LocalClientSend Lib "NTUtility.dll" (ByVal lId As Integer, ByRef lDataSize As Integer, ByVal bData() As Byte) As Integer
-    Private Declare Function LocalClientReceive Lib "NTUtility.dll" (ByVal lId As Integer, ByRef lDataSize As Integer, <Out()> ByVal bData() As Byte) As Integer
-
-#End Region
-
-
     ''' <summary>
     ''' Completion callback of the asynchronous connect. Whatever the outcome, the Finally
     ''' starts the supervision timer, so a link check runs 30 seconds later even if this connect

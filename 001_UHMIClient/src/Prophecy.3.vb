@@ -11,9 +11,6 @@ Partial Friend Class Prophecy
 #Region " Private Declarations "
 
     ' Comms Constants
-    Private Const ProphecyTagNameLength As Int32 = 48
-    Private Const ProphecySnapshotNameLength As Int32 = 64
-    Private Const WTS_Client_Address As Int32 = 14
 
     ' Comms variables
 

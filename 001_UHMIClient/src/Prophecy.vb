@@ -115,6 +115,15 @@ Partial Friend Class Prophecy
    Friend Const ProphecyDataError As Byte = &H9       ' generic data error
    Private Const ProphecyNoData As Short = -2    ' status indicates that data is automatically cleared
 
+   Private Enum ProphecyResponseStatus
+      Waiting = ProphecyWait
+   End Enum
+
+   Private Enum ProphecyCommand
+      RetrieveFile = ProphecyRetrieveFileRequest
+      DeleteFile = ProphecyDeleteFileRequest
+   End Enum
+
 #End Region
 
 #Region "Prophecy - Telemetry Length Constants"
@@ -215,6 +224,10 @@ Partial Friend Class Prophecy
 
    Private Declare Function LocalClientRequest Lib "NTUtility.dll" (ByVal lId As Integer, ByRef lRequestDataSize As Integer, ByVal bRequestData() As Byte, ByRef lResponseDataSize As Integer, <Out()> ByVal bResponseData() As Byte) As Integer
 
+   ''' <summary>
+   ''' The data size is passed by reference so the library can report how many bytes it
+   ''' handled.
+   ''' </summary>
    Private Declare Function LocalClientSend Lib "NTUtility.dll" (ByVal lId As Integer, ByRef lDataSize As Integer, ByVal bData() As Byte) As Integer
 
    Private Declare Function LocalClientReceive Lib "NTUtility.dll" (ByVal lId As Integer, ByRef lDataSize As Integer, <Out()> ByVal bData() As Byte) As Integer
@@ -234,7 +247,7 @@ Partial Friend Class Prophecy
 #End Region
 
 #Region "Prophecy Variables"
-   Private Shared dMinFileTime As Date
+   Private Shared dMinFileTime As Date = Date.FromFileTime(0)
 
 #Region "Prophecy - Local Connection State Variables"
    Private oLocalConnectionState As ConnectionState = ConnectionState.Disconnected
@@ -340,7 +353,12 @@ Partial Friend Class Prophecy
       Dim lClientAddress As Integer = 0
       Dim bytesReturned As Integer
       Dim ppBuffer As IntPtr
-      If GetSystemMetrics(SM_Remote_Session) <> 0 Then
+      Dim bRemoteSession As Boolean = False
+      Try
+         bRemoteSession = (GetSystemMetrics(SM_Remote_Session) <> 0)
+      Catch ex As TypeLoadException ' user32 not there (e.g. Mono): no remote session
+      End Try
+      If bRemoteSession Then
          Try
             If WTSQuerySessionInformation(IntPtr.Zero, -1, WTS_Client_Address, ppBuffer, bytesReturned) Then
                Dim _WTS_CLIENT_ADDR As New _WTS_CLIENT_ADDR
@@ -391,7 +409,7 @@ Partial Friend Class Prophecy
       End If
    End Sub
 
-   Public Sub New(ByVal sHostName As String, Optional ByVal oLicenseType As UHMI.LicenseType = UHMI.LicenseType.Standard)
+   Public Sub New(ByVal sHostName As String, Optional ByVal oLicenseType As UHMI.LicenseType = UHMI.LicenseType.Standard, Optional ByVal lPort As Integer = ProphecyPort)
       Dim oSocketException As SocketException
       Dim oException As Exception
       bLocalHost = False
@@ -408,7 +426,7 @@ Partial Friend Class Prophecy
             If oHostEntry Is Nothing Then
                Throw New ArgumentException
             End If
-            oEndPoint = New IPEndPoint(oHostEntry.AddressList(0), ProphecyPort)
+            oEndPoint = New IPEndPoint(oHostEntry.AddressList(0), lPort)
             sServerIPAddress = oEndPoint.Address.ToString
 
             lRDPClientIPAddress = RDPClientIPAddress()

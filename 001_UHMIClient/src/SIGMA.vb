@@ -201,6 +201,27 @@ Class SIGMA
     Public bMsgBuffer() As Byte
     Public bClearBuffer() As Byte
 
+    Public Sub New(ByVal sHostName As String, Optional ByVal lPort As Integer = SIGMAPort)
+        d1970 = New Date(1970, 1, 1)
+        oRequestMutex = New Mutex(False)
+        ReDim bMsgBuffer(SIGMAMaxMsgLength - 1)
+        ReDim bClearBuffer(SIGMAClearMsgLength - 1)
+        oClientEventRawList = New SortedList
+        oClientEventScaledList = New SortedList
+        oFTP = New FTP
+        Try
+            oHostEntry = Dns.Resolve(sHostName)
+            If oHostEntry Is Nothing Then
+                Throw New ArgumentException
+            End If
+            oEndPoint = New IPEndPoint(oHostEntry.AddressList(0), lPort)
+            SocketConnect() ' causes Connection state to change...
+        Catch SocketError As SocketException
+            lSocketStatus = SocketError.ErrorCode
+            Throw SocketError
+        End Try
+    End Sub
+
     Private Sub ClearFunctionStatus()
         nFunctionStatus = SIGMASuccess
         nCompoundStatus = SIGMASuccess
@@ -735,7 +756,7 @@ Class SIGMA
         End Try
     End Sub
 
-    Public Sub GetTagDb(ByVal sTagName As String, ByVal oTag As Tag)
+    Public Sub GetTagDb(ByVal sTagName As String, ByRef oTag As Tag)
 
         Try
             Dim oCommand As New OleDb.OleDbCommand("SELECT * FROM SLCVAR WHERE SLC_GNAME = ?", oTagDbConnection)
@@ -810,7 +831,7 @@ Class SIGMA
         Return oTag
     End Function
 
-    Public Function GetServerTime(ByVal dRawFirstTime As Date, ByVal dReducedFirstTime As Date) As Date
+    Public Function GetServerTime(ByRef dRawFirstTime As Date, ByRef dReducedFirstTime As Date) As Date
         ClearFunctionStatus()
         Dim oSIGMAHeader As New SIGMAHeader
         If SIGMARequest(oSIGMAHeader, SIGMAHeaderLength, SIGMATagNameLength, SIGMAHelloRequest, 5000) > 0 Then
@@ -830,7 +851,7 @@ Class SIGMA
         Return Date.MinValue
     End Function
 
-    Public Function GetServerTime(ByRef dSynchTime As Date, ByVal dRawFirstTime As Date, ByVal dReducedFirstTime As Date) As Date
+    Public Function GetServerTime(ByRef dSynchTime As Date, ByRef dRawFirstTime As Date, ByRef dReducedFirstTime As Date) As Date
         ClearFunctionStatus()
         Dim oSIGMAHeader As New SIGMAHeader
         If SIGMARequest(oSIGMAHeader, SIGMAHeaderLength, SIGMATagNameLength, SIGMAHelloRequest, 5000) > 0 Then
@@ -2804,6 +2825,13 @@ Class SIGMA
         Public nStartSub As Short
         Public nExceptionQty As Short
         Public lExceptionId() As Integer
+
+        Public Sub New(ByVal nQuantity As Short)
+            d18991231 = New Date(1899, 12, 31)
+            Header = New SIGMAHeader
+            ReDim lExceptionId(nQuantity - 1)
+            nExceptionIdQty = nQuantity
+        End Sub
 
         Private Function ConvertExceptionTime(ByVal fdHSecondsSince18991231 As Double) As Date
             If fdHSecondsSince18991231 = 0 Then Return Date.MinValue
