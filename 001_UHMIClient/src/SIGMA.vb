@@ -339,6 +339,7 @@ Class SIGMA
             Finally
                 oSocket.Blocking = bBlocking
             End Try
+            If Not oSocket.Connected Then bConnected = False ' Mono: a zero-byte send on a broken link does not fail
 
             If bConnected = False Then
                 oLocalConnectionState = ConnectionState.Connecting
