@@ -82,14 +82,6 @@ Partial Public Class frmImportFullGenericCSV
         Return False
     End Function
 
-    Private Function SqlNumber(sValue As String) As String
-        ' CDbl parses with the current culture, and "R" with InvariantCulture writes the shortest
-        ' round-trip form with a '.' separator. For example, "2,5" on a comma-decimal machine is
-        ' written as 2.5, so the SQL literal never depends on locale. Callers pass only values
-        ' that passed IsNumeric or were defaulted.
-        Return CDbl(sValue).ToString("R", System.Globalization.CultureInfo.InvariantCulture)
-    End Function
-
     Private Function IsAlphaNumeric(ByVal sInput As String) As Boolean
         ' Matches any character other than '.', '_', ASCII letters and digits. An empty string
         ' passes.

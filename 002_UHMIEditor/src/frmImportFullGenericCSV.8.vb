@@ -191,11 +191,11 @@ Partial Public Class frmImportFullGenericCSV
         SetUserRegistryValue("UHMI\Editor\GenericFullImport", "File", txtFileName.Text)
     End Sub
 
-    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         bCancel = True
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' -1 means no error shown yet, so the first press lands on the first error.
         If nVisibleError = -1 Then
             nVisibleError = 0
@@ -209,7 +209,7 @@ Partial Public Class frmImportFullGenericCSV
         txtLog.ScrollToCaret()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' With no error shown yet, stepping back starts at the last error.
         If nVisibleError = -1 Then
             nVisibleError = oErrorLineNumbers.Count - 1

@@ -265,7 +265,7 @@ Partial Public Class frmVariablesNew
                 If nId = 0 Then
                     sCaption = oGLI.oTreeNode.FullPath
                 Else
-                    sCaption = Right(oGLI.oTreeNode.FullPath, Len(oGLI.oTreeNode.FullPath) - Len("Variables\"))
+                    sCaption = Strings.Right(oGLI.oTreeNode.FullPath, Len(oGLI.oTreeNode.FullPath) - Len("Variables\"))
                 End If
 
                 Dim oMC2 As New Crownwood.DotNetMagic.Menus.MenuCommand(sCaption)

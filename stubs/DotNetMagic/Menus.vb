@@ -89,6 +89,8 @@ Namespace Crownwood.DotNetMagic.Menus
 
         Public Sub New()
             Dock = DockStyle.Top
+            ' Wraps onto a second row rather than hiding the commands a narrow window cannot show.
+            LayoutStyle = ToolStripLayoutStyle.Flow
             AddHandler MenuCommands.Changed, Sub() MenuCommands.Fill(Items)
         End Sub
     End Class
