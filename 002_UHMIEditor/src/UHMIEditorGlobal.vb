@@ -72,12 +72,7 @@ Public Module UHMIEditorGlobal
     ''' Appends a time-stamped line to the log file named by the system registry value LogFileName.
     ''' </summary>
     Public Sub LogToFileWithoutCheck(ByVal sText As String)
-        Try
-            Dim sLogFile As String = mUHMISetting.GetSystemRegistryValue("UHMI", "LogFileName", sErrorLogFile, False)
-            Directory.CreateDirectory(Path.GetDirectoryName(sLogFile))
-            File.AppendAllText(sLogFile, Format(Now, "yyyy-MM-dd HH:mm:ss") & " " & sText & vbCrLf)
-        Catch ex As Exception
-        End Try
+        CommonGlobal.LogToFile(sText)
     End Sub
 
     Public Sub LogError(ByVal sText As String)
