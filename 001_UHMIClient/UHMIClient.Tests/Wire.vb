@@ -3,6 +3,10 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Threading
 
+' Test classes run one at a time: Mono 6.8 was seen to crash when two classes reached the nested
+' message classes through reflection at the same moment.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Reaches the private message classes nested in Prophecy and SIGMA, and plays the far end of one
 ''' TCP link so the tests can feed the client chosen frames.
