@@ -1,10 +1,6 @@
 Imports FendaToCustomControls
 Imports UHMIControls
 
-' Mono's WinForms starts its X11 connection on first use; a test class running beside it in
-' another thread can make that start fail.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>The editor's window jobs that run through this library's controls.</summary>
 Public Class ControlTests
 
