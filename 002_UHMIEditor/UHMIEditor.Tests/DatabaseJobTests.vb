@@ -191,6 +191,40 @@ Public Class DatabaseJobTests
     End Sub
 
     <Fact>
+    Public Sub AScreenOpenedAgainShowsTheCurrentDatabaseAndServer()
+        Using oUi As New Ui
+            Dim sFirst As String = StartOnNewDatabase(oUi)
+            Dim nServerA As Integer = gnServerId
+            oUi.Click("Objects", "Variables")
+            Dim frmFirst = oUi.Screen(Of UHMIEditor.frmVariablesNew)("Variables")
+            Dim nServerB As Integer = Ui.Sql(sFirst, "exec spInsertServer 'Line 2','L2', (Select Id From Servers Where Parent = 0), 2")
+            gnServerId = nServerB
+            oUi.Click("Objects", "Variables")
+            Dim frmSecond = oUi.Screen(Of UHMIEditor.frmVariablesNew)("Variables")
+            Assert.NotSame(frmFirst, frmSecond)
+            Assert.True(frmFirst.IsDisposed)
+            Assert.EndsWith("ServerId=" & nServerB & " Order By Type Desc, SortOrder, Name", Ui.Field(frmSecond, "oSqlDataAdapter").SelectCommand.CommandText)
+            Assert.NotEqual(nServerA, nServerB)
+
+            oUi.Click("File", "Select Server")
+            nDatabase += 1
+            Dim sSecond As String = oSql.CreateDatabase("Editor" & nDatabase)
+            Ui.Sql(sSecond, "exec spInsertServer 'Other Line','OL', (Select Id From Servers Where Parent = 0), 2")
+            oUi.oDialogs.Add(Function(f)
+                                 If TypeOf f IsNot UHMIControls.frmSelectDatabaseForClientSettings Then Return False
+                                 CType(f, UHMIControls.frmSelectDatabaseForClientSettings).ConnectionString = sSecond
+                                 f.DialogResult = DialogResult.OK
+                                 Return True
+                             End Function)
+            oUi.Click("File", "Select Database")
+            Assert.True(oUi.Until(Function() gsConnectionString = sSecond))
+            Dim oNames As List(Of String) = oUi.Screen(Of UHMIEditor.frmSelectServer)("Servers").tvServers.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToList()
+            Assert.Equal({"Other Line"}, oNames)
+            Assert.Equal(1, oUi.Tabs().Cast(Of TabPage)().Count(Function(p) p.Text = "Servers"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MenusShowWhatTheDatabaseHolds()
         Using oUi As New Ui
             Dim sConnection As String = StartOnNewDatabase(oUi)

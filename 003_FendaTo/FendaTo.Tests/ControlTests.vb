@@ -69,15 +69,17 @@ Public Class ControlTests
             Dim oManager As New [Global].DockingManager(frmMain, "", Nothing)
             Dim frmFirst As New Form()
             oManager.SwitchTo(frmFirst, "Variables", [Global].DockingManager.State.Document)
+            Assert.False(frmFirst.TopLevel)
+            Dim bFirstClosed As Boolean = False
+            AddHandler frmFirst.FormClosed, Sub() bFirstClosed = True
             Dim frmSecond As New Form()
             oManager.SwitchTo(frmSecond, "Variables", [Global].DockingManager.State.Document)
             Assert.Equal(1, oManager.TabPages.Count)
-            Assert.Same(frmFirst, oManager.TabPages(0).Controls(0))
-            Assert.False(frmFirst.TopLevel)
-            Assert.True(frmSecond.IsDisposed)
+            Assert.Same(frmSecond, oManager.TabPages(0).Controls(0))
+            Assert.True(bFirstClosed)
             oManager.SwitchTo(New Form(), "Trends", [Global].DockingManager.State.Document)
             Assert.Equal(2, oManager.TabPages.Count)
-            frmFirst.Close()
+            frmSecond.Close()
             Assert.Equal(1, oManager.TabPages.Count)
             Assert.Equal("Trends", oManager.TabPages(0).Text)
         End Using

@@ -36,15 +36,14 @@ Namespace UHMIControls
 
             ''' <summary>
             ''' Shows oControl in a new tab captioned sCaption and selects it. When a tab with that
-            ''' caption is open already, that tab is selected and oControl is disposed unshown. A
+            ''' caption is open already, its screen is closed first, as closing its tab closes it. A
             ''' Form is shown without its frame; closing it removes its tab.
             ''' </summary>
             Public Sub SwitchTo(ByVal oControl As Control, ByVal sCaption As String, ByVal eState As State)
                 For Each oPage As TabPage In oTabControl.TabPages
                     If oPage.Text = sCaption Then
-                        oTabControl.SelectedTab = oPage
-                        oControl.Dispose()
-                        Exit Sub
+                        ClosePage(oPage)
+                        Exit For
                     End If
                 Next
                 Dim oNewPage As New TabPage(sCaption)
@@ -65,20 +64,25 @@ Namespace UHMIControls
             Private Sub CloseTabAt(ByVal oPoint As Point)
                 For n As Integer = 0 To oTabControl.TabCount - 1
                     If oTabControl.GetTabRect(n).Contains(oPoint) Then
-                        Dim oPage As TabPage = oTabControl.TabPages(n)
-                        Dim frm As Form = TryCast(If(oPage.Controls.Count > 0, oPage.Controls(0), Nothing), Form)
-                        If frm IsNot Nothing Then
-                            frm.Close()
-                        Else
-                            RemovePage(oPage)
-                        End If
+                        ClosePage(oTabControl.TabPages(n))
                         Exit Sub
                     End If
                 Next
             End Sub
 
+            Private Sub ClosePage(ByVal oPage As TabPage)
+                Dim frm As Form = TryCast(If(oPage.Controls.Count > 0, oPage.Controls(0), Nothing), Form)
+                If frm IsNot Nothing Then
+                    frm.Close()
+                Else
+                    RemovePage(oPage)
+                End If
+            End Sub
+
             Private Sub RemovePage(ByVal oPage As TabPage)
                 If Not oTabControl.TabPages.Contains(oPage) Then Exit Sub
+                ' Hidden while the page goes: Mono paints the tab control in the middle of removing it.
+                oTabControl.Visible = False
                 oTabControl.TabPages.Remove(oPage)
                 oPage.Dispose()
                 oTabControl.Visible = oTabControl.TabCount > 0
