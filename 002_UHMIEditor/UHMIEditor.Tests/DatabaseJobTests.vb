@@ -225,6 +225,38 @@ Public Class DatabaseJobTests
     End Sub
 
     <Fact>
+    Public Sub ImportSLCListsTheSigmasOfTheChosenFolderAndShowsTheProvidersError()
+        Using oUi As New Ui
+            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Ui.Sql(sConnection, "Insert Messages (ServerId, RecordType, Name) Values (" & gnServerId & ", " & CInt(FendaToCommon.MessageTypeEnum.SLCMessageId) & ", 'Rack Data')")
+            Ui.Sql(sConnection, "Insert Messages (ServerId, RecordType, Name) Values (" & gnServerId & ", " & CInt(FendaToCommon.MessageTypeEnum.eEthernetIP) & ", 'Logix Data')")
+            Dim sFolder As String = Path.Combine(oSql.sDataFolder, "sigma")
+            Directory.CreateDirectory(sFolder)
+            For Each sFile As String In {"M-12.DBF", "M-3.DBF", "QUANTUM.DBF", "RACK.DBF"}
+                File.WriteAllText(Path.Combine(sFolder, sFile), "")
+            Next
+            CallByName(oUi.oMain, "OnImportSLC", CallType.Method, Nothing, EventArgs.Empty)
+            Dim frm = oUi.Screen(Of UHMIEditor.frmImportSLC)("Import from SLC Source Files")
+            Assert.Equal({"Rack Data"}, frm.lvMessages.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+
+            oUi.oDialogs.Add(Function(f)
+                                 If f.Text <> "Browse For Folder" Then Return False
+                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                 Return True
+                             End Function)
+            frm.txtFolder.Text = sFolder
+            frm.btnOpenFolder.PerformClick()
+            Assert.Equal({"M-12", "M-3"}, frm.cboSigma.Items.Cast(Of String)())
+            frm.cboSigma.SelectedIndex = 0
+            frm.lvMessages.Items(0).Checked = True
+            frm.btnGo.PerformClick()
+            ' The system info, the PC-Link cards and the SLC files each reach the provider, which Mono lacks.
+            Assert.Equal(3, oUi.oMessages.Count)
+            Assert.All(oUi.oMessages, Sub(s) Assert.Contains(s, frm.txtLog.Text))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MenusShowWhatTheDatabaseHolds()
         Using oUi As New Ui
             Dim sConnection As String = StartOnNewDatabase(oUi)

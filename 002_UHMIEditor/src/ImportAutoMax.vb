@@ -1,8 +1,9 @@
 Imports System.IO
 
 ''' <summary>
-''' Verification of variables against an AutoMAX export (frmVerify). Plain form for now: it finds
-''' nothing to count; the AutoMAX import issue fills it in.
+''' Verification of variables against an AutoMAX export (frmVerify). Nothing in the files describes
+''' the AutoMAX files it would read, and no menu opens frmVerify: it stays the plainest form that
+''' compiles, and finds nothing to count.
 ''' </summary>
 Public Class ImportAutoMax
     Public Function VerifyVariables(ByVal sConnectionString As String, ByVal oReportFile As StreamWriter, ByVal prbProgress As ProgressBar,
@@ -14,7 +15,8 @@ Public Class ImportAutoMax
 End Class
 
 ''' <summary>
-''' The spreadsheet an import read from (plain form: none yet).
+''' The spreadsheet an AutoMAX import read from. Nothing in the files describes that spreadsheet or
+''' reads it, so no name is ever set: the plainest form that compiles.
 ''' </summary>
 Public Module ExcelRoutines
     Private sExcelFileName As String = ""

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Screens the menus open whose own issues are still to come: plain forms for now, each showing
-''' its title; the screen of its own issue replaces it.
+''' A plain form showing its title, for a screen that the program opens but whose job nothing in
+''' the files describes.
 ''' </summary>
 Public Class PendingScreen
     Inherits System.Windows.Forms.Form
@@ -34,15 +34,10 @@ Public Class frmImportGenericCSV
     End Sub
 End Class
 
-''' <summary>Imports tags from SLC source files.</summary>
-Public Class frmImportSLC
-    Inherits PendingScreen
-    Public Sub New()
-        MyBase.New("Import from SLC Source Files")
-    End Sub
-End Class
-
-''' <summary>Imports tags from AutoMAX source files.</summary>
+''' <summary>
+''' Imports tags from AutoMAX source files. Nothing in the files describes those files, and no menu
+''' command reaches it (only NonMdiMain.OnImportAutoMAX opens it), so it stays a plain form.
+''' </summary>
 Public Class frmImportAutoMAX
     Inherits PendingScreen
     Public Sub New()
