@@ -18,22 +18,6 @@ Public Class PendingScreen
     End Sub
 End Class
 
-''' <summary>Imports tags from an RA Logix export over EthernetIP messages.</summary>
-Public Class frmImportEthernetIP
-    Inherits PendingScreen
-    Public Sub New()
-        MyBase.New("RA Logix EthernetIP Import")
-    End Sub
-End Class
-
-''' <summary>Imports tags from a generic CSV file.</summary>
-Public Class frmImportGenericCSV
-    Inherits PendingScreen
-    Public Sub New()
-        MyBase.New("Generic CSV Tag Import")
-    End Sub
-End Class
-
 ''' <summary>Imports tags from SLC source files.</summary>
 Public Class frmImportSLC
     Inherits PendingScreen

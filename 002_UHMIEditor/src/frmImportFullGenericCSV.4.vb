@@ -423,7 +423,7 @@ Partial Public Class frmImportFullGenericCSV
         Dim sStatus As String = "NULL"
         If sLine(16) <> "" Then sStatus = "'" & Replace(sLine(16), "'", "''") & "'"
         Dim sUnits As String = "NULL"
-        If sLine(17) <> "" Then sUnits = "'" & Replace(sLine(17), "'", "''") & "'"
+        If sLine(17) <> "" Then sUnits = "'" & Replace(Replace(sLine(17), "Z", "0"), "'", "''") & "'"
         Dim bNoNegatives As String = "0"
         ' When IsBoolean accepts field 18, any text other than "false" in any case gives "1".
         ' Blank or other text leaves "0".
@@ -647,7 +647,7 @@ Partial Public Class frmImportFullGenericCSV
         Dim sUnits As String = "NULL"
         If sLine(19) <> "" Then sUnits = "'" & Replace(sLine(19), "'", "''") & "'"
         Dim sFormatString As String = "NULL"
-        If sLine(20) <> "" Then sFormatString = "'" & Replace(sLine(20), "'", "''") & "'"
+        If sLine(20) <> "" Then sFormatString = "'" & Replace(Replace(sLine(20), "Z", "0"), "'", "''") & "'"
 
         ' Unlike the setpoint path, this insert has no Try block, so its failure is not logged
         ' here.

@@ -662,7 +662,7 @@ Partial Public Class frmImportFullGenericCSV
             Dim xlNodelist As Xml.XmlNodeList = xlDoc.GetElementsByTagName("Interfaces")
             For Each Doc In xlNodelist(0).ChildNodes
                 Dim [Interface] As New InterfaceClass
-                [Interface].nId = CInt(Doc.Attributes.Item("Type").Value)
+                [Interface].nId = CInt(Doc.Attributes("Type").Value)
                 oInterfaces.Add([Interface].nId, [Interface])
                 [Interface].sName = Doc.Name.ToString
                 Dim ClassList As Xml.XmlNodeList

@@ -22,7 +22,7 @@ Partial Public Class frmImportFullGenericCSV
         For Each oXMLNode As XmlNode In oInterface.oXMLItemList
             ' The block length is the sum of the item sizes. For example, items of 2, 4 and 8
             ' bytes give a 14-byte block.
-            nLenInfo += oXMLNode.Attributes.Item("Bytes").Value
+            nLenInfo += oXMLNode.Attributes("Bytes").Value
         Next
         Dim bInfo(0) As Byte
         Dim nCurrentOffset As Integer = 0
@@ -33,9 +33,9 @@ Partial Public Class frmImportFullGenericCSV
             For Each oXMLNode As XmlNode In oInterface.oXMLItemList
                 'Step through and find the item on the CSV record
                 '  They will not be in order
-                Dim sType As String = oXMLNode.Attributes.Item("Type").Value
-                Dim nLen As Integer = CInt(oXMLNode.Attributes.Item("Bytes").Value)
-                Dim sCaption As String = oXMLNode.Attributes.Item("Caption").Value
+                Dim sType As String = oXMLNode.Attributes("Type").Value
+                Dim nLen As Integer = CInt(oXMLNode.Attributes("Bytes").Value)
+                Dim sCaption As String = oXMLNode.Attributes("Caption").Value
                 ' Fields 0 to 11 are the fixed message columns; only later fields are searched for
                 ' captions.
                 For nIndex As Integer = 12 To UBound(sLine)
