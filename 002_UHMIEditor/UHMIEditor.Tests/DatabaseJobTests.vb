@@ -242,7 +242,7 @@ Public Class DatabaseJobTests
             frm.txtSQL.Text = "Select Name From DataTypes Order By Id"
             frm.btnRun.PerformClick()
             Assert.Equal("6 row(s)", frm.lblResult.Text)
-            Assert.Equal("int16", CType(frm.dgvResult.DataSource, DataTable).Rows(0)(0))
+            Assert.Equal("Int16", CType(frm.dgvResult.DataSource, DataTable).Rows(0)(0))
             frm.txtSQL.Text = "Update Servers Set ShortName = 'X'"
             frm.btnRun.PerformClick()
             Assert.Equal("2 row(s) affected", frm.lblResult.Text)

@@ -49,11 +49,3 @@ Public Class frmImportAutoMAX
         MyBase.New("Import from AutoMAX Source Files")
     End Sub
 End Class
-
-''' <summary>Actions run when a custom event fires.</summary>
-Public Class frmCustomEventActions
-    Inherits PendingScreen
-    Public Sub New()
-        MyBase.New("Custom Event Actions")
-    End Sub
-End Class

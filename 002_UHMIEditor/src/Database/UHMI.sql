@@ -176,6 +176,17 @@ CREATE TABLE ConnectionStrings (
 )
 GO
 
+-- Custom Event Actions: the statement run on one of the server's connection strings when one of
+-- its custom events fires (both by name).
+CREATE TABLE CustomEventActions (
+    Id int IDENTITY PRIMARY KEY,
+    ServerId int,
+    CustomEventName varchar(50),
+    ConnectionStringName varchar(50),
+    Statement text
+)
+GO
+
 CREATE TABLE CustomParameters (
     Id int IDENTITY PRIMARY KEY,
     Name varchar(50),
@@ -679,7 +690,7 @@ WHERE ServerId = @ServerId
 GO
 
 INSERT Servers (Type, Parent, LongName, ShortName) VALUES (1, 0, 'UHMI/Prophecy Servers', '')
-INSERT DataTypes (Id, Name, RemoteDataType, BitSize, SLCDataType) VALUES (1, 'int16', 'INT', 16, 1)
+INSERT DataTypes (Id, Name, RemoteDataType, BitSize, SLCDataType) VALUES (1, 'Int16', 'INT', 16, 1)
 INSERT DataTypes (Id, Name, RemoteDataType, BitSize, SLCDataType) VALUES (2, 'int32', 'DINT', 32, 2)
 INSERT DataTypes (Id, Name, RemoteDataType, BitSize, SLCDataType) VALUES (3, 'bit', 'BOOL', 1, 3)
 INSERT DataTypes (Id, Name, RemoteDataType, BitSize, SLCDataType) VALUES (4, 'byte', 'SINT', 8, 4)
