@@ -245,6 +245,206 @@ Partial Public Class frmOverviewTags
 
 	End Sub
 
+	' The other navigation buttons move as btnSectionFirst does and stop at the ends of the list.
+	Private Sub btnSectionPrevious_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSectionPrevious.Click
+
+		If cboSections.SelectedIndex > 0 Then
+			cboSections.SelectedIndex -= 1
+		End If
+
+	End Sub
+
+	Private Sub btnSectionNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSectionNext.Click
+
+		If cboSections.SelectedIndex < cboSections.Items.Count - 1 Then
+			cboSections.SelectedIndex += 1
+		End If
+
+	End Sub
+
+	Private Sub btnSectionLast_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSectionLast.Click
+
+		If cboSections.Items.Count > 0 Then
+			cboSections.SelectedIndex = cboSections.Items.Count - 1
+		End If
+
+	End Sub
+
+	Private Sub btnColumnFirst_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColumnFirst.Click
+
+		If cboColumns.Items.Count > 0 Then
+			cboColumns.SelectedIndex = 0
+		End If
+
+	End Sub
+
+	Private Sub btnColumnPrevious_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColumnPrevious.Click
+
+		If cboColumns.SelectedIndex > 0 Then
+			cboColumns.SelectedIndex -= 1
+		End If
+
+	End Sub
+
+	Private Sub btnColumnNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColumnNext.Click
+
+		If cboColumns.SelectedIndex < cboColumns.Items.Count - 1 Then
+			cboColumns.SelectedIndex += 1
+		End If
+
+	End Sub
+
+	Private Sub btnColumnLast_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColumnLast.Click
+
+		If cboColumns.Items.Count > 0 Then
+			cboColumns.SelectedIndex = cboColumns.Items.Count - 1
+		End If
+
+	End Sub
+
+	Private Sub cboSections_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboSections.SelectedIndexChanged
+		ShowSectionVColumn()
+	End Sub
+
+	Private Sub cboColumns_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboColumns.SelectedIndexChanged
+		ShowSectionVColumn()
+	End Sub
+
+	''' <summary>
+	''' Saves the cell left behind, then shows the chosen section and column: the column's type and
+	''' bargraph, its OverviewSectionVColumn and OverviewDriveInfo rows (whose absence makes the next
+	''' save an Insert) and its statuses. Without both a section and a column the ids are -1.
+	''' </summary>
+	Private Sub ShowSectionVColumn()
+
+		Dim oRow As DataRow
+		Dim sRegisters(30) As String
+		Dim nFaultType As Integer = -1
+		Dim nIndex As Integer
+
+		CheckForUpdates()
+
+		If cboSections.SelectedItem Is Nothing Or cboColumns.SelectedItem Is Nothing Then
+			nSectionId = -1
+			nColumnId = -1
+			Exit Sub
+		End If
+		nSectionId = CType(cboSections.SelectedItem, ValueIdComboBoxItem).Id
+		nColumnId = CType(cboColumns.SelectedItem, ValueIdComboBoxItem).Id
+		oDataRowCurrentColumn = dsColumns.Tables("Columns").Select("[id]=" & nColumnId)(0)
+
+		bChangedViaCode = True
+		UpdateColumnType(GetCleanIntegerValue(oDataRowCurrentColumn("OverviewColumnTypeId")))
+		chkBargraphEnabled.Checked = GetCleanBooleanValue(oDataRowCurrentColumn("BargraphEnabled"))
+		txtBargraphMin.Text = GetCleanValue(oDataRowCurrentColumn("BargraphMin"))
+		txtBargraphMax.Text = GetCleanValue(oDataRowCurrentColumn("BargraphMax"))
+
+		' Value Feedback, Setpoint and Sectional Control keep their texts in the same four columns.
+		oRow = GetSectionVColumnRow("OverviewSectionVColumn")
+		bInsertFeedback = oRow Is Nothing
+		txtExpression.Text = GetRowValue(oRow, "Expression")
+		txtUnits.Text = GetRowValue(oRow, "Units")
+		txtFormatString.Text = GetRowValue(oRow, "FormatString")
+		txtSetpointExpression.Text = GetRowValue(oRow, "SetpointExpression")
+		txtValueFromPLC.Text = txtExpression.Text
+		txtSetpointUnits.Text = txtUnits.Text
+		txtSetpointFormatString.Text = txtFormatString.Text
+		txtValueToPLC.Text = txtSetpointExpression.Text
+		txtSCUnits.Text = txtUnits.Text
+		txtSCFormatString.Text = txtFormatString.Text
+
+		oRow = GetSectionVColumnRow("OverviewDriveInfo")
+		bInsertDriveInfo = oRow Is Nothing
+		If Not oRow Is Nothing Then
+			nFaultType = GetCleanIntegerValue(oRow("FaultType"))
+		End If
+		For nIndex = 1 To 30
+			sRegisters(nIndex) = GetRowValue(oRow, "Register" & nIndex)
+			gbStatusRegisters.Controls("txtRegister" & nIndex).Text = sRegisters(nIndex)
+		Next
+		Select Case nFaultType
+			Case 32
+				UpdateStatusTypeByString(GetRowValue(oRow, "UserDefinedDriveDiagnosticsScreenName"))
+			Case Else
+				UpdateStatusType(nFaultType)
+		End Select
+
+		' Setpoint (FaultType 10) and Sectional Control (11) keep their fields in the registers, in
+		' the order the save writes them; other cells leave these boxes empty.
+		Dim sSetpoint() As String = IIf(nFaultType = 10, sRegisters, New String(30) {})
+		Dim sSectional() As String = IIf(nFaultType = 11, sRegisters, New String(30) {})
+		txtBitToPLC.Text = sSetpoint(1)
+		txtBitFromPLC.Text = sSetpoint(2)
+		txtSetpointMin.Text = sSetpoint(3)
+		txtSetpointMax.Text = sSetpoint(4)
+		txtTextLine1.Text = sSetpoint(5)
+		txtTextLine2.Text = sSetpoint(6)
+		txtLargeIncrement.Text = sSetpoint(7)
+		txtSmallIncrement.Text = sSetpoint(8)
+		txtSmallDecrement.Text = sSetpoint(9)
+		txtLargeDecrement.Text = sSetpoint(10)
+		txtControllerValue.Text = sSetpoint(11)
+		chkDatabaseStorageEnabled.Checked = (sSetpoint(12) = "1")
+		cpForegroundColor.Color = DeSerializeColor(sSetpoint(13))
+		cpBackgroundColor.Color = DeSerializeColor(sSetpoint(14))
+		txtSCGroupName.Text = sSectional(1)
+		txtSCSetpoint.Text = sSectional(2)
+		txtSCDownloadBit.Text = sSectional(3)
+		txtSCMin.Text = sSectional(4)
+		txtSCMax.Text = sSectional(5)
+		LookupControlType(sSectional(6))
+		txtSCIncrease.Text = sSectional(7)
+		txtSCDecrease.Text = sSectional(8)
+		txtSCPushbuttonVariable0.Text = sSectional(9)
+		txtSCPushbuttonVariable1.Text = sSectional(10)
+		txtSCPushbuttonVariable2.Text = sSectional(11)
+		txtSCPushbuttonVariable3.Text = sSectional(12)
+		txtSCPushbuttonVariable4.Text = sSectional(13)
+		txtSCFeedbackVariable.Text = sSectional(14)
+		txtSCSetpointFeedback.Text = sSectional(15)
+
+		oBSStatuses.Filter = "[sectionid]=" & nSectionId & " and [columnid]=" & nColumnId
+		If cboColumnType.Text = "Sectional Control" Then
+			If cboSCControlPbs.SelectedIndex = -1 Then
+				cboSCControlPbs.SelectedIndex = 0
+			Else
+				cboSCControlPbs_SelectedIndexChanged(cboSCControlPbs, EventArgs.Empty)
+			End If
+		End If
+
+		bChangedViaCode = False
+		bUpdateColumn = False
+		bDirty = False
+
+	End Sub
+
+	''' <summary>The row of sTable for the current section and column; Nothing when there is none.</summary>
+	Private Function GetSectionVColumnRow(ByVal sTable As String) As DataRow
+
+		Dim oTable As New DataTable
+
+		Using oAdapter As New SqlDataAdapter("Select * From " & sTable & " Where SectionId=@SectionId And ColumnId=@ColumnId", gsConnectionString)
+			oAdapter.SelectCommand.Parameters.AddWithValue("@SectionId", nSectionId)
+			oAdapter.SelectCommand.Parameters.AddWithValue("@ColumnId", nColumnId)
+			oAdapter.Fill(oTable)
+		End Using
+		If oTable.Rows.Count = 0 Then
+			Return Nothing
+		End If
+		Return oTable.Rows(0)
+
+	End Function
+
+	''' <summary>The text of a column of oRow; "" when there is no row.</summary>
+	Private Function GetRowValue(ByVal oRow As DataRow, ByVal sColumn As String) As String
+
+		If oRow Is Nothing Then
+			Return ""
+		End If
+		Return GetCleanValue(oRow(sColumn))
+
+	End Function
+
 #End Region
 
 	''' <summary>

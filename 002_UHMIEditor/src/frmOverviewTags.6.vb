@@ -429,7 +429,7 @@ Partial Public Class frmOverviewTags
                             sTempSQLStatement &= "'" & SqlEscape(txtRegister6.Text) & "'"
                             sTempSQLStatement &= ")"
 
-                        Case "PowerFlex 700SVC"
+                        Case "PowerFlex 700VC"
                             sTempSQLStatement &= "Insert OverviewDriveInfo (SectionId, ColumnId, FaultType, Register1, Register2, Register3, Register4, Register5, Register6) Values ("
                             sTempSQLStatement &= nSectionId & ","
                             sTempSQLStatement &= nColumnId & ","

@@ -93,7 +93,7 @@ Partial Public Class frmOverviewTags
                 Next
             End If
             If bOther = True Then
-                UpdateStatusType(m_oCopyClass.sStatusType)
+                UpdateStatusTypeByString(m_oCopyClass.sStatusType)
                 txtSCGroupName.Text = m_oCopyClass.sRegister1
                 txtSCSetpoint.Text = m_oCopyClass.sRegister2
                 txtSCDownloadBit.Text = m_oCopyClass.sRegister3
@@ -301,6 +301,35 @@ Partial Public Class frmOverviewTags
                 End If
             End If
         Next
+    End Sub
+
+    Private Sub btnMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveUp.Click, btnMoveSCStateUp.Click
+        MoveState(-1)
+    End Sub
+    Private Sub btnMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveDown.Click, btnMoveSCStateDown.Click
+        MoveState(1)
+    End Sub
+    ''' <summary>
+    ''' Swaps the Index of the selected state with the one nStep rows away in oBSStatuses, which
+    ''' both grids show in Index order; the sort then shows the state in its new place and the next
+    ''' save stores the order. The ends and a row still being added stay as they are.
+    ''' </summary>
+    Private Sub MoveState(ByVal nStep As Integer)
+        Dim nOther As Integer = oBSStatuses.Position + nStep
+        If oBSStatuses.Position < 0 Or nOther < 0 Or nOther >= oBSStatuses.Count Then
+            Exit Sub
+        End If
+        Dim oRow As DataRowView = oBSStatuses.Current
+        Dim oOtherRow As DataRowView = oBSStatuses(nOther)
+        If oRow.IsNew Or oOtherRow.IsNew Then
+            Exit Sub
+        End If
+        Dim nIndex As Integer = oRow("Index")
+        oRow("Index") = oOtherRow("Index")
+        oOtherRow("Index") = nIndex
+        oRow.EndEdit()
+        oOtherRow.EndEdit()
+        oBSStatuses.Position = nOther
     End Sub
 
     Private Sub btnPasteStates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPasteStates.Click

@@ -9,116 +9,130 @@ Partial Public Class frmOverviewTags
     Inherits System.Windows.Forms.Form
 
 #Region "Status registers"
-    ''' <summary>Shows one register box per label, in order, and hides the rest.</summary>
+    ''' <summary>Shows one register box per label, in order, and hides the rest; a Nothing label hides its box.</summary>
     Private Sub ShowStatusRegisters(ByVal sLabels As List(Of String))
         For nIndex As Integer = 1 To 30
-            Dim bVisible As Boolean = nIndex <= sLabels.Count
+            Dim bVisible As Boolean = nIndex <= sLabels.Count AndAlso sLabels(nIndex - 1) IsNot Nothing
             gbStatusRegisters.Controls("lblRegister" & nIndex).Visible = bVisible
             gbStatusRegisters.Controls("txtRegister" & nIndex).Visible = bVisible
             If bVisible Then gbStatusRegisters.Controls("lblRegister" & nIndex).Text = sLabels(nIndex - 1)
         Next
     End Sub
 
-    ''' <summary>All 30 registers under plain numbered labels.</summary>
-    Private Sub SetStatusRegistersUnknown()
+    ''' <summary>
+    ''' Shows the numbered register boxes that a status type's save code (UpdateColumnVSection)
+    ''' stores, each under a plain "Register n" label, and hides the others.
+    ''' </summary>
+    Private Sub ShowNumberedRegisters(ByVal ParamArray nRegisters() As Integer)
         Dim sLabels As New List(Of String)
         For nIndex As Integer = 1 To 30
-            sLabels.Add("Register " & nIndex)
+            sLabels.Add(If(Array.IndexOf(nRegisters, nIndex) >= 0, "Register " & nIndex, Nothing))
         Next
         ShowStatusRegisters(sLabels)
     End Sub
 
+    ''' <summary>Register1..nCount, as most types store them.</summary>
+    Private Sub ShowFirstRegisters(ByVal nCount As Integer)
+        ShowNumberedRegisters(Enumerable.Range(1, nCount).ToArray())
+    End Sub
+
+    ''' <summary>A type that matches no save branch stores no registers (FaultType 1).</summary>
+    Private Sub SetStatusRegistersUnknown()
+        ShowNumberedRegisters()
+    End Sub
+
     ''' <summary>The one register holding the bit the pushbutton sets.</summary>
     Private Sub SetStatusRegistersSetBitPB()
-        ShowStatusRegisters(New List(Of String)({"Bit To Set"}))
+        ShowFirstRegisters(1)
     End Sub
 
     Private Sub SetStatusRegistersACS800Standard()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(8)
     End Sub
     Private Sub SetStatusRegistersACS800Supply()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(3)
     End Sub
     Private Sub SetStatusRegistersACS800Systems()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersACS800SystemsWithControlAndStatusWords()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(10)
     End Sub
     Private Sub SetStatusRegistersDCS800()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(7)
     End Sub
     Private Sub SetStatusRegistersFP3000()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(8)
     End Sub
     Private Sub SetStatusRegistersGEVaconLV7000Drive()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(3)
     End Sub
     Private Sub SetStatusRegistersGEVaconLV7000Source()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(7)
     End Sub
     Private Sub SetStatusRegistersGPP4CardSet()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(19)
     End Sub
     Private Sub SetStatusRegistersGV3000()
-        SetStatusRegistersUnknown()
+        ' Register8 is not stored for this type.
+        ShowNumberedRegisters(1, 2, 3, 4, 5, 6, 7, 9, 10)
     End Sub
     Private Sub SetStatusRegistersPowerFlex700DC()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersPowerFlex700S()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersPowerFlex700SII()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersPowerFlex700VC()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersPowerFlex755()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(5)
     End Sub
     Private Sub SetStatusRegistersPowerFlexDigitalDC()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(13)
     End Sub
     Private Sub SetStatusRegistersSA3000()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(7)
     End Sub
     Private Sub SetStatusRegistersSA3000Parallel1()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSA3000Parallel2()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(7)
     End Sub
     Private Sub SetStatusRegistersSA3000Parallel3()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(8)
     End Sub
     Private Sub SetStatusRegistersSB3000Parallel1()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSB3000Parallel2()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(7)
     End Sub
     Private Sub SetStatusRegistersSB3000Parallel3()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(8)
     End Sub
     Private Sub SetStatusRegistersSD3000()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSD3000Plus()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSD3000R()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSD3000RPlus()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(6)
     End Sub
     Private Sub SetStatusRegistersSIGMACustom()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(8)
     End Sub
     Private Sub SetStatusRegistersdotNetCustom()
-        SetStatusRegistersUnknown()
+        ShowFirstRegisters(3)
     End Sub
 
     ''' <summary>
@@ -158,12 +172,12 @@ Partial Public Class frmOverviewTags
         If e.Data.GetDataPresent(GetType(TreeNode)) Then e.Effect = DragDropEffects.Copy Else e.Effect = DragDropEffects.None
     End Sub
 
-    ''' <summary>The dropped variable's name replaces the box's selection.</summary>
+    ''' <summary>The dropped variable's name (not the description shown after " - ") replaces the box's selection.</summary>
     Private Sub txt_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs)
         Dim oNode As TreeNode = e.Data.GetData(GetType(TreeNode))
         Dim oTextBox As TextBox = sender
         If oNode Is Nothing Then Exit Sub
-        oTextBox.SelectedText = oNode.Text
+        oTextBox.SelectedText = Split(oNode.Text, " - ")(0)
         oTextBox.Focus()
     End Sub
 
@@ -171,7 +185,7 @@ Partial Public Class frmOverviewTags
         txt_DragOver(sender, e)
     End Sub
 
-    ''' <summary>The dropped variable's name goes into the editable cell under the pointer.</summary>
+    ''' <summary>The dropped variable's name, without its description, goes into the editable cell under the pointer.</summary>
     Private Sub oDGV_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs)
         Dim oNode As TreeNode = e.Data.GetData(GetType(TreeNode))
         Dim oDGV As DataGridView = sender
@@ -182,7 +196,7 @@ Partial Public Class frmOverviewTags
         If oDGV.Columns(oHit.ColumnIndex).ReadOnly Then Exit Sub
         oDGV.CurrentCell = oDGV(oHit.ColumnIndex, oHit.RowIndex)
         oDGV.BeginEdit(True)
-        oDGV.CurrentCell.Value = oNode.Text
+        oDGV.CurrentCell.Value = Split(oNode.Text, " - ")(0)
         oDGV.EndEdit()
     End Sub
 #End Region

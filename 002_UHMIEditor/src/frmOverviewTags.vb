@@ -78,11 +78,11 @@ Partial Public Class frmOverviewTags
     Friend WithEvents lblRegister21 As Label
 
     ''' <summary>
-    ''' Integer fields start at 0 and Boolean fields at False, so these ids read 0 and the flags
-    ''' below read False until something assigns them.
+    ''' The ids start at -1 (no cell shown) and Boolean fields at False, so the flags below read
+    ''' False until something assigns them.
     ''' </summary>
-    Private nSectionId As Integer
-    Private nColumnId As Integer
+    Private nSectionId As Integer = -1
+    Private nColumnId As Integer = -1
     Private bInsertFeedback As Boolean
     Private bInsertDriveInfo As Boolean
     ''' <summary>
