@@ -613,9 +613,6 @@ Public Class frmPermissives
     Private Sub oTreeView_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvServers.NodeMouseClick
 
         Dim oTreeNodePermissive As TreeNodePermissive
-        ' The nodes work on the form whose tree is clicked. A second menu click builds another
-        ' form (set in New) that the docking host drops, as this screen's tab is already open.
-        oMe = Me
         pnlInfo.Enabled = True
         oTreeNodePermissive = CType(e.Node, TreeNodePermissive)
         If e.Button = Windows.Forms.MouseButtons.Right Then
