@@ -79,6 +79,10 @@ Namespace UHMIControls
 
             Private Sub RemovePage(ByVal oPage As TabPage)
                 If Not oTabControl.TabPages.Contains(oPage) Then Exit Sub
+                ' Mono's TabControl fails painting once its selected page is removed: select another
+                ' page first, or hide the control when this page is the last.
+                If oTabControl.SelectedTab Is oPage AndAlso oTabControl.TabCount > 1 Then oTabControl.SelectedIndex = If(oTabControl.SelectedIndex = 0, 1, 0)
+                oTabControl.Visible = oTabControl.TabCount > 1
                 oTabControl.TabPages.Remove(oPage)
                 oPage.Dispose()
                 oTabControl.Visible = oTabControl.TabCount > 0
