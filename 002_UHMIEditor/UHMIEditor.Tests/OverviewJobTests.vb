@@ -406,9 +406,11 @@ Public Class OverviewJobTests
             Dim oScreen As TreeNode = frm.tvServers.Nodes(0)
             Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From PermissiveScreens Where Name = 'New Screen ...' And ServerId = " & gnServerId))
             RightClick(frm, oScreen, "Add Child")
-            Dim oPermissive As TreeNode = oScreen.Nodes(0)
             oUi.Click("Permissives")
-            Assert.Same(frm, oUi.Screen(Of UHMIEditor.frmPermissives)("Permissives"))
+            Assert.True(frm.IsDisposed)
+            frm = oUi.Screen(Of UHMIEditor.frmPermissives)("Permissives")
+            oScreen = frm.tvServers.Nodes(0)
+            Dim oPermissive As TreeNode = oScreen.Nodes(0)
             Ui.Raise(frm, "oTreeView_NodeMouseClick", New TreeNodeMouseClickEventArgs(oPermissive, MouseButtons.Left, 1, 0, 0))
             frm.txtPermissiveName.Text = "Guard"
             frm.txtUserHelp.Text = "Close the guard."
