@@ -9,22 +9,10 @@ Imports UHMIEditor.UHMIEditorGlobal
 <Collection("SQL")>
 Public Class ConfigurationScreenTests
     Private ReadOnly oSql As SqlStandIn
-    Private Shared nDatabase As Integer = 0
 
     Public Sub New(ByVal oSqlStandIn As SqlStandIn)
         oSql = oSqlStandIn
     End Sub
-
-    ''' <summary>A fresh database with a UHMI server in it that the editor starts on.</summary>
-    Private Function StartOnNewDatabase(ByVal oUi As Ui, Optional ByVal sSetup As String = "") As String
-        nDatabase += 1
-        Dim sConnection As String = oSql.CreateDatabase("Configuration" & nDatabase)
-        Dim nServerId As Integer = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
-        If sSetup <> "" Then Ui.Sql(sConnection, sSetup.Replace("@ServerId", CStr(nServerId)))
-        oUi.SetStart(sConnection, nServerId, 0)
-        oUi.Start()
-        Return sConnection
-    End Function
 
     ''' <summary>A control of a screen (WithEvents members are properties).</summary>
     Private Shared Function Member(ByVal frm As Object, ByVal sName As String) As Object
@@ -72,7 +60,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub RecipeConfigurationStoresElementsDataColumnsAndGeneralSettings()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Recipe", "Configuration")
             Dim frm = oUi.Screen(Of UHMIEditor.frmRecipeConfiguration)("Recipe Configuration")
             frm.btnAddDataColumn.PerformClick()
@@ -104,7 +92,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub RecipeDataColumnsFollowTheHighestFieldAndSkipDuplicates()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi, "Alter Table SimpleRecipeData ADD D1 varchar(50) NULL, D3 varchar(50) NULL; " &
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql, sSetup:="Alter Table SimpleRecipeData ADD D1 varchar(50) NULL, D3 varchar(50) NULL; " &
                 "Insert SimpleRecipeElement (ServerId, Label, DatabaseFieldName, SortOrder) Values (@ServerId, 'Speed', 'D3', 1); " &
                 "Insert SimpleRecipeElement (ServerId, Label, DatabaseFieldName, SortOrder) Values (@ServerId, 'Feed', 'D3', 2)")
             oUi.Click("Recipe", "Configuration")
@@ -124,7 +112,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub SetpointsStoreARow()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Setpoints")
             Dim frm = oUi.Screen(Of UHMIEditor.frmSetpointsConfiguration)("Setpoint Configuration")
             AddRow(frm, "oDataGridView", "oBindingSource", "_DefaultValuesNeeded", "_RowValidated", "SectionName", "Drive", "Parameter", "Speed", "VarSetpoint", "SP_SPEED", "Function", "Ramp")
@@ -150,7 +138,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub LiveCurvesStoreScreensCurvesAndReferences()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Live Curves")
             Dim frm = oUi.Screen(Of UHMIEditor.frmLiveCurves)("Live Curves")
             AddRow(frm, "dgvScreens", "oBSScreens", "dgvScreens_DefaultValuesNeeded", "dgvScreens_RowValidated", "Name", "Press")
@@ -170,7 +158,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub LiveCurvesCreateTheirTablesWhenMissing()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi, "Drop Table LiveCurveReferences; Drop Table LiveCurves; Drop Table LiveCurveScreens")
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql, sSetup:="Drop Table LiveCurveReferences; Drop Table LiveCurves; Drop Table LiveCurveScreens")
             oUi.Click("Live Curves")
             Assert.DoesNotContain(oUi.oMessages, Function(s) s.Contains("Exception"))
             Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From INFORMATION_SCHEMA.columns Where Table_Name = 'LiveCurveScreens' And Column_Name = 'Feedback8Units'"))
@@ -228,7 +216,7 @@ Public Class ConfigurationScreenTests
     Public Sub UsersStoreRightsUsersAndChangedPasswords()
         Using oUi As New Ui
             LogInAsAdmin(oUi)
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Users", "Manage")
             Dim frm = oUi.Screen(Of UHMIEditor.frmUsers)("Users")
             Assert.False(frm.dgvUserList.ReadOnly)
@@ -254,7 +242,7 @@ Public Class ConfigurationScreenTests
     Public Sub NewPasswordRefusesAWrongOldPasswordAndAMismatchedConfirmation()
         Using oUi As New Ui
             LogInAsAdmin(oUi)
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Users", "Manage")
             Dim frm = oUi.Screen(Of UHMIEditor.frmUsers)("Users")
             Dim sHash As String = Ui.Sql(sConnection, "Select PasswordHash From Users Where UserName = 'Admin'")
@@ -268,7 +256,7 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub BulkUpdateChangesOnlyTheSelectedVariables()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi, "Insert Variables (ServerId, Type, Parent, Name, Flags) Values (@ServerId, 0, 0, 'Pump1', 0); " &
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql, sSetup:="Insert Variables (ServerId, Type, Parent, Name, Flags) Values (@ServerId, 0, 0, 'Pump1', 0); " &
                 "Insert Variables (ServerId, Type, Parent, Name, Flags) Values (@ServerId, 0, 0, 'Pump2', 0); " &
                 "Insert Variables (ServerId, Type, Parent, Name, Description, Flags) Values (@ServerId, 0, 0, 'Valve1', 'Inlet', 0)")
             oUi.Click("Bulk Updates")
@@ -308,7 +296,7 @@ Public Class ConfigurationScreenTests
         Using oUi As New Ui
             SetIncludeSPC(1)
             Try
-                Dim sConnection As String = StartOnNewDatabase(oUi)
+                Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
                 oUi.Click("SPC", "Data Banks")
                 Dim frm = oUi.Screen(Of UHMIEditor.frmSPCDataBanks)("SPC Data Banks")
                 AddRow(frm, "oDataGridView", "oBindingSource", "_DefaultValuesNeeded", "_RowValidated", "DatabankName", "Bank A", "DatabankPath", "C:\SPC", "Enabled", True)
@@ -332,7 +320,7 @@ Public Class ConfigurationScreenTests
     Public Sub SpcMenuNeedsTheSwitchAndTheTables()
         Using oUi As New Ui
             SetIncludeSPC(0)
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Assert.Null(oUi.Menu("SPC"))
             SetIncludeSPC(1)
             Try

@@ -10,22 +10,10 @@ Imports UHMIEditor.UHMIEditorGlobal
 <Collection("SQL")>
 Public Class DatabaseJobTests
     Private ReadOnly oSql As SqlStandIn
-    Private Shared nDatabase As Integer = 0
 
     Public Sub New(ByVal oSqlStandIn As SqlStandIn)
         oSql = oSqlStandIn
     End Sub
-
-    ''' <summary>A fresh database and, unless bNoServer, a UHMI server in it that the editor starts on.</summary>
-    Private Function StartOnNewDatabase(ByVal oUi As Ui, Optional ByVal bNoServer As Boolean = False) As String
-        nDatabase += 1
-        Dim sConnection As String = oSql.CreateDatabase("Editor" & nDatabase)
-        Dim nServerId As Integer = -1
-        If Not bNoServer Then nServerId = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
-        oUi.SetStart(sConnection, nServerId, 0)
-        oUi.Start()
-        Return sConnection
-    End Function
 
     Private Shared Function RightClick(ByVal frm As UHMIEditor.frmSelectServer, ByVal oNode As TreeNode, ByVal sCommand As String) As TreeNode
         Ui.Raise(frm, "oTreeView_NodeMouseClick", New TreeNodeMouseClickEventArgs(oNode, MouseButtons.Right, 1, 0, 0))
@@ -45,7 +33,7 @@ Public Class DatabaseJobTests
                                  f.DialogResult = DialogResult.OK
                                  Return True
                              End Function)
-            Dim sConnection As String = StartOnNewDatabase(oUi, True)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql, bNoServer:=True)
             Assert.True(oUi.Until(Function() oUi.Screen(Of UHMIEditor.frmSelectServer)("Servers") IsNot Nothing))
             Assert.True(bDatabaseAsked)
             Dim frm = oUi.Screen(Of UHMIEditor.frmSelectServer)("Servers")
@@ -60,7 +48,7 @@ Public Class DatabaseJobTests
             Dim nId As Integer = Ui.Sql(sConnection, "Select Id From Servers Where LongName = 'New Server ...' And Type = 2")
             Assert.Equal(nId, gnServerId)
             Assert.Equal("New Server ...", oUi.oMain.lblCurrentServer.Text)
-            Assert.Equal("127.0.0.1," & oSql.nPort & "\Editor" & nDatabase, oUi.oMain.lblCurrentDatabase.Text)
+            Assert.Equal("127.0.0.1," & oSql.nPort & "\" & ExtractFromConnectionString(sConnection, "Initial Catalog"), oUi.oMain.lblCurrentDatabase.Text)
             Assert.Equal(nId, CInt(GetUserRegistryValue("UHMI\Editor", "LastServerId", -1, False)))
             Assert.NotNull(oUi.Menu("Objects", "Variables"))
         End Using
@@ -69,7 +57,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub ServerTreeAddsGroupsRenamesAndDeletes()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("File", "Select Server")
             Dim frm = oUi.Screen(Of UHMIEditor.frmSelectServer)("Servers")
             Dim oRoot As TreeNode = frm.tvServers.Nodes(0)
@@ -91,7 +79,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub BackupThenRestoreIntoANewDatabase()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim sSource As String = ExtractFromConnectionString(sConnection, "Initial Catalog")
             Ui.Sql(sConnection, "Insert Trends (ServerId, Name) Values (" & gnServerId & ", 'Kept')")
             Dim sFile As String = Path.Combine(oSql.sDataFolder, "editor-backup.bak")
@@ -157,7 +145,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub EveryScreenOpensInTheDockingHost()
         Using oUi As New Ui
-            StartOnNewDatabase(oUi)
+            oUi.StartOnNewDatabase(oSql)
             Dim oSkip As New List(Of String) From {"Select Database", "Exit", "Backup", "About", "Login", "-"}
             Dim oFailures As New List(Of String)
             Dim nOpened As Integer = 0
@@ -193,7 +181,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub AScreenOpenedAgainShowsTheCurrentDatabaseAndServer()
         Using oUi As New Ui
-            Dim sFirst As String = StartOnNewDatabase(oUi)
+            Dim sFirst As String = oUi.StartOnNewDatabase(oSql)
             Dim nServerA As Integer = gnServerId
             oUi.Click("Objects", "Variables")
             Dim frmFirst = oUi.Screen(Of UHMIEditor.frmVariablesNew)("Variables")
@@ -207,8 +195,7 @@ Public Class DatabaseJobTests
             Assert.NotEqual(nServerA, nServerB)
 
             oUi.Click("File", "Select Server")
-            nDatabase += 1
-            Dim sSecond As String = oSql.CreateDatabase("Editor" & nDatabase)
+            Dim sSecond As String = oSql.CreateNewDatabase()
             Ui.Sql(sSecond, "exec spInsertServer 'Other Line','OL', (Select Id From Servers Where Parent = 0), 2")
             oUi.oDialogs.Add(Function(f)
                                  If TypeOf f IsNot UHMIControls.frmSelectDatabaseForClientSettings Then Return False
@@ -227,7 +214,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub ImportSLCListsTheSigmasOfTheChosenFolderAndShowsTheProvidersError()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert Messages (ServerId, RecordType, Name) Values (" & gnServerId & ", " & CInt(FendaToCommon.MessageTypeEnum.SLCMessageId) & ", 'Rack Data')")
             Ui.Sql(sConnection, "Insert Messages (ServerId, RecordType, Name) Values (" & gnServerId & ", " & CInt(FendaToCommon.MessageTypeEnum.eEthernetIP) & ", 'Logix Data')")
             Dim sFolder As String = Path.Combine(oSql.sDataFolder, "sigma")
@@ -259,7 +246,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub MenusShowWhatTheDatabaseHolds()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Assert.NotNull(oUi.Menu("Setpoints"))
             Assert.NotNull(oUi.Menu("Recipe", "Data"))
             Assert.NotNull(oUi.Menu("Objects", "Custom Events"))
@@ -278,7 +265,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub UsersLoginUnlocksTheUserList()
         Using oUi As New Ui
-            StartOnNewDatabase(oUi)
+            oUi.StartOnNewDatabase(oSql)
             oUi.Click("Users", "Manage")
             Dim frm = oUi.Screen(Of UHMIEditor.frmUsers)("Users")
             Assert.True(frm.dgvUserList.ReadOnly)
@@ -302,7 +289,7 @@ Public Class DatabaseJobTests
     <Fact>
     Public Sub SqlWindowRunsStatementsOnTheCurrentDatabase()
         Using oUi As New Ui
-            StartOnNewDatabase(oUi)
+            oUi.StartOnNewDatabase(oSql)
             oUi.oMain.OnSQL(Nothing, Nothing)
             Dim frm = oUi.Screen(Of UHMIEditor.frmSQL)("SQL")
             frm.txtSQL.Text = "Select Name From DataTypes Order By Id"

@@ -9,7 +9,6 @@ Imports UHMIEditor.UHMIEditorGlobal
 Public Class ImportExportTests
     Implements IDisposable
     Private ReadOnly oSql As SqlStandIn
-    Private Shared nDatabase As Integer = 0
     Private ReadOnly sFolder As String = Path.Combine(Path.GetTempPath(), "uhmi-import-export-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New(ByVal oSqlStandIn As SqlStandIn)
@@ -20,14 +19,6 @@ Public Class ImportExportTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(sFolder, True)
     End Sub
-
-    ''' <summary>A fresh database with a UHMI server in it; gives its connection string and the server id.</summary>
-    Private Function NewDatabase(ByRef nServerId As Integer) As String
-        nDatabase += 1
-        Dim sConnection As String = oSql.CreateDatabase("ImportExport" & nDatabase)
-        nServerId = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
-        Return sConnection
-    End Function
 
     ''' <summary>Makes the editor work on another database and server, as File / Select Database does.</summary>
     Private Shared Sub UseDatabase(ByVal sConnection As String, ByVal nServerId As Integer)
@@ -158,8 +149,8 @@ Public Class ImportExportTests
     Public Sub FullExportImportedIntoASecondDatabaseGivesTheSameRows()
         Using oUi As New Ui
             Dim nServerA, nServerB As Integer
-            Dim sA As String = NewDatabase(nServerA)
-            Dim sB As String = NewDatabase(nServerB)
+            Dim sA As String = oSql.CreateDatabaseWithServer(nServerA)
+            Dim sB As String = oSql.CreateDatabaseWithServer(nServerB)
             FillTags(sA, nServerA, True)
             FillScreens(sA, nServerA)
             oUi.SetStart(sA, nServerA, 0)
@@ -192,8 +183,8 @@ Public Class ImportExportTests
     Public Sub TagExportImportedIntoASecondDatabaseGivesTheSameTags()
         Using oUi As New Ui
             Dim nServerA, nServerB As Integer
-            Dim sA As String = NewDatabase(nServerA)
-            Dim sB As String = NewDatabase(nServerB)
+            Dim sA As String = oSql.CreateDatabaseWithServer(nServerA)
+            Dim sB As String = oSql.CreateDatabaseWithServer(nServerB)
             FillTags(sA, nServerA, True)
             FillTags(sB, nServerB, False)
             oUi.SetStart(sA, nServerA, 0)
@@ -226,7 +217,7 @@ Public Class ImportExportTests
     Public Sub LogixImportAddsTheTagsOfAnRSLogixExport()
         Using oUi As New Ui
             Dim nServer As Integer
-            Dim sConnection As String = NewDatabase(nServer)
+            Dim sConnection As String = oSql.CreateDatabaseWithServer(nServer)
             FillTags(sConnection, nServer, False)
             oUi.SetStart(sConnection, nServer, 0)
             oUi.Start()
@@ -272,7 +263,7 @@ Public Class ImportExportTests
     Public Sub FullImportLogsBadRecordsWithTheirLineAndGoesOn()
         Using oUi As New Ui
             Dim nServer As Integer
-            Dim sConnection As String = NewDatabase(nServer)
+            Dim sConnection As String = oSql.CreateDatabaseWithServer(nServer)
             oUi.SetStart(sConnection, nServer, 0)
             oUi.Start()
             Dim frm = FullImport(oUi, Path.Combine(sFolder, "bad.csv"), {
@@ -302,7 +293,7 @@ Public Class ImportExportTests
     Public Sub DiagnosticsScreenOfAnExistingNameIsOverwrittenOrInsertedUnderANewName()
         Using oUi As New Ui
             Dim nServer As Integer
-            Dim sConnection As String = NewDatabase(nServer)
+            Dim sConnection As String = oSql.CreateDatabaseWithServer(nServer)
             FillScreens(sConnection, nServer)
             Exec(sConnection, "Insert UserDefinedDriveDiagnosticsScreens (Name) Values ('Other')", nServer)
             oUi.SetStart(sConnection, nServer, 0)
@@ -339,7 +330,7 @@ Public Class ImportExportTests
     Public Sub TagImportUpdatesAddsAndOffersTheTagsNotInTheFileAsUnresolved()
         Using oUi As New Ui
             Dim nServer As Integer
-            Dim sConnection As String = NewDatabase(nServer)
+            Dim sConnection As String = oSql.CreateDatabaseWithServer(nServer)
             FillTags(sConnection, nServer, True)
             oUi.SetStart(sConnection, nServer, 0)
             oUi.Start()

@@ -7,21 +7,10 @@ Imports UHMIEditor.UHMIEditorGlobal
 <Collection("SQL")>
 Public Class ObjectsMenuTests
     Private ReadOnly oSql As SqlStandIn
-    Private Shared nDatabase As Integer = 0
 
     Public Sub New(ByVal oSqlStandIn As SqlStandIn)
         oSql = oSqlStandIn
     End Sub
-
-    ''' <summary>A fresh database with a UHMI server in it that the editor starts on.</summary>
-    Private Function StartOnNewDatabase(ByVal oUi As Ui) As String
-        nDatabase += 1
-        Dim sConnection As String = oSql.CreateDatabase("ObjectsMenu" & nDatabase)
-        Dim nServerId As Integer = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
-        oUi.SetStart(sConnection, nServerId, 0)
-        oUi.Start()
-        Return sConnection
-    End Function
 
     ''' <summary>
     ''' Adds a row to the screen's grid (nRow -1: the defaults its DefaultValuesNeeded handler puts in the new row, then the
@@ -86,7 +75,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub GridScreensAddChangeDelete()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             GridJob(oUi, sConnection, "Trends", "Trends", "Name", "Fast", "Slow", "RawHours", 48D)
             GridJob(oUi, sConnection, "Event Categories", "EventCategories", "Name", "Alarm", "Warning", "ForeColor", "Red", "SortOrder", 1.0)
             GridJob(oUi, sConnection, "Event Classes", "EventClasses", "Name", "Process", "Drive", "BitNumber", 3)
@@ -101,7 +90,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub CustomEventActionsOfferTheServersEventsAndConnections()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert CustomEvents (ServerId, Name) Values (" & gnServerId & ", 'Shift End')")
             Ui.Sql(sConnection, "Insert CustomEvents (ServerId, Name) Values (" & gnServerId + 1 & ", 'Elsewhere')")
             Ui.Sql(sConnection, "Insert ConnectionStrings (ServerId, Name) Values (" & gnServerId & ", 'Plant')")
@@ -124,7 +113,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub VariablesTreeAddsGroupsAndTagsEditsAndDeletes()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert EventCategories (ServerId, Name) Values (" & gnServerId & ", 'Alarm')")
             Ui.Sql(sConnection, "Insert Trends (ServerId, Name) Values (" & gnServerId & ", 'Fast')")
             Ui.Sql(sConnection, "Insert Messages (ServerId, RecordType, Name, InputSize, OutputSize) Values (" & gnServerId & ", 3, 'Talker', 500, 0)")
@@ -175,7 +164,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub EventTrendConfigAddsAndRemovesExpressions()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, EventCategoryId) Values (" & gnServerId & ", 0, 0, 'Motor Trip', 1)")
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, TrendId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
             oUi.Click("Objects", "Event Trend Config")
@@ -196,7 +185,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub MessagesPackTheInfoBlobByInterfacesXmlAndReadItBack()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Objects", "Messages")
             Dim frm = oUi.Screen(Of UHMIEditor.frmMessages)("Messages")
             Assert.Equal(9, frm.cboMessageType.Items.Count)
@@ -248,7 +237,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub CustomEventsInsertEditWithTheirDialogsAndDelete()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert EventCategories (ServerId, Name) Values (" & gnServerId & ", 'Alarm')")
             Ui.Sql(sConnection, "Insert EventClasses (ServerId, Name, BitNumber) Values (" & gnServerId & ", 'Process', 2)")
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, TrendId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
@@ -310,7 +299,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub EventClassesCreateTheirTableWhenMissing()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Drop Table EventClasses")
             oUi.Click("Objects", "Event Classes")
             Dim frm = oUi.Screen(Of UHMIEditor.frmEventClasses)("Event Classes")
@@ -331,7 +320,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub VariablesMovePanelMovesCheckedTagsAndRefusesLoops()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim nA As Integer = Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, SortOrder) Values (" & gnServerId & ", 1, 0, 'Line', 0); Select SCOPE_IDENTITY()")
             Dim nB As Integer = Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, SortOrder) Values (" & gnServerId & ", 1, " & nA & ", 'Drives', 0); Select SCOPE_IDENTITY()")
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, DataTypeId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
@@ -361,7 +350,7 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub VariablesGridEditsTheTagsOfTheSelectedGroup()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim nGroup As Integer = Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, SortOrder) Values (" & gnServerId & ", 1, 0, 'Line', 0); Select SCOPE_IDENTITY()")
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, DataTypeId) Values (" & gnServerId & ", 0, " & nGroup & ", 'Flow', 1)")
             oUi.Click("Objects", "Variables")

@@ -9,21 +9,10 @@ Imports UHMIEditor.UHMIEditorGlobal
 <Collection("SQL")>
 Public Class OverviewJobTests
     Private ReadOnly oSql As SqlStandIn
-    Private Shared nDatabase As Integer = 0
 
     Public Sub New(ByVal oSqlStandIn As SqlStandIn)
         oSql = oSqlStandIn
     End Sub
-
-    ''' <summary>A fresh database with a UHMI server in it that the editor starts on.</summary>
-    Private Function StartOnNewDatabase(ByVal oUi As Ui) As String
-        nDatabase += 1
-        Dim sConnection As String = oSql.CreateDatabase("OverviewJob" & nDatabase)
-        Dim nServerId As Integer = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
-        oUi.SetStart(sConnection, nServerId, 0)
-        oUi.Start()
-        Return sConnection
-    End Function
 
     ''' <summary>Raises a grid's own event, so the handlers the screen joins to it run.</summary>
     Private Shared Sub RaiseGridEvent(ByVal dgv As DataGridView, ByVal sEvent As String, ByVal oArgs As EventArgs)
@@ -72,7 +61,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub LayoutAddsEditsAndDeletesScreensSectionsAndColumns()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert OverviewScreens (ServerId, Name, SortOrder) Values (" & gnServerId & ", 'Mill', 1)")
             oUi.Click("Drive Overviews", "Layout")
             Dim frm = oUi.Screen(Of UHMIEditor.frmOverviews)("Overviews")
@@ -121,7 +110,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub TagsStoresACellAndShowsItBack()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim frm = OpenTags(oUi, sConnection)
             Assert.Equal("Value Feedback", frm.cboColumnType.Text)
             frm.txtExpression.Text = "Line.Speed"
@@ -154,7 +143,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub TagsRegistersFollowTheTypeAndNavigationStopsAtTheEnds()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert UserDefinedDriveDiagnosticsScreens (Name) Values ('Winder')")
             For Each sWord As String In {"Fault Word", "Alarm Word"}
                 Ui.Sql(sConnection, "Insert UserDefinedDriveDiagnosticsScreenWords (UserDefinedDriveDiagnosticsScreenID, Name, Type, Visible, SortOrder) Values (1, '" & sWord & "', 1, 1, " & If(sWord = "Fault Word", 1, 2) & ")")
@@ -203,7 +192,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub TagsSetpointAndSectionalControlCellsShowBackAndPaste()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim frm = OpenTags(oUi, sConnection, 5, 4)
             Assert.Equal("Setpoint", frm.cboColumnType.Text)
             frm.txtValueFromPLC.Text = "Line.SpeedFbk"
@@ -238,7 +227,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub TagsDroppedVariableIsVerified()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, Description, DataTypeId, SortOrder) Values (" & gnServerId & ", 0, 0, 'Line1.Speed', 'Line speed', 5, 1)")
             Dim frm = OpenTags(oUi, sConnection)
             Dim oNode As TreeNode = frm.tvUHMITags.Nodes(0).Nodes(0)
@@ -265,7 +254,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub TagsStateMovedUpIsSavedAndCopiedStatesPaste()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Dim frm As UHMIEditor.frmOverviewTags = Nothing
             Ui.Sql(sConnection, "Insert OverviewStatuses (ServerId, SectionId, ColumnId, [Index], Caption, ForegroundColor, BackgroundColor, Expression, [Else]) Values (" & gnServerId & ", 1, 2, 0, 'Run', 'Black', 'Green', 'Drive.Run', 0)")
             Ui.Sql(sConnection, "Insert OverviewStatuses (ServerId, SectionId, ColumnId, [Index], Caption, ForegroundColor, BackgroundColor, Expression, [Else]) Values (" & gnServerId & ", 1, 2, 1, 'Stop', 'Black', 'Red', '', 1)")
@@ -296,7 +285,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub UserDefinedDriveDiagnosticsAddsAScreenWithAWord()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert UserDefinedDriveDiagnosticsScreens (Name) Values ('Winder')")
             oUi.Click("Drive Overviews", "User Defined Drive Diagnostics")
             Dim frm = oUi.Screen(Of UHMIEditor.frmUserDefinedDriveDiagnostics)("User Defined Drive Diagnostics")
@@ -324,7 +313,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub CustomOverviewsAddsEditsAndDeletesAScreen()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Custom Overviews")
             Dim frm = oUi.Screen(Of UHMIEditor.frmCustomOverviews)("Custom Overviews")
             Dim oRow As DataRow = AddRow(frm.dgvScreens, "Name", "Energy", "Assembly", "Energy.dll", "Module", "Main", "Routine", "Show", "SortOrder", 1.0)
@@ -343,7 +332,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub MinMaxOverviewsAddsAndDeletesScreensWithItems()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert MinMaxOverviewScreens (ServerId, Name, SortOrder) Values (" & gnServerId & ", 'Temperatures', 1)")
             oUi.Click("Min/Max Overviews")
             Dim frm = oUi.Screen(Of UHMIEditor.frmMinMaxOverviews)("Min/Max Overviews")
@@ -367,7 +356,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub FeedbackValueOverviewsAddsAndDeletesScreensWithItems()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Ui.Sql(sConnection, "Insert FeedbackValuesOverviewScreens (ServerId, Name, SortOrder) Values (" & gnServerId & ", 'Speeds', 1)")
             oUi.Click("Feedback Value Overviews")
             Dim frm = oUi.Screen(Of UHMIEditor.frmFeedbackvaluesOverviews)("Feedback Values Overviews")
@@ -399,7 +388,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub PermissivesAddsAScreenAPermissiveAndDeletesIt()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Permissives")
             Dim frm = oUi.Screen(Of UHMIEditor.frmPermissives)("Permissives")
             frm.btnAddScreen.PerformClick()
@@ -427,7 +416,7 @@ Public Class OverviewJobTests
     <Fact>
     Public Sub PermissivesReorderCopyStatesAndDeleteAScreen()
         Using oUi As New Ui
-            Dim sConnection As String = StartOnNewDatabase(oUi)
+            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             oUi.Click("Permissives")
             Dim frm = oUi.Screen(Of UHMIEditor.frmPermissives)("Permissives")
             frm.btnAddScreen.PerformClick()

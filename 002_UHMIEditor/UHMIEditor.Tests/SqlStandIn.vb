@@ -56,6 +56,21 @@ Public Class SqlStandIn
         Return ConnectionString(sName)
     End Function
 
+    Private nDatabases As Integer = 0
+
+    ''' <summary>A database made from the schema under a name no test has used yet: "Editor1", "Editor2" and so on.</summary>
+    Public Function CreateNewDatabase() As String
+        nDatabases += 1
+        Return CreateDatabase("Editor" & nDatabases)
+    End Function
+
+    ''' <summary>A new database (CreateNewDatabase) with one UHMI server, "Line 1", in it; nServerId gets the server's Id.</summary>
+    Public Function CreateDatabaseWithServer(ByRef nServerId As Integer) As String
+        Dim sConnection As String = CreateNewDatabase()
+        nServerId = Ui.Sql(sConnection, "exec spInsertServer 'Line 1','L1', (Select Id From Servers Where Parent = 0), 2")
+        Return sConnection
+    End Function
+
     Public Function ConnectionString(ByVal sDatabase As String) As String
         Return "Data Source=127.0.0.1," & nPort & ";Initial Catalog=" & sDatabase & ";User ID=sa;Password=test"
     End Function

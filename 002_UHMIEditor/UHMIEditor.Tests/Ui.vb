@@ -89,6 +89,25 @@ Friend Class Ui
         Return oMain
     End Function
 
+    ''' <summary>
+    ''' Starts the main window on a new database with, unless bNoServer, a UHMI server that it starts on
+    ''' (SqlStandIn.CreateDatabaseWithServer). sSetup, if given, runs on the database first, with
+    ''' @ServerId standing for the server's Id. Gives the database's connection string.
+    ''' </summary>
+    Public Function StartOnNewDatabase(ByVal oSql As SqlStandIn, Optional ByVal bNoServer As Boolean = False, Optional ByVal sSetup As String = "") As String
+        Dim nServerId As Integer = -1
+        Dim sConnection As String
+        If bNoServer Then
+            sConnection = oSql.CreateNewDatabase()
+        Else
+            sConnection = oSql.CreateDatabaseWithServer(nServerId)
+        End If
+        If sSetup <> "" Then Sql(sConnection, sSetup.Replace("@ServerId", CStr(nServerId)))
+        SetStart(sConnection, nServerId, 0)
+        Start()
+        Return sConnection
+    End Function
+
     Public Function MenuControl() As MenuControl
         Return oMain.Controls.OfType(Of MenuControl)().FirstOrDefault()
     End Function
