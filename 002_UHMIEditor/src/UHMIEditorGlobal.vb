@@ -142,7 +142,7 @@ Public Module UHMIEditorGlobal
     End Function
 
     ''' <summary>Runs a parameterized query (names @p0, @p1, ...) and returns its first table.</summary>
-    Private Function GetTable(ByVal sSQL As String, ByVal sConnectionString As String, ByVal ParamArray oValues() As Object) As DataTable
+    Public Function GetTable(ByVal sSQL As String, ByVal sConnectionString As String, ByVal ParamArray oValues() As Object) As DataTable
         Dim oTable As New DataTable
         Using oConnection As New SqlConnection(sConnectionString)
             Dim oCommand As New SqlCommand(sSQL, oConnection)
@@ -228,6 +228,22 @@ Public Module UHMIEditorGlobal
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' Lists in an import screen's lvMessages the selected server's messages of one record type, to
+    ''' be checked: Name, Description and, in a hidden third column, the Id.
+    ''' </summary>
+    Public Sub LoadImportMessages(ByVal lvMessages As ListView, ByVal eRecordType As MessageTypeEnum)
+        lvMessages.Columns.Add("Name", 200)
+        lvMessages.Columns.Add("Description", 200)
+        lvMessages.Columns.Add("Id", 0)
+        For Each oRow As DataRow In GetTable("Select Id, Name, Description From Messages Where ServerId = @p0 And RecordType = @p1", gsConnectionString, gnServerId, CInt(eRecordType)).Rows
+            Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(oRow("Name")))
+            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Description")))
+            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Id")))
+        Next
+    End Sub
+
 #End Region
 
 #Region "Schema upgrades"

@@ -14,16 +14,9 @@ Public Class frmCustomEventActions
     ''' <summary>The names in one column of a table, for the selected server, e.g. the custom events' names.</summary>
     Private Function GetNames(ByVal sTable As String) As List(Of String)
         Dim oNames As New List(Of String)
-        Using oSqlCommand As New SqlCommand("Select Name From " & sTable & " Where ServerId=@ServerId Order By Name", New SqlConnection(gsConnectionString))
-            oSqlCommand.Parameters.AddWithValue("@ServerId", gnServerId)
-            oSqlCommand.Connection.Open()
-            Using oReader As SqlDataReader = oSqlCommand.ExecuteReader()
-                While oReader.Read()
-                    oNames.Add(FendaToCommon.ADOSupport.GetCleanValue(oReader("Name")))
-                End While
-            End Using
-            oSqlCommand.Connection.Close()
-        End Using
+        For Each oRow As DataRow In GetTable("Select Name From " & sTable & " Where ServerId=@p0 Order By Name", gsConnectionString, gnServerId).Rows
+            oNames.Add(FendaToCommon.ADOSupport.GetCleanValue(oRow("Name")))
+        Next
         Return oNames
     End Function
 

@@ -55,28 +55,7 @@ Public Class frmImportEthernetIP
         Next
     End Sub
 
-    ''' <summary>Only EthernetIP messages carry Logix tags.</summary>
-    Private Sub LoadMessages()
-        Using oConnection As New SqlClient.SqlConnection(gsConnectionString)
-            oConnection.Open()
-            Dim oCommand As New SqlClient.SqlCommand("Select Id, Name, Description From Messages Where ServerId = @ServerId And RecordType = @RecordType", oConnection)
-            oCommand.Parameters.AddWithValue("@ServerId", gnServerId)
-            oCommand.Parameters.AddWithValue("@RecordType", CInt(MessageTypeEnum.eEthernetIP))
-            Using dr As SqlClient.SqlDataReader = oCommand.ExecuteReader()
-                While dr.Read
-                    Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(dr("Name")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Description")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Id")))
-                End While
-            End Using
-        End Using
-    End Sub
-
     Private Sub _Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lvMessages.Columns.Add("Name", 200)
-        lvMessages.Columns.Add("Description", 200)
-        lvMessages.Columns.Add("Id", 0)
-
-        LoadMessages()
+        LoadImportMessages(lvMessages, MessageTypeEnum.eEthernetIP)
     End Sub
 End Class

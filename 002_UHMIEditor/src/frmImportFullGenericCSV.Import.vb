@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Reads the file frmExportFullGenericCSV writes and hands each record, by the record type in its
@@ -198,18 +197,11 @@ Partial Public Class frmImportFullGenericCSV
         For Each oInfo As UnresolvedInfo In oUnresolvedWordLayouts.Values
             oInfo.bResolved = True
         Next
-        Using oConnection As New SqlConnection(gsConnectionString)
-            oConnection.Open()
-            For Each nScreenId As Integer In oOverwrittenScreens
-                Dim oCommand As New SqlCommand("Select W.Id, L.Id From UserDefinedDriveDiagnosticsScreenWords W Left Join UserDefinedDriveDiagnosticsWordLayout L On L.UserDefinedDriveDiagnosticsScreenWordID = W.Id Where W.UserDefinedDriveDiagnosticsScreenID = @ScreenId", oConnection)
-                oCommand.Parameters.AddWithValue("@ScreenId", nScreenId)
-                Using oReader As SqlDataReader = oCommand.ExecuteReader()
-                    Do While oReader.Read()
-                        If oUnresolvedWords.ContainsKey(oReader.GetInt32(0)) Then oUnresolvedWords(oReader.GetInt32(0)).bResolved = False
-                        If Not oReader.IsDBNull(1) AndAlso oUnresolvedWordLayouts.ContainsKey(oReader.GetInt32(1)) Then oUnresolvedWordLayouts(oReader.GetInt32(1)).bResolved = False
-                    Loop
-                End Using
+        For Each nScreenId As Integer In oOverwrittenScreens
+            For Each oRow As DataRow In GetTable("Select W.Id, L.Id From UserDefinedDriveDiagnosticsScreenWords W Left Join UserDefinedDriveDiagnosticsWordLayout L On L.UserDefinedDriveDiagnosticsScreenWordID = W.Id Where W.UserDefinedDriveDiagnosticsScreenID = @p0", gsConnectionString, nScreenId).Rows
+                If oUnresolvedWords.ContainsKey(CInt(oRow(0))) Then oUnresolvedWords(CInt(oRow(0))).bResolved = False
+                If Not IsDBNull(oRow(1)) AndAlso oUnresolvedWordLayouts.ContainsKey(CInt(oRow(1))) Then oUnresolvedWordLayouts(CInt(oRow(1))).bResolved = False
             Next
-        End Using
+        Next
     End Sub
 End Class

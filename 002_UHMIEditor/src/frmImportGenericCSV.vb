@@ -65,19 +65,12 @@ Public Class frmImportGenericCSV
     End Sub
 
     Private Sub LoadMessages()
-        Using oConnection As New SqlClient.SqlConnection(gsConnectionString)
-            oConnection.Open()
-            Dim oCommand As New SqlClient.SqlCommand("Select Id, Name, Description, RecordType From Messages Where ServerId = @ServerId", oConnection)
-            oCommand.Parameters.AddWithValue("@ServerId", gnServerId)
-            Using dr As SqlClient.SqlDataReader = oCommand.ExecuteReader()
-                While dr.Read
-                    Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(dr("Name")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Description")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Id")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanIntegerValue(dr("RecordType")))
-                End While
-            End Using
-        End Using
+        For Each oRow As DataRow In GetTable("Select Id, Name, Description, RecordType From Messages Where ServerId = @p0", gsConnectionString, gnServerId).Rows
+            Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(oRow("Name")))
+            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Description")))
+            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Id")))
+            oItem.SubItems.Add(ADOSupport.GetCleanIntegerValue(oRow("RecordType")))
+        Next
     End Sub
 
     Private Sub _Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

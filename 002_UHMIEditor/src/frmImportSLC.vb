@@ -57,7 +57,7 @@ Public Class frmImportSLC
         Dim oImportMessageInfoList As New List(Of ImportMessageInfo)
         For Each oItem As ListViewItem In lvMessages.CheckedItems
             Dim oImportMessageInfo As New ImportMessageInfo
-            ' SubItems(2) is the hidden Id column filled in LoadMessages.
+            ' SubItems(2) is the hidden Id column filled by LoadImportMessages.
             oImportMessageInfo.nId = oItem.SubItems(2).Text
             oImportMessageInfo.nMessageType = MessageTypeEnum.SLCMessageId
             oImportMessageInfo.sTagName = oItem.Text
@@ -89,27 +89,7 @@ Public Class frmImportSLC
         Next
     End Sub
 
-    Private Sub LoadMessages()
-        Using oConnection As New SqlClient.SqlConnection(gsConnectionString)
-            oConnection.Open()
-            Dim oCommand As New SqlClient.SqlCommand("Select E.Id, E.Name, E.Description From Messages E Where E.ServerId=@ServerId And E.RecordType=@RecordType", oConnection)
-            oCommand.Parameters.AddWithValue("@ServerId", gnServerId)
-            oCommand.Parameters.AddWithValue("@RecordType", CInt(MessageTypeEnum.SLCMessageId))
-            Using dr As SqlClient.SqlDataReader = oCommand.ExecuteReader()
-                While dr.Read
-                    Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(dr("Name")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Description")))
-                    oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Id")))
-                End While
-            End Using
-        End Using
-    End Sub
-
     Private Sub _Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lvMessages.Columns.Add("Name", 200)
-        lvMessages.Columns.Add("Description", 200)
-        lvMessages.Columns.Add("Id", 0)
-
-        LoadMessages()
+        LoadImportMessages(lvMessages, MessageTypeEnum.SLCMessageId)
     End Sub
 End Class

@@ -421,13 +421,7 @@ Partial Public Class frmOverviewTags
 	''' <summary>The row of sTable for the current section and column; Nothing when there is none.</summary>
 	Private Function GetSectionVColumnRow(ByVal sTable As String) As DataRow
 
-		Dim oTable As New DataTable
-
-		Using oAdapter As New SqlDataAdapter("Select * From " & sTable & " Where SectionId=@SectionId And ColumnId=@ColumnId", gsConnectionString)
-			oAdapter.SelectCommand.Parameters.AddWithValue("@SectionId", nSectionId)
-			oAdapter.SelectCommand.Parameters.AddWithValue("@ColumnId", nColumnId)
-			oAdapter.Fill(oTable)
-		End Using
+		Dim oTable As DataTable = GetTable("Select * From " & sTable & " Where SectionId=@p0 And ColumnId=@p1", gsConnectionString, nSectionId, nColumnId)
 		If oTable.Rows.Count = 0 Then
 			Return Nothing
 		End If
