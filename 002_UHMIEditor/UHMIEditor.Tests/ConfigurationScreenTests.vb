@@ -19,35 +19,10 @@ Public Class ConfigurationScreenTests
         Return frm.GetType().GetProperty(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(frm)
     End Function
 
-    ''' <summary>
-    ''' Adds a row to a screen's grid as a user does: the screen's defaults for a new row, the typed
-    ''' values (name, value pairs), the row committed to the grid's list, then the screen's
-    ''' RowValidated. Gives the grid row. (Mono's grid cannot take a value typed into its new row.)
-    ''' </summary>
-    Private Shared Function AddRow(ByVal frm As Object, ByVal sGrid As String, ByVal sBindingSource As String, ByVal sDefaults As String, ByVal sValidated As String, ByVal ParamArray oValues() As Object) As Integer
-        Dim dgv As DataGridView = Member(frm, sGrid)
-        Dim oBS As BindingSource = Member(frm, sBindingSource)
-        Using dgvNew As New DataGridView
-            For Each oColumn As DataGridViewColumn In dgv.Columns
-                dgvNew.Columns.Add(New DataGridViewTextBoxColumn With {.Name = oColumn.Name, .DataPropertyName = oColumn.DataPropertyName})
-            Next
-            Dim oNewRow As DataGridViewRow = dgvNew.Rows(dgvNew.Rows.Add())
-            Ui.Raise(frm, sDefaults, New DataGridViewRowEventArgs(oNewRow))
-            Dim oTable As DataTable = CType(oBS.List, DataView).Table
-            Dim oDataRow As DataRow = oTable.NewRow()
-            For Each oCell As DataGridViewCell In oNewRow.Cells
-                If oCell.OwningColumn.DataPropertyName <> "" AndAlso oCell.Value IsNot Nothing Then oDataRow(oCell.OwningColumn.DataPropertyName) = oCell.Value
-            Next
-            For n As Integer = 0 To oValues.Length - 1 Step 2
-                oDataRow(oValues(n)) = oValues(n + 1)
-            Next
-            oTable.Rows.Add(oDataRow)
-            Application.DoEvents()
-            Dim oRow As DataGridViewRow = dgv.Rows.Cast(Of DataGridViewRow)().First(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is oDataRow)
-            Ui.Raise(frm, sValidated, New DataGridViewCellEventArgs(0, oRow.Index))
-            Return dgv.Rows.Cast(Of DataGridViewRow)().First(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is oDataRow).Index
-        End Using
-    End Function
+    ''' <summary>Adds a row to the screen's grid sGrid (bound through sBindingSource) as a user does (Ui.AddGridRow).</summary>
+    Private Shared Sub AddRow(ByVal frm As Object, ByVal sGrid As String, ByVal sBindingSource As String, ByVal sDefaults As String, ByVal sValidated As String, ByVal ParamArray oValues() As Object)
+        Ui.AddGridRow(frm, Member(frm, sGrid), Member(frm, sBindingSource), sDefaults, sValidated, oValues)
+    End Sub
 
     ''' <summary>Closes a screen's tab and opens the screen again from the menu.</summary>
     Private Shared Function Reopen(Of T As Form)(ByVal oUi As Ui, ByVal frm As Form, ByVal sCaption As String, ByVal ParamArray sMenu() As String) As T

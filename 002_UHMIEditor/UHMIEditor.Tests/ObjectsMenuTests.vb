@@ -13,31 +13,21 @@ Public Class ObjectsMenuTests
     End Sub
 
     ''' <summary>
-    ''' Adds a row to the screen's grid (nRow -1: the defaults its DefaultValuesNeeded handler puts in the new row, then the
-    ''' cells typed) or changes row nRow, then leaves the row, which its RowValidated handler saves. The values go into the
-    ''' bound row as the grid's binding puts them; a scratch row stands for the grid's new row, which Mono's grid cancels
-    ''' (raising UserDeletedRow) when it swaps it for a real one.
+    ''' Adds a row to the screen's grid as a user does (nRow -1, Ui.AddGridRow) or changes row nRow,
+    ''' then leaves the row, which its RowValidated handler saves.
     ''' </summary>
     Private Shared Sub EditRow(ByVal frm As Form, ByVal nRow As Integer, ByVal ParamArray oCells() As Object)
         Dim oBindingSource As BindingSource = Ui.Field(frm, "_oBindingSource")
         Dim dgv As DataGridView = Ui.Field(frm, "_oDataGridView")
-        Dim oTable As DataTable = CType(oBindingSource.DataSource, DataSet).Tables(oBindingSource.DataMember)
-        Dim oRow As DataRow = If(nRow = -1, oTable.NewRow(), oTable.Rows(nRow))
         If nRow = -1 Then
-            Dim dgvNew As New DataGridView
-            dgvNew.Columns.AddRange(dgv.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) CType(c.Clone(), DataGridViewColumn)).ToArray())
-            Dim oNewRow As DataGridViewRow = dgvNew.Rows(dgvNew.Rows.Add())
-            Ui.Raise(frm, Handler(frm, "DefaultValuesNeeded"), New DataGridViewRowEventArgs(oNewRow))
-            For Each oColumn As DataGridViewColumn In dgv.Columns
-                If oNewRow.Cells(oColumn.Index).Value IsNot Nothing Then oRow(oColumn.DataPropertyName) = oNewRow.Cells(oColumn.Index).Value
-            Next
-            dgvNew.Dispose()
+            Ui.AddGridRow(frm, dgv, oBindingSource, Handler(frm, "DefaultValuesNeeded"), Handler(frm, "RowValidated"), oCells)
+            Exit Sub
         End If
+        Dim oRow As DataRow = CType(oBindingSource.List, DataView).Table.Rows(nRow)
         For nCell As Integer = 0 To oCells.Length - 1 Step 2
             oRow(CStr(oCells(nCell))) = oCells(nCell + 1)
         Next
-        If nRow = -1 Then oTable.Rows.Add(oRow)
-        Ui.Raise(frm, Handler(frm, "RowValidated"), New DataGridViewCellEventArgs(0, oTable.Rows.IndexOf(oRow)))
+        Ui.Raise(frm, Handler(frm, "RowValidated"), New DataGridViewCellEventArgs(0, nRow))
     End Sub
 
     ''' <summary>Deletes a row of the screen's grid; the screen's UserDeletedRow handler saves it.</summary>

@@ -148,6 +148,35 @@ Friend Class Ui
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Adds a row to a screen's data-bound grid as its new-row line does for a user: the screen's
+    ''' sDefaults handler fills a new row, the typed values (name, value pairs) go in, the row goes
+    ''' into the grid's table, then the screen's sValidated handler runs as the row is left. (Mono's
+    ''' grid fails on a value typed into its new-row line.) Gives the new row.
+    ''' </summary>
+    Public Shared Function AddGridRow(ByVal frm As Object, ByVal dgv As DataGridView, ByVal oBS As BindingSource, ByVal sDefaults As String, ByVal sValidated As String, ByVal ParamArray oValues() As Object) As DataRow
+        Using dgvNew As New DataGridView
+            For Each oColumn As DataGridViewColumn In dgv.Columns
+                dgvNew.Columns.Add(New DataGridViewTextBoxColumn With {.Name = oColumn.Name, .DataPropertyName = oColumn.DataPropertyName})
+            Next
+            Dim oNewRow As DataGridViewRow = dgvNew.Rows(dgvNew.Rows.Add())
+            Raise(frm, sDefaults, New DataGridViewRowEventArgs(oNewRow))
+            Dim oTable As DataTable = CType(oBS.List, DataView).Table
+            Dim oDataRow As DataRow = oTable.NewRow()
+            For Each oCell As DataGridViewCell In oNewRow.Cells
+                If oCell.OwningColumn.DataPropertyName <> "" AndAlso oCell.Value IsNot Nothing Then oDataRow(oCell.OwningColumn.DataPropertyName) = oCell.Value
+            Next
+            For n As Integer = 0 To oValues.Length - 1 Step 2
+                oDataRow(oValues(n)) = oValues(n + 1)
+            Next
+            oTable.Rows.Add(oDataRow)
+            Application.DoEvents()
+            Dim oRow As DataGridViewRow = dgv.Rows.Cast(Of DataGridViewRow)().First(Function(r) TypeOf r.DataBoundItem Is DataRowView AndAlso CType(r.DataBoundItem, DataRowView).Row Is oDataRow)
+            Raise(frm, sValidated, New DataGridViewCellEventArgs(0, oRow.Index))
+            Return oDataRow
+        End Using
+    End Function
+
     ''' <summary>A private field of a screen.</summary>
     Public Shared Function Field(ByVal oTarget As Object, ByVal sName As String) As Object
         Return oTarget.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static).GetValue(oTarget)
