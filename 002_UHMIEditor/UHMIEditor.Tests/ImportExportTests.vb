@@ -63,7 +63,7 @@ Public Class ImportExportTests
         Return oRows
     End Function
 
-    ''' <summary>A message, a trend, an event category, two groups and two tags.</summary>
+    ''' <summary>A message, a trend, an event category, two groups and two tags, one with no trend and no units.</summary>
     Private Shared Sub FillTags(ByVal sConnection As String, ByVal nServerId As Integer, ByVal bTags As Boolean)
         Exec(sConnection, "Insert Trends (ServerId, Name, RawHours, ReducedHours, RawSampleRateMs, ReducedSampleRate, RawBlockSampleCount, ReducedBlockSampleCount, RawBlockCount, ReducedBlockCount) Values (@S, 'Live', 24, 720, 1000, 60, 100, 100, 10, 10)", nServerId)
         Exec(sConnection, "Insert EventCategories (ServerId, Name, ForeColor, BackColor, Flags, ShortName, SortOrder) Values (@S, 'Fault', 'Red', 'White', 1, 'F', 0)", nServerId)
@@ -74,7 +74,7 @@ Public Class ImportExportTests
         Exec(sConnection, "Insert Variables (ServerId, Type, Unresolved, Name, Description, MessageId, DataTypeId, ByteOffset, BitOffset, Parent, Units, ScaleFactor, ScaleOffset, Flags, EventCategoryId, EventText, EventFlags, EventClassMask, UserItem1, UserItem2, RawMin, RawMax, TrendId) " &
              "Values (@S, 0, 0, 'Speed', 'Line speed', (Select Id From Messages), 5, 4, 0, (Select Id From Variables Where Name = 'Pumps'), 'm/min', 0.5, 1, 0, (Select Id From EventCategories), 'Line speed', 0, 0, 'u1', 'u2', 0, 100, (Select Id From Trends))", nServerId)
         Exec(sConnection, "Insert Variables (ServerId, Type, Unresolved, Name, Description, MessageId, DataTypeId, ByteOffset, BitOffset, Parent, Units, ScaleFactor, ScaleOffset, Flags, EventCategoryId, EventText, EventFlags, EventClassMask, UserItem1, UserItem2, RawMin, RawMax, TrendId) " &
-             "Values (@S, 0, 0, 'Running', 'Drive ""on""', (Select Id From Messages), 3, 0, 3, (Select Id From Variables Where Name = 'Area1'), '', 1, 0, 4, (Select Id From EventCategories), 'Drive on', 0, 0, '', '', 0, 0, (Select Id From Trends))", nServerId)
+             "Values (@S, 0, 0, 'Running', 'Drive ""on""', (Select Id From Messages), 3, 0, 3, (Select Id From Variables Where Name = 'Area1'), '', 1, 0, 4, (Select Id From EventCategories), 'Drive on', 0, 0, '', '', 0, 0, NULL)", nServerId)
     End Sub
 
     ''' <summary>Users, a drive overview, permissives and the overview and diagnostics screens.</summary>
@@ -171,6 +171,7 @@ Public Class ImportExportTests
             Ui.Raise(frmImport, "btnGo_Click")
 
             Assert.Equal("0", frmImport.txtErrorCount.Text)
+            Assert.Matches("line # \d+\(Running\)\r?\n  Bad Trend Name", frmImport.txtLog.Text)
             For Each sQuery As String In sFullRows
                 Dim oRowsA As List(Of String) = Rows(sA, sQuery, nServerA)
                 Assert.NotEmpty(oRowsA)

@@ -86,7 +86,7 @@ Partial Public Class frmImportFullGenericCSV
                         ' The export writes line breaks inside a tag as "$N".
                         If chkTags.Checked Then
                             For nIndex As Integer = 0 To sLine.Length - 1
-                                sLine(nIndex) = Replace(sLine(nIndex), "$N", vbCrLf)
+                                sLine(nIndex) = sLine(nIndex).Replace("$N", vbCrLf)
                             Next
                             InsertTag(nLine, sLine)
                         End If
