@@ -230,17 +230,26 @@ Public Module UHMIEditorGlobal
     End Function
 
     ''' <summary>
-    ''' Lists in an import screen's lvMessages the selected server's messages of one record type, to
-    ''' be checked: Name, Description and, in a hidden third column, the Id.
+    ''' Lists in an import screen's lvMessages the selected server's messages, of one record type or,
+    ''' with none given, all, to be checked: Name, Description and, in hidden columns, the Id and
+    ''' the RecordType.
     ''' </summary>
-    Public Sub LoadImportMessages(ByVal lvMessages As ListView, ByVal eRecordType As MessageTypeEnum)
+    Public Sub LoadImportMessages(ByVal lvMessages As ListView, Optional ByVal eRecordType As MessageTypeEnum? = Nothing)
         lvMessages.Columns.Add("Name", 200)
         lvMessages.Columns.Add("Description", 200)
         lvMessages.Columns.Add("Id", 0)
-        For Each oRow As DataRow In GetTable("Select Id, Name, Description From Messages Where ServerId = @p0 And RecordType = @p1", gsConnectionString, gnServerId, CInt(eRecordType)).Rows
+        lvMessages.Columns.Add("RecordType", 0)
+        Dim oTable As DataTable
+        If eRecordType.HasValue Then
+            oTable = GetTable("Select Id, Name, Description, RecordType From Messages Where ServerId = @p0 And RecordType = @p1", gsConnectionString, gnServerId, CInt(eRecordType.Value))
+        Else
+            oTable = GetTable("Select Id, Name, Description, RecordType From Messages Where ServerId = @p0", gsConnectionString, gnServerId)
+        End If
+        For Each oRow As DataRow In oTable.Rows
             Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(oRow("Name")))
             oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Description")))
             oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Id")))
+            oItem.SubItems.Add(ADOSupport.GetCleanIntegerValue(oRow("RecordType")))
         Next
     End Sub
 

@@ -64,22 +64,8 @@ Public Class frmImportGenericCSV
         Next
     End Sub
 
-    Private Sub LoadMessages()
-        For Each oRow As DataRow In GetTable("Select Id, Name, Description, RecordType From Messages Where ServerId = @p0", gsConnectionString, gnServerId).Rows
-            Dim oItem As ListViewItem = lvMessages.Items.Add(ADOSupport.GetCleanValue(oRow("Name")))
-            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Description")))
-            oItem.SubItems.Add(ADOSupport.GetCleanValue(oRow("Id")))
-            oItem.SubItems.Add(ADOSupport.GetCleanIntegerValue(oRow("RecordType")))
-        Next
-    End Sub
-
     Private Sub _Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lvMessages.Columns.Add("Name", 200)
-        lvMessages.Columns.Add("Description", 200)
-        lvMessages.Columns.Add("Id", 0)
-        lvMessages.Columns.Add("RecordType", 0)
-
-        LoadMessages()
+        LoadImportMessages(lvMessages)
         txtFileName.Text = RegistryFunctions.GetUserRegistryValue("UHMI\Editor\GenericImport", "File", "", False)
     End Sub
 
