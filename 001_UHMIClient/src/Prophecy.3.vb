@@ -151,7 +151,7 @@ Partial Friend Class Prophecy
         For I = 0 To nQuantity - 1
             ' Each batch starts by sizing the message to the remaining count, capped at the batch
             ' limit. For 1500 names the batches are 681, 681 and 138.
-            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - nSuccesses > nMaximumTagIdPerRequest, nMaximumTagIdPerRequest, nQuantity - nSuccesses)
+            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumTagIdPerRequest, nMaximumTagIdPerRequest, nQuantity - I)
             nByte += 1
             If sTagName(I) Is Nothing Then
                 ' Set the message length 
@@ -183,10 +183,10 @@ Partial Friend Class Prophecy
                     ' Retrieve data
                     For J = 0 To nByte - 1
                         ' Retrieve data
-                        lTagId(nSuccesses + J) = oMsg.TagId(bMsgBuffer, J)
+                        lTagId(I - nByte + 1 + J) = oMsg.TagId(bMsgBuffer, J)
                         ' lCompoundState is written up to index nQuantity - 1, so it must hold at
                         ' least nQuantity entries.
-                        lCompoundState(nSuccesses + J) = oMsg.TagStatus(bMsgBuffer, J)
+                        lCompoundState(I - nByte + 1 + J) = oMsg.TagStatus(bMsgBuffer, J)
                     Next
                     ' Increment successes
                     nSuccesses += nByte
@@ -302,7 +302,7 @@ Partial Friend Class Prophecy
         ClearFunctionStatus(nQuantity)
         ' Create the message
         For I = 0 To nQuantity - 1
-            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - nSuccesses > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - nSuccesses)
+            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - I)
             nByte += 1
             oMsg.lTagId(nByte - 1) = lTagId(I)
             oMsg.nDataType(nByte - 1) = UHMI.Tag.DataType.DoubleInteger
@@ -319,14 +319,14 @@ Partial Friend Class Prophecy
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
                     For J = 0 To nByte - 1
-                        lTagValue(nSuccesses + J) = oMsg.DoubleIntegerTagValue(bMsgBuffer, J)
-                        lCompoundState(nSuccesses + J) = oMsg.TagStatus(bMsgBuffer, J)
+                        lTagValue(I - nByte + 1 + J) = oMsg.DoubleIntegerTagValue(bMsgBuffer, J)
+                        lCompoundState(I - nByte + 1 + J) = oMsg.TagStatus(bMsgBuffer, J)
                         ' A nonzero tag status that comes with a nonzero size is reported as 9,
                         ' and the tag's own status moves to lCompoundNativeState. The same rule
                         ' applies in every batch read.
-                        If lCompoundState(nSuccesses + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
-                            lCompoundNativeState(nSuccesses + J) = lCompoundState(nSuccesses + J)
-                            lCompoundState(nSuccesses + J) = 9
+                        If lCompoundState(I - nByte + 1 + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
+                            lCompoundNativeState(I - nByte + 1 + J) = lCompoundState(I - nByte + 1 + J)
+                            lCompoundState(I - nByte + 1 + J) = 9
                         End If
                     Next
                     ' Increment successes
@@ -359,7 +359,7 @@ Partial Friend Class Prophecy
         ClearFunctionStatus(nQuantity)
         ' Create the message
         For I = 0 To nQuantity - 1
-            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - nSuccesses > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - nSuccesses)
+            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - I)
             nByte += 1
             If sTagName(I) Is Nothing Then
                 ' Set the message length 
@@ -392,11 +392,11 @@ Partial Friend Class Prophecy
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
                     For J = 0 To nByte - 1
-                        lTagValue(nSuccesses + J) = oMsg.DoubleIntegerTagValue(bMsgBuffer, J)
-                        lCompoundState(nSuccesses + J) = oMsg.TagStatus(bMsgBuffer, J)
-                        If lCompoundState(nSuccesses + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
-                            lCompoundNativeState(nSuccesses + J) = lCompoundState(nSuccesses + J)
-                            lCompoundState(nSuccesses + J) = 9
+                        lTagValue(I - nByte + 1 + J) = oMsg.DoubleIntegerTagValue(bMsgBuffer, J)
+                        lCompoundState(I - nByte + 1 + J) = oMsg.TagStatus(bMsgBuffer, J)
+                        If lCompoundState(I - nByte + 1 + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
+                            lCompoundNativeState(I - nByte + 1 + J) = lCompoundState(I - nByte + 1 + J)
+                            lCompoundState(I - nByte + 1 + J) = 9
                         End If
                     Next
                     ' Increment successes
@@ -505,7 +505,7 @@ Partial Friend Class Prophecy
         ClearFunctionStatus(nQuantity)
         ' Create the message
         For I = 0 To nQuantity - 1
-            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - nSuccesses > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - nSuccesses)
+            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - I)
             nByte += 1
             oMsg.lTagId(nByte - 1) = lTagId(I)
             oMsg.nDataType(nByte - 1) = ProphecySnapshotNameLength
@@ -522,11 +522,11 @@ Partial Friend Class Prophecy
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
                     For J = 0 To nByte - 1
-                        fdTagValue(nSuccesses + J) = oMsg.DoubleFloatingPointTagValue(bMsgBuffer, J)
-                        lCompoundState(nSuccesses + J) = oMsg.TagStatus(bMsgBuffer, J)
-                        If lCompoundState(nSuccesses + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
-                            lCompoundNativeState(nSuccesses + J) = lCompoundState(nSuccesses + J)
-                            lCompoundState(nSuccesses + J) = 9
+                        fdTagValue(I - nByte + 1 + J) = oMsg.DoubleFloatingPointTagValue(bMsgBuffer, J)
+                        lCompoundState(I - nByte + 1 + J) = oMsg.TagStatus(bMsgBuffer, J)
+                        If lCompoundState(I - nByte + 1 + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
+                            lCompoundNativeState(I - nByte + 1 + J) = lCompoundState(I - nByte + 1 + J)
+                            lCompoundState(I - nByte + 1 + J) = 9
                         End If
                     Next
                     ' Increment successes
@@ -559,7 +559,7 @@ Partial Friend Class Prophecy
         ClearFunctionStatus(nQuantity)
         ' Create the message
         For I = 0 To nQuantity - 1
-            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - nSuccesses > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - nSuccesses)
+            If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - I)
             nByte += 1
             If sTagName(I) Is Nothing Then
                 ' Set the message length 
@@ -592,11 +592,11 @@ Partial Friend Class Prophecy
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
                     For J = 0 To nByte - 1
-                        fdTagValue(nSuccesses + J) = oMsg.DoubleFloatingPointTagValue(bMsgBuffer, J)
-                        lCompoundState(nSuccesses + J) = oMsg.TagStatus(bMsgBuffer, J)
-                        If lCompoundState(nSuccesses + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
-                            lCompoundNativeState(nSuccesses + J) = lCompoundState(nSuccesses + J)
-                            lCompoundState(nSuccesses + J) = 9
+                        fdTagValue(I - nByte + 1 + J) = oMsg.DoubleFloatingPointTagValue(bMsgBuffer, J)
+                        lCompoundState(I - nByte + 1 + J) = oMsg.TagStatus(bMsgBuffer, J)
+                        If lCompoundState(I - nByte + 1 + J) <> 0 And oMsg.TagSize(bMsgBuffer, J) > 0 Then
+                            lCompoundNativeState(I - nByte + 1 + J) = lCompoundState(I - nByte + 1 + J)
+                            lCompoundState(I - nByte + 1 + J) = 9
                         End If
                     Next
                     ' Increment successes
