@@ -52,7 +52,7 @@ Partial Friend Class Prophecy
         ' fsSamples is laid out tag by tag, with lSampleMax slots per tag. If the array is too
         ' small for every tag to get lSamplesRequested, the tags share it equally: 3 tags, 1000
         ' requested and 2400 slots give 800 each.
-        lSampleMax = IIf((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
+        lSampleMax = If((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
         lTotalSamples = IIf(lSampleMax > lTrendSampleMax, lTrendSampleMax, lSampleMax)
         ' Each request carries at most 32719 sample bytes, so 48 + 32719 = 32767 still fits the
         ' Short lMsgLength. At 4 bytes per sample, 100 samples give 32719 \ 400 = 81 tags per
@@ -199,7 +199,7 @@ Partial Friend Class Prophecy
         lTagCount = 0
         lTotalSamples = 0
 
-        lSampleMax = IIf((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
+        lSampleMax = If((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
         lTotalSamples = IIf(lSampleMax > lTrendSampleMax, lTrendSampleMax, lSampleMax)
         lTagMax = 32719 \ (lTotalSamples * 4)
 
@@ -322,7 +322,7 @@ Partial Friend Class Prophecy
         lTagCount = 0
         lTotalSamples = 0
 
-        lSampleMax = IIf((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
+        lSampleMax = If((lTagId.Length * lSamplesRequested) > fsSamples.Length, fsSamples.Length \ lTagId.Length, lSamplesRequested)
         lTotalSamples = IIf(lSampleMax > lTrendSampleMax, lTrendSampleMax, lSampleMax)
         lTagMax = 32719 \ (lTotalSamples * 4)
 

@@ -1608,7 +1608,7 @@ Class SIGMA
         Dim lTimeDiff As Long
         Dim nMaxBlocks As Short
 
-        n = CInt(IIf(lTagId.Length * nSamplesRequested > fsData.Length, fsData.Length \ lTagId.Length, nSamplesRequested))
+        n = CInt(If(lTagId.Length * nSamplesRequested > fsData.Length, fsData.Length \ lTagId.Length, nSamplesRequested))
         nCount = CType(IIf(n > nTagNamesLen, nTagNamesLen, n), Short)
         nMaxBlocks = (SIGMAMaxMsgLength - (SIGMATrendDataRqstLength + 4)) \ (nCount * 4)
         nMaxBlocks = CType(IIf(nMaxBlocks > 4, 4, nMaxBlocks), Short)
