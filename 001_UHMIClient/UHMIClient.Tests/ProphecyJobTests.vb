@@ -13,6 +13,9 @@ Public Class ProphecyJobTests
             Assert.Equal(-1, oProphecy.GetTagId("PUMP1_SPEED"))
             Assert.Equal(CInt(Prophecy.ProphecyRequestError), oProphecy.lTransportStatus)
             Assert.Equal(Prophecy.ConnectionState.LicenseFailed, oProphecy.oConnectionState)
+            ' A failed event peek ends the polling loop, and an empty tag list reads no samples.
+            Assert.False(oProphecy.PeekClientEvent(0, Date.MinValue, 0))
+            Assert.Equal(0, oProphecy.GetRawStreamSamples(New Integer() {}, Date.Now, 1, 10, New Single(9) {}))
             oProphecy.Shutdown()
         End Using
     End Sub

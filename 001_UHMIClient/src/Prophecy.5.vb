@@ -134,23 +134,27 @@ Partial Friend Class Prophecy
         If nIndex >= 0 Then
             nClientEventDelegate = oClientEventRawList.GetByIndex(nIndex)
             nClientEventDelegate = Nothing
-            oClientEventRawList.Remove(lEventId)
-            ' Dropping the timer when no events remain stops polling. Setting it to Nothing lets
-            ' the next registration create a new one.
-            If oClientEventRawList.Count = 0 Then
-                oClientEventRawTimer.Dispose()
-                oClientEventRawTimer = Nothing
-            End If
+            SyncLock oClientEventRawList
+                oClientEventRawList.Remove(lEventId)
+                ' Dropping the timer when no events remain stops polling. Setting it to Nothing lets
+                ' the next registration create a new one.
+                If oClientEventRawList.Count = 0 Then
+                    oClientEventRawTimer.Dispose()
+                    oClientEventRawTimer = Nothing
+                End If
+            End SyncLock
         Else
             nIndex = oClientEventScaledList.IndexOfKey(lEventId)
             If nIndex >= 0 Then
                 nClientEventDelegate = oClientEventScaledList.GetByIndex(nIndex)
                 nClientEventDelegate = Nothing
-                oClientEventScaledList.Remove(lEventId)
-                If oClientEventScaledList.Count = 0 Then
-                    oClientEventScaledTimer.Dispose()
-                    oClientEventScaledTimer = Nothing
-                End If
+                SyncLock oClientEventScaledList
+                    oClientEventScaledList.Remove(lEventId)
+                    If oClientEventScaledList.Count = 0 Then
+                        oClientEventScaledTimer.Dispose()
+                        oClientEventScaledTimer = Nothing
+                    End If
+                End SyncLock
             End If
         End If
 
@@ -273,8 +277,8 @@ Partial Friend Class Prophecy
 
     ''' <summary>
     ''' Reads the id, time and value count of the next event without its values, using packet type
-    ''' &amp;H44 and a fixed 46-byte size. Only status -2 returns False. Any other status, and a
-    ''' failed request, return True.
+    ''' &amp;H44 and a fixed 46-byte size. Any non-zero status, and a failed request, return
+    ''' False.
     ''' </summary>
     Public Function PeekClientEvent(ByRef lEventId As Integer, ByRef dEventTime As DateTime, ByRef nTagQuantity As Short) As Boolean
         'Builds command packet header
@@ -299,13 +303,16 @@ Partial Friend Class Prophecy
             If lFunctionStatus = -2 Then
                 lFunctionStatus = 0
                 Return False
+            ElseIf lFunctionStatus <> 0 Then
+                Return False
             End If
             lEventId = oClientEvent.EventId(bMsgBuffer)
             dEventTime = FromFileTime(oClientEvent.EventTime(bMsgBuffer))
             nTagQuantity = oClientEvent.Quantity(bMsgBuffer)
             ClearFunctionStatus(nClientTagQuantity)
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -323,17 +330,25 @@ Partial Friend Class Prophecy
             If GetClientEventRaw(lEventId, dEventTime, nTagQuantity, lTagValue) Then
                 ' The handler is looked up by the id GetClientEventRaw returned. Events with no
                 ' registered handler are read and dropped.
-                Dim oIndex As Integer = oClientEventRawList.IndexOfKey(lEventId)
-                If oIndex >= 0 Then
-                    Dim oEvent As UHMI.ClientEventRawDelegate
-                    oEvent = oClientEventRawList.GetByIndex(oIndex)
+                Dim oEvent As UHMI.ClientEventRawDelegate = Nothing
+                SyncLock oClientEventRawList
+                    Dim oIndex As Integer = oClientEventRawList.IndexOfKey(lEventId)
+                    If oIndex >= 0 Then
+                        oEvent = oClientEventRawList.GetByIndex(oIndex)
+                    End If
+                End SyncLock
+                If Not oEvent Is Nothing Then
                     ' The handler runs on this thread, so a slow handler delays the next poll.
                     oEvent.Invoke(lEventId, dEventTime, lTagValue)
                 End If
             End If
         End While
 
-        oClientEventRawTimer.Change(ProphecyClientEventTimeout, Threading.Timeout.Infinite)
+        SyncLock oClientEventRawList
+            If Not oClientEventRawTimer Is Nothing Then
+                oClientEventRawTimer.Change(ProphecyClientEventTimeout, Threading.Timeout.Infinite)
+            End If
+        End SyncLock
 
     End Sub
 
@@ -348,16 +363,24 @@ Partial Friend Class Prophecy
         While PeekClientEvent(lEventId, dEventTime, nTagQuantity)
             Dim fdTagValue(nTagQuantity - 1) As Double
             If GetClientEventScaled(lEventId, dEventTime, nTagQuantity, fdTagValue) Then
-                Dim oIndex As Integer = oClientEventScaledList.IndexOfKey(lEventId)
-                If oIndex >= 0 Then
-                    Dim oEvent As UHMI.ClientEventScaledDelegate
-                    oEvent = oClientEventScaledList.GetByIndex(oIndex)
+                Dim oEvent As UHMI.ClientEventScaledDelegate = Nothing
+                SyncLock oClientEventScaledList
+                    Dim oIndex As Integer = oClientEventScaledList.IndexOfKey(lEventId)
+                    If oIndex >= 0 Then
+                        oEvent = oClientEventScaledList.GetByIndex(oIndex)
+                    End If
+                End SyncLock
+                If Not oEvent Is Nothing Then
                     oEvent.Invoke(lEventId, dEventTime, fdTagValue)
                 End If
             End If
         End While
 
-        oClientEventScaledTimer.Change(ProphecyClientEventTimeout, Threading.Timeout.Infinite)
+        SyncLock oClientEventScaledList
+            If Not oClientEventScaledTimer Is Nothing Then
+                oClientEventScaledTimer.Change(ProphecyClientEventTimeout, Threading.Timeout.Infinite)
+            End If
+        End SyncLock
 
     End Sub
 
@@ -949,6 +972,7 @@ Partial Friend Class Prophecy
                 fRetrieveSnapshotDelegate.Invoke(dlServerFileSize, dlServerFilePointer, bCanceled)
 
                 If bCanceled Then
+                    CloseSnapshot(lFileHandle)
                     Return
                 End If
             End If
@@ -1012,10 +1036,6 @@ Partial Friend Class Prophecy
             Catch ex As Exception
                 Throw ex
             Finally
-                ' A local or transfer error replaces whatever status OpenSnapshot left.
-                If nStatus <> 0 Then
-                    lFunctionStatus = nStatus
-                End If
                 ' Closed before the rename or delete below, which cannot act on a file this stream
                 ' still holds open.
                 If Not oSnapFile Is Nothing Then
@@ -1029,19 +1049,25 @@ Partial Friend Class Prophecy
                     Dim aryFi() As FileInfo = di.GetFiles(sLocalSIPFileName)
 
                     ' A short transfer deletes the partial file. A complete one is renamed from
-                    ' the .SIP name to the remote file name in the same folder.
+                    ' the .SIP name to the remote file name in the same folder, replacing any
+                    ' existing file of that name.
                     If aryFi.Length > 0 Then
                         If dlServerFilePointer < dlServerFileSize Then
                             aryFi(0).Delete()
                         Else
+                            File.Delete(String.Concat(sLocalDirectory, "\", sRemoteFileName))
                             aryFi(0).MoveTo(String.Concat(sLocalDirectory, "\", sRemoteFileName))
                         End If
                     End If
                 Catch
                 End Try
                 ' CloseSnapshot sets lFunctionStatus from its own reply when that request
-                ' succeeds, replacing the status set above.
+                ' succeeds.
                 CloseSnapshot(lFileHandle)
+                ' A local or transfer error replaces whatever status CloseSnapshot left.
+                If nStatus <> 0 Then
+                    lFunctionStatus = nStatus
+                End If
             End Try
 
         End If

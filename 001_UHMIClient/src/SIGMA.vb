@@ -634,15 +634,19 @@ Class SIGMA
         If LogPeek(lLogId, dTime, nTagQty) Then
             ReDim lTagVal(nTagQty - 1)
             If LogGetRaw(lLogId, dTime, nTagQty, lTagVal) Then
-                lIndex = oClientEventRawList.IndexOfKey(lLogId)
-                If lIndex >= 0 Then
-                    ClientEventRaw = CType(oClientEventRawList.GetByIndex(lIndex), UHMI.ClientEventRawDelegate)
-                    ClientEventRaw(lLogId, dTime, lTagVal)
-                End If
+                SyncLock oClientEventRawList
+                    lIndex = oClientEventRawList.IndexOfKey(lLogId)
+                    If lIndex >= 0 Then
+                        ClientEventRaw = CType(oClientEventRawList.GetByIndex(lIndex), UHMI.ClientEventRawDelegate)
+                        ClientEventRaw(lLogId, dTime, lTagVal)
+                    End If
+                End SyncLock
             End If
         End If
 
-        oClientEventRawTimer.Change(SIGMAClientEventTimeout, Threading.Timeout.Infinite)
+        SyncLock oClientEventRawList
+            If Not oClientEventRawTimer Is Nothing Then oClientEventRawTimer.Change(SIGMAClientEventTimeout, Threading.Timeout.Infinite)
+        End SyncLock
     End Sub
 
     Private Sub CheckClientEventsScaled(ByVal oState As Object)
@@ -656,15 +660,19 @@ Class SIGMA
         If LogPeek(lLogId, dTime, nTagQty) Then
             ReDim fdTagVal(nTagQty - 1)
             If LogGetScaled(lLogId, dTime, nTagQty, fdTagVal) Then
-                lIndex = oClientEventScaledList.IndexOfKey(lLogId)
-                If lIndex >= 0 Then
-                    ClientEventScaled = CType(oClientEventScaledList.GetByIndex(lIndex), UHMI.ClientEventScaledDelegate)
-                    ClientEventScaled(lLogId, dTime, fdTagVal)
-                End If
+                SyncLock oClientEventScaledList
+                    lIndex = oClientEventScaledList.IndexOfKey(lLogId)
+                    If lIndex >= 0 Then
+                        ClientEventScaled = CType(oClientEventScaledList.GetByIndex(lIndex), UHMI.ClientEventScaledDelegate)
+                        ClientEventScaled(lLogId, dTime, fdTagVal)
+                    End If
+                End SyncLock
             End If
         End If
 
-        oClientEventScaledTimer.Change(SIGMAClientEventTimeout, Threading.Timeout.Infinite)
+        SyncLock oClientEventScaledList
+            If Not oClientEventScaledTimer Is Nothing Then oClientEventScaledTimer.Change(SIGMAClientEventTimeout, Threading.Timeout.Infinite)
+        End SyncLock
     End Sub
 
     Public Sub Shutdown()
@@ -2084,21 +2092,25 @@ Class SIGMA
         If nLength >= 0 Then
             ClientEventRaw = CType(oClientEventRawList.GetByIndex(nLength), UHMI.ClientEventRawDelegate)
             ClientEventRaw = Nothing
-            oClientEventRawList.Remove(lLogId)
-            If oClientEventRawList.Count = 0 Then
-                oClientEventRawTimer.Dispose()
-                oClientEventRawTimer = Nothing
-            End If
+            SyncLock oClientEventRawList
+                oClientEventRawList.Remove(lLogId)
+                If oClientEventRawList.Count = 0 Then
+                    oClientEventRawTimer.Dispose()
+                    oClientEventRawTimer = Nothing
+                End If
+            End SyncLock
         Else
             nLength = oClientEventScaledList.IndexOfKey(lLogId)
             If nLength >= 0 Then
                 ClientEventScaled = CType(oClientEventScaledList.GetByIndex(nLength), UHMI.ClientEventScaledDelegate)
                 ClientEventScaled = Nothing
-                oClientEventScaledList.Remove(lLogId)
-                If oClientEventScaledList.Count = 0 Then
-                    oClientEventScaledTimer.Dispose()
-                    oClientEventScaledTimer = Nothing
-                End If
+                SyncLock oClientEventScaledList
+                    oClientEventScaledList.Remove(lLogId)
+                    If oClientEventScaledList.Count = 0 Then
+                        oClientEventScaledTimer.Dispose()
+                        oClientEventScaledTimer = Nothing
+                    End If
+                End SyncLock
             End If
         End If
 
