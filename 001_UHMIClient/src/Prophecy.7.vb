@@ -123,7 +123,7 @@ Partial Friend Class Prophecy
                         ' If the next snapshot block has some tags that pertain 
                         ' to the tag set we are acquiring samples from
                         ' then process it, otherwise, skip it
-                        If lTagId(0) < tagOffset + header.TagQuantity Then
+                        If lTagId(0) >= tagOffset AndAlso lTagId(0) < tagOffset + header.TagQuantity Then
 
                             ' All requested tags must belong to the same rate; a set spanning two
                             ' rates throws.
