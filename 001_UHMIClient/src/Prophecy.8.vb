@@ -35,6 +35,7 @@ Partial Class Prophecy
         ' Cancelling at this first callback, where the pointer is still 0, returns before the
         ' local file is created.
         If bCancel Then
+          CloseFile(lHandle)
           Exit Sub
         End If
       End If
@@ -82,9 +83,6 @@ Partial Class Prophecy
       Catch ex As Exception
         Throw ex
       Finally
-        If nFileAttributes <> 0 Then
-          lFunctionStatus = nFileAttributes
-        End If
         If (oStream IsNot Nothing) Then
           oStream.Close()
         End If
@@ -93,20 +91,24 @@ Partial Class Prophecy
           Dim FoundFiles() As System.IO.FileInfo = sIncomingDirectory.GetFiles(sSIPFileName)
           If FoundFiles.Length > 0 Then
             ' Completion is judged only by the pointer reaching the size. A zero-size file skips
-            ' the loop and is renamed while empty. Cleanup errors are ignored; if MoveTo fails
-            ' because the target exists, the .SIP file stays.
+            ' the loop and is renamed while empty, replacing any file of that name. Cleanup
+            ' errors are ignored.
             If dlFilePointer < dlFileSize Then
               ' The file transfer did not complete 
               ' remove the file
               FoundFiles(0).Delete()
             Else
               ' The file transfer completed.  Return the file to its original name
+              System.IO.File.Delete(sLocalFolder & "\" & sRemoteFileName)
               FoundFiles(0).MoveTo(sLocalFolder & "\" & sRemoteFileName)
             End If
           End If
         Catch
         End Try
         CloseFile(lHandle)
+        If nFileAttributes <> 0 Then
+          lFunctionStatus = nFileAttributes
+        End If
       End Try
     End If
   End Sub
