@@ -223,21 +223,29 @@ Partial Friend Class Prophecy
         Select Case oDataType
           Case UHMI.Tag.DataType.SingleInteger
             ReDim nTagValue(Value - 1)
+            If bInitializeValue Then ReDim nInitialTagValue(Value - 1)
             lValueSize = 2
 
           Case UHMI.Tag.DataType.DoubleInteger
             ReDim lTagValue(Value - 1)
+            If bInitializeValue Then ReDim lInitialTagValue(Value - 1)
             lValueSize = 4
 
           Case UHMI.Tag.DataType.SingleFloatingPoint
             ReDim fsTagValue(Value - 1)
+            If bInitializeValue Then ReDim fsInitialTagValue(Value - 1)
             lValueSize = 4
 
           Case UHMI.Tag.DataType.DoubleFloatingPoint
             ReDim fdTagValue(Value - 1)
+            If bInitializeValue Then ReDim fdInitialTagValue(Value - 1)
             lValueSize = 8
 
         End Select
+        If bDelayedSet Then
+          If bInitializeValue Then lValueSize *= 2
+          lValueSize += 8
+        End If
         nTagQty = Value
       End Set
     End Property
