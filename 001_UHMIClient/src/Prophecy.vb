@@ -236,7 +236,7 @@ Partial Friend Class Prophecy
 
 #Region "Prophecy - RDP Client DLL IP Address"
 
-   Private Declare Function WTSQuerySessionInformation Lib "wtsapi32.dll" Alias "WTSQuerySessionInformationW" (ByVal hServer As Int32, ByVal SessionId As Int32, ByVal WTSInfoClass As Int32, ByRef ppBuffer As Int32, ByRef pCount As Int32) As Boolean
+   Private Declare Function WTSQuerySessionInformation Lib "wtsapi32.dll" Alias "WTSQuerySessionInformationW" (ByVal hServer As IntPtr, ByVal SessionId As Int32, ByVal WTSInfoClass As Int32, ByRef ppBuffer As IntPtr, ByRef pCount As Int32) As Boolean
 
    Private Declare Sub WTSFreeMemory Lib "wtsapi32.dll" (ByVal pMemory As IntPtr)
 
@@ -306,10 +306,11 @@ Partial Friend Class Prophecy
 
    Private Sub LocalLogStraightToRoot(ByVal sLine As String)
       Try
-            Dim objStreamWriter As StreamWriter = File.AppendText(sUHMIClientLogFile)
-            objStreamWriter.WriteLine(DateTime.Now & " " & sLine)
-            objStreamWriter.Close()
+            Using objStreamWriter As StreamWriter = File.AppendText(sUHMIClientLogFile)
+               objStreamWriter.WriteLine(DateTime.Now & " " & sLine)
+            End Using
       Catch ex As Exception
+         System.Diagnostics.Debug.WriteLine("LocalLogStraightToRoot - Exception, Message: " & ex.Message)
       End Try
    End Sub
 
