@@ -107,6 +107,7 @@ Public Class DataGridViewColorCell
             End If
             ' The text starts at X + Height - 4, just past the right edge of the swatch.
             graphics.DrawString(sDisplay, cellStyle.Font, Brushes.Black, cellBounds.X + cellBounds.Height - 6 + 2, cellBounds.Y)
+            oBrush.Dispose()
         End If
     End Sub
 
@@ -114,7 +115,9 @@ Public Class DataGridViewColorCell
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         ' Relies on EditType, which makes the grid's editing control a ColorEditingControl.
         Dim ctl As ColorEditingControl = DirectCast(DataGridView.EditingControl, ColorEditingControl)
-        ctl.Value = CType(Me.Value, Color)
+        If Not IsDBNull(Me.Value) Then
+            ctl.Value = CType(Me.Value, Color)
+        End If
     End Sub
 
     Public Overrides ReadOnly Property FormattedValueType() As Type
