@@ -71,6 +71,7 @@ Public Class DataGridViewColorStringCell
                 ' The swatch is a square of cell height minus 6 at offset 2. In a 22-pixel row it
                 ' is 16 by 16, and the text starts 20 pixels in, 2 past the swatch edge.
                 graphics.FillRectangle(myBrush, rect)
+                myBrush.Dispose()
                 graphics.DrawRectangle(Pens.Black, rect)
             Else
                 sValue = ""
