@@ -15,10 +15,10 @@ Public Class DataGridViewColorColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Nothing is accepted. Any other value must have a type that DataGridViewColorCell
-            ' can be assigned to, or InvalidCastException is thrown.
+            ' Nothing is accepted. Any other value must be a DataGridViewColorCell or derive from
+            ' it, or InvalidCastException is thrown.
             If value IsNot Nothing AndAlso _
-                    Not value.[GetType]().IsAssignableFrom(GetType(DataGridViewColorCell)) Then
+                    Not GetType(DataGridViewColorCell).IsAssignableFrom(value.[GetType]()) Then
                 Throw New InvalidCastException("Must be a DataGridViewColorCell")
             End If
             MyBase.CellTemplate = value

@@ -11,7 +11,7 @@ Public Class DataGridViewColorStringColumn
         End Get
         Set(ByVal value As DataGridViewCell)
             ' Ensure that the cell used for the template is a DataGridViewColorStringCell.
-            If (Not (value) Is Nothing) AndAlso Not value.GetType().IsAssignableFrom(GetType(DataGridViewColorStringCell)) Then
+            If (Not (value) Is Nothing) AndAlso Not GetType(DataGridViewColorStringCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a DataGridViewColorStringCell")
             End If
             MyBase.CellTemplate = value
