@@ -80,7 +80,7 @@ Public Class DataSourcedComboBoxWithAutoSizingItems : Inherits ComboBox
         Dim comboBox As DataSourcedComboBoxWithAutoSizingItems = CType(sender, DataSourcedComboBoxWithAutoSizingItems)
         ' Starts from the current width, so the list only ever widens.
         Dim width As Integer = comboBox.DropDownWidth
-        Dim g As Graphics = comboBox.CreateGraphics()
+        Using g As Graphics = comboBox.CreateGraphics()
         Dim font As Font = comboBox.Font
 
         Dim vertScrollBarWidth As Integer = If(comboBox.Items.Count > comboBox.MaxDropDownItems, SystemInformation.VerticalScrollBarWidth, 0)
@@ -95,6 +95,7 @@ Public Class DataSourcedComboBoxWithAutoSizingItems : Inherits ComboBox
                 width = newWidth
             End If
         Next
+        End Using
 
         comboBox.DropDownWidth = width
 
