@@ -1,5 +1,4 @@
 Imports System.IO
-Imports Microsoft.Win32
 Imports UHMIEditor.UHMIEditorGlobal
 
 ''' <summary>
@@ -258,18 +257,10 @@ Public Class ConfigurationScreenTests
         End Using
     End Sub
 
-    ''' <summary>Sets the machine registry value UHMI\IncludeSPC (the test run's own machine registry, see the .runsettings).</summary>
-    Private Shared Sub SetIncludeSPC(ByVal nValue As Integer)
-        Assert.NotNull(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"))
-        Using oKey As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\FendaTo\UHMI")
-            oKey.SetValue("IncludeSPC", nValue, RegistryValueKind.DWord)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub SpcDataBanksAndTestConfigStoreRows()
         Using oUi As New Ui
-            SetIncludeSPC(1)
+            Ui.SetMachineRegistryValue("IncludeSPC", 1)
             Try
                 Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
                 oUi.Click("SPC", "Data Banks")
@@ -286,7 +277,7 @@ Public Class ConfigurationScreenTests
                 Assert.Equal("Thickness", CType(frmTest.oBindingSource(0), DataRowView)("DataTableName"))
                 Assert.Equal(nBank, Ui.Sql(sConnection, "Select DatabankID From SPCTestConfig Where SourceColumnName = 'Value' And ServerId = " & gnServerId))
             Finally
-                SetIncludeSPC(0)
+                Ui.SetMachineRegistryValue("IncludeSPC", 0)
             End Try
         End Using
     End Sub
@@ -294,10 +285,10 @@ Public Class ConfigurationScreenTests
     <Fact>
     Public Sub SpcMenuNeedsTheSwitchAndTheTables()
         Using oUi As New Ui
-            SetIncludeSPC(0)
+            Ui.SetMachineRegistryValue("IncludeSPC", 0)
             Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
             Assert.Null(oUi.Menu("SPC"))
-            SetIncludeSPC(1)
+            Ui.SetMachineRegistryValue("IncludeSPC", 1)
             Try
                 oUi.Click("File", "Select Server")
                 oUi.Screen(Of UHMIEditor.frmSelectServer)("Servers").btnOk.PerformClick()
@@ -309,7 +300,7 @@ Public Class ConfigurationScreenTests
                 Application.DoEvents()
                 Assert.Null(oUi.Menu("SPC"))
             Finally
-                SetIncludeSPC(0)
+                Ui.SetMachineRegistryValue("IncludeSPC", 0)
             End Try
         End Using
     End Sub

@@ -154,21 +154,26 @@ Public Class ObjectsMenuTests
     <Fact>
     Public Sub EventTrendConfigAddsAndRemovesExpressions()
         Using oUi As New Ui
-            Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
-            Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, EventCategoryId) Values (" & gnServerId & ", 0, 0, 'Motor Trip', 1)")
-            Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, TrendId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
-            oUi.Click("Objects", "Event Trend Config")
-            Dim frm = oUi.Screen(Of UHMIEditor.frmEventTrendConfig)("EventTrendConfig")
-            frm.tvUHMITags.SelectedNode = frm.tvUHMITags.Nodes(0).Nodes(0)
-            frm.txtExpression.Text = "Speed*2"
-            frm.btnAdd.PerformClick()
-            frm.tvTrendTags.SelectedNode = frm.tvTrendTags.Nodes(0).Nodes(0)
-            frm.btnAdd2.PerformClick()
-            Assert.Equal("Speed*2,Speed", Ui.Sql(sConnection, "Select TrendExpressions From EventTrendConfig Where EventName = 'Motor Trip' And ServerId = " & gnServerId))
-            frm.lstExpressions.SelectedIndex = 0
-            frm.btnRemove.PerformClick()
-            Assert.Equal("Speed", Ui.Sql(sConnection, "Select TrendExpressions From EventTrendConfig"))
-            Assert.Equal({"Speed"}, frm.lstExpressions.Items.Cast(Of String)().ToArray())
+            Ui.SetMachineRegistryValue("IncludeEventTrend", 1)
+            Try
+                Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
+                Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, EventCategoryId) Values (" & gnServerId & ", 0, 0, 'Motor Trip', 1)")
+                Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, TrendId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
+                oUi.Click("Objects", "Event Trend Config")
+                Dim frm = oUi.Screen(Of UHMIEditor.frmEventTrendConfig)("EventTrendConfig")
+                frm.tvUHMITags.SelectedNode = frm.tvUHMITags.Nodes(0).Nodes(0)
+                frm.txtExpression.Text = "Speed*2"
+                frm.btnAdd.PerformClick()
+                frm.tvTrendTags.SelectedNode = frm.tvTrendTags.Nodes(0).Nodes(0)
+                frm.btnAdd2.PerformClick()
+                Assert.Equal("Speed*2,Speed", Ui.Sql(sConnection, "Select TrendExpressions From EventTrendConfig Where EventName = 'Motor Trip' And ServerId = " & gnServerId))
+                frm.lstExpressions.SelectedIndex = 0
+                frm.btnRemove.PerformClick()
+                Assert.Equal("Speed", Ui.Sql(sConnection, "Select TrendExpressions From EventTrendConfig"))
+                Assert.Equal({"Speed"}, frm.lstExpressions.Items.Cast(Of String)().ToArray())
+            Finally
+                Ui.SetMachineRegistryValue("IncludeEventTrend", 0)
+            End Try
         End Using
     End Sub
 

@@ -190,6 +190,14 @@ Friend Class Ui
         End Using
     End Function
 
+    ''' <summary>Sets a machine registry value under UHMI (the test run's own machine registry, see the .runsettings).</summary>
+    Public Shared Sub SetMachineRegistryValue(ByVal sName As String, ByVal nValue As Integer)
+        Assert.NotNull(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"))
+        Using oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\FendaTo\UHMI")
+            oKey.SetValue(sName, nValue, Microsoft.Win32.RegistryValueKind.DWord)
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         oTimer.Stop()
         If oMain IsNot Nothing AndAlso Not oMain.IsDisposed Then oMain.Dispose()

@@ -218,7 +218,7 @@ Public Class NonMdiMain
     ''' each time. Top-level order follows the order of the Add calls.
     ''' </summary>
     Private Sub CreateMenus()
-        Dim bIsPodDebug As Boolean = True
+        Dim bIsPodDebug As Boolean = False
         If bMenuInit Then
             oMenuControlTop.MenuCommands.Clear()
         Else
