@@ -65,6 +65,7 @@ Module VariableDB
             .Connection = cnQuantum
         End With
 
+        Try
         With cnQuantum
             ' Share Deny None lets other programs keep the data files open while this
             ' connection reads them.
@@ -82,7 +83,9 @@ Module VariableDB
 
         End While
 
+        Finally
         cnQuantum.Close()
+        End Try
 
     End Sub
 
@@ -128,6 +131,7 @@ Module VariableDB
             .Connection = cnQuantum
         End With
 
+        Try
         With cnQuantum
             .ConnectionString = "Provider=VFPOLEDB.1;Data Source=" & sPath & ";Mode=Share Deny None;Collating Sequence=MACHINE;"
             .Open()
@@ -168,7 +172,9 @@ Module VariableDB
 
         End While
 
+        Finally
         cnQuantum.Close()
+        End Try
 
     End Sub
 
