@@ -126,7 +126,7 @@ Public Module VariableImport
 
         Dim oSLCConnection As New OleDbConnection
         Dim oSLCCommand As New OleDbCommand
-        Dim oSLCReader As OleDbDataReader
+        Dim oSLCReader As OleDbDataReader = Nothing
         Dim bFound As Boolean = False
         Dim oSLCRack As SLCRack = Nothing
         Dim oSLCVariable As SLCVariable = Nothing
@@ -140,6 +140,7 @@ Public Module VariableImport
 
         oSLCConnection.ConnectionString = "Provider=VFPOLEDB.1;Data Source=" & _
                                             sPath & ";Mode=Share Deny None;Collating Sequence=MACHINE;"
+        Try
         oSLCConnection.Open()
         ' Variable Record:  F, Message Index(Integer)(2 bytes), Tag Name (String 34 bytes, Maybe more)
         '                   Data Type (1 byte = 1 - Short Integer, 2 - Integer, 3 - Long Integer, 4 - Float),
@@ -210,7 +211,12 @@ Public Module VariableImport
                     oSLCVariableList.Add(oSLCVariable)
                 End If
             Loop
+            oSLCNestedReader.Close()
         Loop
+        Finally
+            If oSLCReader Is Nothing = False Then oSLCReader.Close()
+            oSLCConnection.Close()
+        End Try
         For Each oSLCVariable In oSLCVariableList
             For Each oImportMessageInfo In oImportMessageInfoList
                 If oImportMessageInfo.nMessageType = MessageTypeEnum.SLCMessageId Then
@@ -330,6 +336,7 @@ Public Module VariableImport
             Dim sName As String = GetCleanValue(oReader("Name"))
             If sName <> "" Then oEGDEventCategories.Add(LCase(sName), CInt(oReader("Id")))
         Loop
+        oReader.Close()
     End Sub
     ''' <summary>
     ''' Keys are lowercased. Any error, including a duplicate key, stops loading silently and keeps
@@ -378,6 +385,7 @@ Public Module VariableImport
                     End If
                 End If
             Loop
+            oReader.Close()
         Catch oEx As Exception
         End Try
     End Sub
@@ -560,10 +568,10 @@ Public Module VariableImport
                                             nRealStartOffsetOfPrevNode = oVariables.Item(sPrevTarget).nByteOffset
                                             bPrevNodeFound = True
                                         Else
-                                            Stop
+                                            LogError("Target '" & sPrevTarget & "' of bit member '" & sSubTagName & "' was not found.")
                                         End If
                                     Else
-                                        Stop
+                                        LogError("Bit member '" & sSubTagName & "' has no BitNumber or Target attribute.")
                                     End If
                                     ' Bit members copy the host's byte offset and never move
                                     ' nStartingOffset themselves, apart from the 4-byte padding
@@ -598,8 +606,6 @@ Public Module VariableImport
                                         If nDimension <> 1 Then
                                             While nStartingOffset Mod 4 <> 0 : nStartingOffset += 1 : End While
                                         End If
-                                    Else
-                                        Stop
                                     End If
                                 Else
                                     '-- In this case, we DO need to pad the variables out.. 
@@ -747,9 +753,13 @@ Public Module VariableImport
         Try
             Dim oReader As SqlClient.SqlDataReader
             oReader = ExecuteSQLWithReturn(sSql, gsConnectionString, 30)
+            Try
             If oReader.Read Then
                 Return oReader(0)
             End If
+            Finally
+                oReader.Close()
+            End Try
         Catch oEx As Exception
             MsgBox(oEx.ToString)
         End Try
@@ -1020,8 +1030,8 @@ Public Module VariableImport
                             oVariable.sName = Replace(oVariable.sName, "]", "")
                             If sAlias <> oVariable.sName Then LogToTextBoxAndFile(otxtLog, "Tag '" & sAlias & "' has invalid characters in it.  Changed to '" & oVariable.sName & "'.")
 
-                            ' Names of 48 characters or more are logged but still imported.
-                            If Len(oVariable.sName) > 47 Then LogToTextBoxAndFile(otxtLog, "Tag '" & oVariable.sName & "' has too many characters.  The maximum tag length is 48 characters.  This tag will be inserted into the database but will NOT be loaded correctly by the kernel.")
+                            ' Names over 48 characters are logged but still imported.
+                            If Len(oVariable.sName) > 48 Then LogToTextBoxAndFile(otxtLog, "Tag '" & oVariable.sName & "' has too many characters.  The maximum tag length is 48 characters.  This tag will be inserted into the database but will NOT be loaded correctly by the kernel.")
 
                             oVariable.sDescription = sFields(1)
                             If oVariable.sDescription <> "" Then
@@ -1143,7 +1153,7 @@ Public Module VariableImport
                                     If sCustomGroup <> "" Then
                                         oVariable.nParentId = InsertFullGroup(sCustomGroup)
                                     Else
-                                        oVariable.nParentId = InsertFullGroup(sFields(6))
+                                        oVariable.nParentId = InsertFullGroup(sCustomGroup)
                                     End If
                                     oVariable.sUnits = sFields(7)
                                     ' Category names match case-insensitively. An unknown
