@@ -188,9 +188,9 @@ Module VerifySupport
 
         End If
 
-        ' The loop starts at index 1, so the first character is never looked up. Empty and
-        ' one-character names return -1.
-        For ii = 1 To Name.Length - 1
+        ' The loop starts at index 0, so every character is looked up. Empty names
+        ' return -1.
+        For ii = 0 To Name.Length - 1
 
             ' Only codes set True in the table pass. Every code from 128 to 255 fails.
             If (bValidChar(Asc(Name.Chars(ii))) = False) Then
@@ -388,7 +388,7 @@ Module VerifySupport
 
         ' With no connection string, built-in settings are used.
         If sConn.Length > 0 Then
-            Dim rdrTrends As SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select * from Trends", sConn, 30)
+            Using rdrTrends As SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select * from Trends", sConn, 30)
 
             ' Only the first row of Trends is read. With no row, every setting stays 0, so the
             ' division below is 0/0 = NaN and CLng throws.
@@ -402,6 +402,7 @@ Module VerifySupport
                 nRawBlockCount = CInt(rdrTrends("RawBlockCount"))
                 nReducedBlockCount = CInt(rdrTrends("ReducedBlockCount"))
             End If
+            End Using
         Else
             dRawHours = 200
             dReducedHours = 1500
