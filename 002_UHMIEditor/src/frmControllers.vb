@@ -110,7 +110,7 @@ Public Class frmControllers
         oSqlDataAdapterControllers.DeleteCommand = opCmdBuilder.GetDeleteCommand
         ' The insert is written by hand so it can return SCOPE_IDENTITY() through @Id. The builder
         ' is used only for update and delete.
-        oSqlDataAdapterControllers.InsertCommand = New SqlClient.SqlCommand("INSERT INTO [Controllers] ([ServerId], [Name], [PortName], [PortDescription], [IPAddress], [PLCControllerName], [PLCModuleName], [PLCModuleDescription], [PLCModuleIPAddress], [PLCModuleSlot]) VALUES (@p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10); Select @Id=SCOPE_IDENTITY();", oSqlDataAdapterControllers.SelectCommand.Connection)
+        oSqlDataAdapterControllers.InsertCommand = New SqlClient.SqlCommand("INSERT INTO [Controllers] ([ServerId], [Name], [PortName], [PortDescription], [IPAddress], [PLCControllerName], [PLCModuleName], [PLCModuleDescription], [PLCModuleIPAddress], [PLCModuleSlot], [PLCMoveProgram], [PLCMoveRoutine]) VALUES (@p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12); Select @Id=SCOPE_IDENTITY();", oSqlDataAdapterControllers.SelectCommand.Connection)
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p1", SqlDbType.Int, 0, "ServerId")
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p2", SqlDbType.VarChar, 0, "Name")
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p3", SqlDbType.VarChar, 0, "PortName")
@@ -121,6 +121,8 @@ Public Class frmControllers
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p8", SqlDbType.VarChar, 0, "PLCModuleDescription")
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p9", SqlDbType.VarChar, 0, "PLCModuleIPAddress")
         oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p10", SqlDbType.VarChar, 0, "PLCModuleSlot")
+        oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p11", SqlDbType.VarChar, 0, "PLCMoveProgram")
+        oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@p12", SqlDbType.VarChar, 0, "PLCMoveRoutine")
         ' The output parameter maps to the Id column, so after a save the new grid row shows the
         ' Id the database assigned.
         oSqlParameter = oSqlDataAdapterControllers.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
