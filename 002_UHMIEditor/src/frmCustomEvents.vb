@@ -116,6 +116,7 @@ Public Class frmCustomEvents
         While oReader.Read
             cboTriggerCategory.Items.Add(New ListItemWithId(CStr(oReader("Name")), CInt(oReader("Id"))))
         End While
+        oReader.Close()
     End Sub
     Private Sub LoadIntervals()
         ' These Ids are the values stored in the Interval column. Seconds comes first, so it is
@@ -403,6 +404,7 @@ Public Class frmCustomEvents
             ' Only the time of day is kept, in 24-hour form. Duplicate times are not rejected.
             lstTimes.Items.Add(oForm.DateTimePicker1.Value.ToString("HH:mm:ss"))
         End If
+        oForm.Dispose()
     End Sub
 
     Private Sub btnExpression_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExpression.Click
