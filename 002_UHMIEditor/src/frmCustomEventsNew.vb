@@ -458,6 +458,7 @@ Public Class frmCustomEventsNew
                 Dim EndEditParameters(1) As Object
                 EndEditParameters(0) = oPoint
                 EndEditParameters(1) = oEventClassMaskPopup.nEventClassMask
+                oEventClassMaskPopup.Dispose()
                 Dim oDelegate As New dDataGridEndEditInteger(AddressOf DataGridEndEditInteger)
                 ' BeginInvoke queues the write until this event has returned and the grid has
                 ' finished opening the editor. The dialog result is not checked, so the popup's
@@ -477,6 +478,7 @@ Public Class frmCustomEventsNew
                 Dim EndEditParameters(1) As Object
                 EndEditParameters(0) = oPoint
                 EndEditParameters(1) = oFlagsPopup.nFlags
+                oFlagsPopup.Dispose()
                 Dim oDelegate As New dDataGridEndEditInteger(AddressOf DataGridEndEditInteger)
                 oDataGridView.BeginInvoke(oDelegate, EndEditParameters)
             Case "TimeOfDay"
@@ -493,6 +495,7 @@ Public Class frmCustomEventsNew
                 Dim EndEditParameters(1) As Object
                 EndEditParameters(0) = oPoint
                 EndEditParameters(1) = oTimeOfDayPopup.sTime
+                oTimeOfDayPopup.Dispose()
                 Dim oDelegate As New dDataGridEndEditString(AddressOf DataGridEndEditString)
                 oDataGridView.BeginInvoke(oDelegate, EndEditParameters)
             Case Else
