@@ -149,7 +149,7 @@ Public Class frmExportFullGenericCSV
                 ' Column 8 is the full group path built in ExportGroups. A tag whose parent is not
                 ' in oGroupList gets an empty column.
                 If oGroupList.ContainsKey(oDataReader("Parent")) = True Then
-                    oLine &= oGroupList(oDataReader("Parent")).Name & ","      'Column 8
+                    oLine &= """" & Replace(oGroupList(oDataReader("Parent")).Name, """", """""") & ""","      'Column 8
                 Else
                     oLine &= ","                                            'Column 8
                 End If
@@ -176,6 +176,7 @@ Public Class frmExportFullGenericCSV
             Loop
 
         Catch oException As Exception
+            Log(oException.ToString)
         Finally
             If oDataReader Is Nothing = False AndAlso oDataReader.IsClosed = False Then
                 oDataReader.Close()
@@ -303,8 +304,11 @@ Public Class frmExportFullGenericCSV
         Dim sRetVal As String = ""
         Dim oInterface As InterfaceClass
 
-        ' Throws when RecordType has no entry, for instance when Interfaces.xml did not load.
-        ' ExportMessages then stops at that message without a log line.
+        ' A RecordType with no entry, for instance when Interfaces.xml did not load, gets no
+        ' extra columns.
+        If oInterfaces.ContainsKey(nRecordType) = False Then
+            Return sRetVal
+        End If
         oInterface = oInterfaces(nRecordType)
 
         Dim nTotalSize As Integer = 0
@@ -381,7 +385,7 @@ Public Class frmExportFullGenericCSV
 
                 oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("Name")), """", """""") & ""","       'Column 2
                 oLine &= sConnectionType & ","                                  'Column 3
-                oLine &= ADOSupport.GetCleanBooleanValue(oDataReader("Enabled")) & ","          'Column 4
+                oLine &= If(m_bIncludesEnabled, ADOSupport.GetCleanBooleanValue(oDataReader("Enabled")), ADOSupport.GetCleanBooleanValue(True)) & ","          'Column 4
                 oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("Description")), """", """""") & ""","       'Column 5
                 oLine &= ADOSupport.GetCleanIntegerValue(oDataReader("InputSize")) & ","         'Column 6
                 oLine &= ADOSupport.GetCleanIntegerValue(oDataReader("OutputSize")) & ","        'Column 7
@@ -431,12 +435,17 @@ Public Class frmExportFullGenericCSV
     ''' m_bIncludesEnabled stays False.
     ''' </summary>
     Private Sub IncludesColumn()
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
-            Dim dr As SqlClient.SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Messages", gsConnectionString, 30)
+            dr = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Messages", gsConnectionString, 30)
             Dim oDT As DataTable = dr.GetSchemaTable
             m_bIncludesEnabled = IncludesColumn(oDT, "Enabled")
         Catch oException As Exception
 
+        Finally
+            If dr Is Nothing = False AndAlso dr.IsClosed = False Then
+                dr.Close()
+            End If
         End Try
     End Sub
 
@@ -500,7 +509,7 @@ Public Class frmExportFullGenericCSV
                 If chkGroups.Checked = True Then
                     oLine = "Group,"
                     'Column 2
-                    oLine &= oGroup.Name & ","
+                    oLine &= """" & Replace(oGroup.Name, """", """""") & ""","
                     'Column 3
                     oLine &= ADOSupport.GetCleanSingleValue(oDataReader("SortOrder"))
 
@@ -599,7 +608,7 @@ Public Class frmExportFullGenericCSV
             oLine &= """" & Replace(ADOSupport.GetCleanValue(oRow("Caption")), """", """""") & ""","
             oLine &= """" & ADOSupport.GetCleanValue(oRow("ForegroundColor")) & ""","
             oLine &= """" & ADOSupport.GetCleanValue(oRow("BackgroundColor")) & ""","
-            oLine &= ADOSupport.GetCleanValue(oRow("Expression"))
+            oLine &= """" & Replace(ADOSupport.GetCleanValue(oRow("Expression")), """", """""") & """"
 
             FileWrite(oLine)
         Next
@@ -705,8 +714,8 @@ Public Class frmExportFullGenericCSV
         Try
             Log("Exporting Feedback Value Overview Screens ...")
 
-            ' This query has no ServerId filter, so every row of the table is written.
-            oDataReader = ADOSupport.ExecuteSQLWithReturn("Select Name From FeedbackValuesOverviewScreens", gsConnectionString, 30)
+            ' Only the screens of the current server are written.
+            oDataReader = ADOSupport.ExecuteSQLWithReturn("Select Name From FeedbackValuesOverviewScreens Where ServerId = " & gnServerId, gsConnectionString, 30)
 
             Do While oDataReader.Read()
                 oLine = "Feedback Values Overview Screen," 'Column 1
@@ -730,7 +739,7 @@ Public Class frmExportFullGenericCSV
         Try
             Log("Exporting Min/Max Overview Screens ...")
 
-            oDataReader = ADOSupport.ExecuteSQLWithReturn("Select Name From MinMaxOverviewScreens", gsConnectionString, 30)
+            oDataReader = ADOSupport.ExecuteSQLWithReturn("Select Name From MinMaxOverviewScreens Where ServerId = " & gnServerId, gsConnectionString, 30)
 
             Do While oDataReader.Read()
                 oLine = "Min/Max Overview Screen," 'Column 1
@@ -1104,7 +1113,7 @@ Public Class frmExportFullGenericCSV
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Caption")) & ","          'Column 6
                 oLine &= """" & ADOSupport.GetCleanValue(oDataReader("ForegroundColor")) & ""","          'Column 7
                 oLine &= """" & ADOSupport.GetCleanValue(oDataReader("BackgroundColor")) & ""","          'Column 8
-                oLine &= ADOSupport.GetCleanValue(oDataReader("Expression"))          'Column 9
+                oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("Expression")), """", """""") & """"          'Column 9
                 oLine &= "," & nUsedSectionId 'Column 10
                 oLine &= "," & nUsedColumnId 'Column 11
 
@@ -1362,8 +1371,8 @@ Public Class frmExportFullGenericCSV
                 oLine &= ADOSupport.GetCleanValue(oDataReader("ScreenName")) & ","             'Column 2
                 oLine &= ADOSupport.GetCleanValue(oDataReader("SectionName")) & ","             'Column 3
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Title")) & ","             'Column 4
-                oLine &= ADOSupport.GetCleanValue(oDataReader("Expression")) & ","          'Column 5
-                oLine &= ADOSupport.GetCleanValue(oDataReader("SetpointExpression")) & ","          'Column 6
+                oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("Expression")), """", """""") & ""","          'Column 5
+                oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("SetpointExpression")), """", """""") & ""","          'Column 6
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Register1")) & ","           'Column 7
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Register2")) & ","           'Column 8
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Register3")) & ","           'Column 9
@@ -1527,7 +1536,7 @@ Public Class frmExportFullGenericCSV
                 oLine &= ADOSupport.GetCleanValue(oDataReader("Caption")) & ","          'Column 7
                 oLine &= """" & ADOSupport.GetCleanValue(oDataReader("ForegroundColor")) & ""","          'Column 8
                 oLine &= """" & ADOSupport.GetCleanValue(oDataReader("BackgroundColor")) & ""","          'Column 9
-                oLine &= ADOSupport.GetCleanValue(oDataReader("Expression"))          'Column 10
+                oLine &= """" & Replace(ADOSupport.GetCleanValue(oDataReader("Expression")), """", """""") & """"          'Column 10
                 oLine &= "," & nUsedSectionId 'Column 11
                 oLine &= "," & nUsedColumnId 'Column 12
 
