@@ -63,16 +63,16 @@ Public Class ImportExportTests
         Return oRows
     End Function
 
-    ''' <summary>A message, a trend, an event category, two groups and two tags, one with no trend and no units.</summary>
+    ''' <summary>A message, a trend, an event category, two groups (one with a comma in its name) and two tags, one with no trend and no units.</summary>
     Private Shared Sub FillTags(ByVal sConnection As String, ByVal nServerId As Integer, ByVal bTags As Boolean)
         Exec(sConnection, "Insert Trends (ServerId, Name, RawHours, ReducedHours, RawSampleRateMs, ReducedSampleRate, RawBlockSampleCount, ReducedBlockSampleCount, RawBlockCount, ReducedBlockCount) Values (@S, 'Live', 24, 720, 1000, 60, 100, 100, 10, 10)", nServerId)
         Exec(sConnection, "Insert EventCategories (ServerId, Name, ForeColor, BackColor, Flags, ShortName, SortOrder) Values (@S, 'Fault', 'Red', 'White', 1, 'F', 0)", nServerId)
         Exec(sConnection, "Insert Messages (ServerId, Name, RecordType, Enabled, Description, InputSize, OutputSize, InputRateMs, OutputRateMs, InputStatusSize, OutputStatusSize, ConfigSize, Info) Values (@S, 'Drive1', 2, 1, 'Drive one', 64, 0, 50, 0, 0, 0, 0, @Info)", nServerId)
         If Not bTags Then Return
         Exec(sConnection, "Insert Variables (ServerId, Type, Parent, DataTypeId, Name, Unresolved, SortOrder) Values (@S, 1, 0, 1, 'Area1', 0, 1)", nServerId)
-        Exec(sConnection, "Insert Variables (ServerId, Type, Parent, DataTypeId, Name, Unresolved, SortOrder) Values (@S, 1, (Select Id From Variables Where Name = 'Area1'), 1, 'Pumps', 0, 2)", nServerId)
+        Exec(sConnection, "Insert Variables (ServerId, Type, Parent, DataTypeId, Name, Unresolved, SortOrder) Values (@S, 1, (Select Id From Variables Where Name = 'Area1'), 1, 'Pumps, east', 0, 2)", nServerId)
         Exec(sConnection, "Insert Variables (ServerId, Type, Unresolved, Name, Description, MessageId, DataTypeId, ByteOffset, BitOffset, Parent, Units, ScaleFactor, ScaleOffset, Flags, EventCategoryId, EventText, EventFlags, EventClassMask, UserItem1, UserItem2, RawMin, RawMax, TrendId) " &
-             "Values (@S, 0, 0, 'Speed', 'Line speed', (Select Id From Messages), 5, 4, 0, (Select Id From Variables Where Name = 'Pumps'), 'm/min', 0.5, 1, 0, (Select Id From EventCategories), 'Line speed', 0, 0, 'u1', 'u2', 0, 100, (Select Id From Trends))", nServerId)
+             "Values (@S, 0, 0, 'Speed', 'Line speed', (Select Id From Messages), 5, 4, 0, (Select Id From Variables Where Name = 'Pumps, east'), 'm/min', 0.5, 1, 0, (Select Id From EventCategories), 'Line speed', 0, 0, 'u1', 'u2', 0, 100, (Select Id From Trends))", nServerId)
         Exec(sConnection, "Insert Variables (ServerId, Type, Unresolved, Name, Description, MessageId, DataTypeId, ByteOffset, BitOffset, Parent, Units, ScaleFactor, ScaleOffset, Flags, EventCategoryId, EventText, EventFlags, EventClassMask, UserItem1, UserItem2, RawMin, RawMax, TrendId) " &
              "Values (@S, 0, 0, 'Running', 'Drive ""on""', (Select Id From Messages), 3, 0, 3, (Select Id From Variables Where Name = 'Area1'), '', 1, 0, 4, (Select Id From EventCategories), 'Drive on', 0, 0, '', '', 0, 0, NULL)", nServerId)
     End Sub

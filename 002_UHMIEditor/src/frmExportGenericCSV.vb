@@ -95,14 +95,15 @@ Public Class frmExportGenericCSV
                         oGroup.Name = oGroupList(oReader("Parent")).Name + "\" + ADOSupport.GetCleanValue(oReader("Name"))
                     Else
                         Log("Group " & oReader("Name") & " has bogus parent.  The group tree may be hosed.")
-                        Stop
+                        oGroup.Name = ADOSupport.GetCleanValue(oReader("Name"))
                     End If
                 End If
 
                 oGroupList.Add(oGroup.Id, oGroup)
             End While
         Catch ex As Exception
-
+            Log("Error reading groups: " & ex.Message)
+            Throw
         Finally
             If oReader IsNot Nothing Then
                 If Not oReader.IsClosed Then
@@ -140,7 +141,7 @@ Public Class frmExportGenericCSV
 
                 ' A tag whose Parent is not a known group gets an empty Group Name column.
                 If oGroupList.ContainsKey(oReader("Parent")) Then
-                    sExportLine &= oGroupList(oReader("Parent")).Name & ","  ' Group Name,
+                    sExportLine &= """" & Replace(oGroupList(oReader("Parent")).Name, """", """""") & ""","  ' Group Name,
                 Else
                     sExportLine &= ","
                 End If
@@ -173,7 +174,8 @@ Public Class frmExportGenericCSV
                 End If
             End While
         Catch ex As Exception
-
+            Log("Error exporting message '" & sMessageName & "': " & ex.Message)
+            Throw
         Finally
             If oReader IsNot Nothing Then
                 If Not oReader.IsClosed Then
@@ -206,6 +208,7 @@ Public Class frmExportGenericCSV
         FileWrite(sHeaderText, bNewFile:=True)
         ' The groups must be loaded before any message is exported, or every Group Name column
         ' comes out empty.
+        Try
         ReadGroups()
         nTagCount = 0
 
@@ -217,6 +220,10 @@ Public Class frmExportGenericCSV
                 ExportMessage(oItem.SubItems(2).Text, oItem.Text)
             End If
         Next
+        Catch ex As Exception
+            Log("Export failed at " + Format(Now(), "HH:mm:ss"))
+            Exit Sub
+        End Try
 
         Log("Export complete at " + Format(Now(), "HH:mm:ss"))
     End Sub
@@ -245,6 +252,7 @@ Public Class frmExportGenericCSV
             oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("Id")))
             oItem.SubItems.Add(ADOSupport.GetCleanValue(dr("RecordType")))
         End While
+        dr.Close()
     End Sub
 
     Private Sub _Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
