@@ -296,17 +296,20 @@ Public Class frmFeedbackvaluesOverviews
     End Sub
 
     ''' <summary>
-    ''' Items of the screen are marked Deleted in dsItems. They reach the database on the next items
-    ''' Update. Any exception here is ignored, so the screen row is still removed.
+    ''' Items of the screen are marked Deleted in dsItems. They are written to the database before the
+    ''' screen row is removed. Any exception here is ignored, so the screen row is still removed.
     ''' </summary>
     Private Sub dgvScreens_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles dgvScreens.UserDeletingRow
         Try
             Dim nId As Integer = CInt(e.Row.Cells("Id").Value)
-            For Each oDataRow As DataRow In dsItems.Tables("Items").Rows
-                If oDataRow("FeedbackValuesOverviewScreenID") = nId Then
+            For Each oDataRow As DataRow In dsItems.Tables("Items").Select()
+                If Not IsDBNull(oDataRow("FeedbackValuesOverviewScreenID")) AndAlso oDataRow("FeedbackValuesOverviewScreenID") = nId Then
                     oDataRow.Delete
                 End If
             Next
+            oSqlDataAdapterItems.Update(dsItems, "Items")
+            dsItems.AcceptChanges()
+            bItemsUpdatePending = False
         Catch ex As Exception
 
         End Try
