@@ -145,10 +145,10 @@ Public Class frmFileToRestore
 
                         For Each sConnValue In Split(gsConnectionString, ";")
                             sConnValue = Trim(sConnValue)
-                            Dim aValues = Split(sConnValue, "=")
+                            Dim aValues = Split(sConnValue, "=", 2)
                             If Not aValues Is Nothing Then
-                                ' Only pairs with exactly one "=" are kept, so a value containing
-                                ' "=" is skipped. Each kept variable holds the whole "key=value"
+                                ' Each pair is split at its first "=" only, so a value containing
+                                ' "=" is kept whole. Each kept variable holds the whole "key=value"
                                 ' text, not just the value.
                                 If (UBound(aValues) = 1) Then
                                     Dim sValue As String = aValues(0)
@@ -156,7 +156,7 @@ Public Class frmFileToRestore
                                     ' trimmed, so "Data Source = x" matches nothing.
                                     Select Case LCase(sValue)
                                         Case "integrated security"
-                                            If LCase(aValues(1)) = "sspi" Then
+                                            If LCase(aValues(1)) = "sspi" OrElse LCase(aValues(1)) = "true" OrElse LCase(aValues(1)) = "yes" Then
                                                 sSSPI = sConnValue
                                             End If
                                         Case "initial catalog"
