@@ -23,6 +23,7 @@ Public Class frmImportAutoMAXResults
         Do While drData.Read()
             lstUnresolvedMessages.Items().Add(GetCleanValue(drData("Name")))
         Loop
+        drData.Close()
 
     End Sub '**** End of DisplayUnresolvedMessages *********************************
 
@@ -37,6 +38,7 @@ Public Class frmImportAutoMAXResults
         Do While drData.Read()
             lstUnresolvedVariables.Items().Add(GetCleanValue(drData("Name")))
         Loop
+        drData.Close()
 
     End Sub '**** End of DisplayUnresolved() *****************************
 
@@ -168,9 +170,9 @@ Public Class frmImportAutoMAXResults
             sIDs = sIDs & "'" & sItem.Replace("'", "''") & "'"
         Next
 
-        ' This matches by name and server only, without the UnResolved filter the variable actions
+        ' This matches by name and server, with the same UnResolved filter the variable actions
         ' use.
-        sSQL = "Delete Messages Where ServerId=" & gnServerId & " And Name In ("
+        sSQL = "Delete Messages Where ServerId=" & gnServerId & " And UnResolved = 1 And Name In ("
         sSQL = sSQL & sIDs
         sSQL = sSQL & ")"
 
