@@ -171,7 +171,7 @@ Public Class ImportExportTests
             Ui.Raise(frmImport, "btnGo_Click")
 
             Assert.Equal("0", frmImport.txtErrorCount.Text)
-            Assert.Matches("line # \d+\(Running\)\r?\n  Bad Trend Name", frmImport.txtLog.Text)
+            Assert.DoesNotContain("Bad Trend Name", frmImport.txtLog.Text)
             For Each sQuery As String In sFullRows
                 Dim oRowsA As List(Of String) = Rows(sA, sQuery, nServerA)
                 Assert.NotEmpty(oRowsA)
@@ -275,16 +275,19 @@ Public Class ImportExportTests
                 "Trend,""Bad ""quote"",1,1,1,1,1,1,1,1",
                 "Tag,""Kept"","""",""M1"",""int16"",2,0,Area9,"""",1,0,0,,"""",0,0,,,0,0,""Live""",
                 "Tag,""Kept"","""",""M1"",""int16"",4,0,,"""",1,0,0,,"""",0,0,,,0,0,""Live""",
-                "Trend,""Slow"",x,720,1000,60,100,100,10,10"})
+                "Trend,""Slow"",x,720,1000,60,100,100,10,10",
+                "Tag,""Odd"","""",""M1"",""int16"",6,0,,"""",1,0,0,""Nobody"","""",0,0,,,0,0,""Gone"""})
 
             Dim sLog As String = frm.txtLog.Text.Replace(vbCr, "")
             Assert.Contains("Error: Bad 'Tag' record at line # 4(Lost)" & vbLf & "  Bad Message Name", sLog)
             Assert.Contains("Error: Malformed record at line # 5", sLog)
             Assert.Contains("Error: Bad 'Tag' record at line # 7(Kept)" & vbLf & "  Duplicate Tag Name", sLog)
             Assert.Contains("Error: Bad 'Trend' record at line # 8" & vbLf & "  Bad Raw Hours", sLog)
+            Assert.Contains("Error: Bad 'Tag' record at line # 9(Odd)" & vbLf & "  Bad Event Name,Bad Trend Name", sLog)
             Assert.Equal("3", frm.txtErrorCount.Text)
             Assert.Equal(0, Ui.Sql(sConnection, "Select Count(*) From Variables Where Name = 'Lost'"))
             Assert.Equal(2, Ui.Sql(sConnection, "Select Count(*) From Variables Where Name = 'Kept'"))
+            Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From Variables Where Name = 'Odd' And EventCategoryId Is Null And TrendId Is Null"))
             Assert.Equal("Area9", Ui.Sql(sConnection, "Select G.Name From Variables V Join Variables G On G.Id = V.Parent Where V.Name = 'Kept'"))
             Assert.Equal("Live", Ui.Sql(sConnection, "Select Group_Concat(Name) From Trends"))
         End Using

@@ -271,7 +271,7 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         'Trend Name
-        If sLine(20) = "" Or Not ValidTrend(sLine(20)) Then
+        If sLine(20) <> "" AndAlso Not ValidTrend(sLine(20)) Then
             If sError <> "" Then sError += ","
             sError += "Bad Trend Name"
         End If
@@ -293,7 +293,7 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         ' Messages that do not set bInvalid (event, trend, duplicate) are logged and the row is
-        ' still inserted.
+        ' still inserted, with no event category or trend where its name is unknown.
         If sError <> "" Then    'Don't need to do any more validation, just display the error
             Log("Error: Bad 'Tag' record at line # " & nLine & "(" & sLine(1) & ")" & vbCrLf & "  " & sError, bInvalid Or bDuplicate)
             If bInvalid Then Return
@@ -303,14 +303,14 @@ Partial Public Class frmImportFullGenericCSV
         nGroup = InsertFullGroup(sLine(7))
         sNewTag = ""
         sEventCategory = ""
-        If sLine(12) <> "" Then
+        If oEventCategories.ContainsKey(LCase(sLine(12))) Then
             sEventCategory = oEventCategories(LCase(sLine(12)))
         Else
             sEventCategory = "NULL"
         End If
 
         sTrend = ""
-        If sLine(20) <> "" Then
+        If oTrends.ContainsKey(LCase(sLine(20))) Then
             sTrend = oTrends(LCase(sLine(20)))
         Else
             sTrend = "NULL"
