@@ -318,7 +318,7 @@ Partial Public Class frmImportFullGenericCSV
                 sError = "No section id"
                 bError = True
             ElseIf oSectionsById.ContainsKey(nScreenId) Then
-                If oSectionsById.Item(nScreenId).ContainsKey(CInt(sLine(9))) Then
+                If IsNumeric(sLine(9)) AndAlso oSectionsById.Item(nScreenId).ContainsKey(CInt(sLine(9))) Then
                     nSectionId = oSectionsById.Item(nScreenId).Item(CInt(sLine(9)))
                 Else
                     If sError <> "" Then sError = sError & ","
@@ -332,10 +332,11 @@ Partial Public Class frmImportFullGenericCSV
             End If
 
             If sLine(10) = "" Then
-                sError = "No column id"
+                If sError <> "" Then sError = sError & ","
+                sError = sError & "No column id"
                 bError = True
             ElseIf oColumnsById.ContainsKey(nScreenId) Then
-                If oColumnsById.Item(nScreenId).ContainsKey(CInt(sLine(10))) Then
+                If IsNumeric(sLine(10)) AndAlso oColumnsById.Item(nScreenId).ContainsKey(CInt(sLine(10))) Then
                     nColumnNameId = oColumnsById.Item(nScreenId).Item(CInt(sLine(10)))
                 Else
                     If sError <> "" Then sError = sError & ","
@@ -503,7 +504,7 @@ Partial Public Class frmImportFullGenericCSV
                 sError = "No section id"
                 bError = True
             ElseIf oSectionsById.ContainsKey(nScreenId) Then
-                If oSectionsById.Item(nScreenId).ContainsKey(CInt(sLine(8))) Then
+                If IsNumeric(sLine(8)) AndAlso oSectionsById.Item(nScreenId).ContainsKey(CInt(sLine(8))) Then
                     nSectionId = oSectionsById.Item(nScreenId).Item(CInt(sLine(8)))
                 Else
                     If sError <> "" Then sError = sError & ","
@@ -517,10 +518,11 @@ Partial Public Class frmImportFullGenericCSV
             End If
 
             If sLine(9) = "" Then
-                sError = "No column id"
+                If sError <> "" Then sError = sError & ","
+                sError = sError & "No column id"
                 bError = True
             ElseIf oColumnsById.ContainsKey(nScreenId) Then
-                If oColumnsById.Item(nScreenId).ContainsKey(CInt(sLine(9))) Then
+                If IsNumeric(sLine(9)) AndAlso oColumnsById.Item(nScreenId).ContainsKey(CInt(sLine(9))) Then
                     nColumnNameId = oColumnsById.Item(nScreenId).Item(CInt(sLine(9)))
                 Else
                     If sError <> "" Then sError = sError & ","

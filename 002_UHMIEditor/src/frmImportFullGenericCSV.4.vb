@@ -62,7 +62,7 @@ Partial Public Class frmImportFullGenericCSV
                 If oSectionsById.ContainsKey(nScreenID) = True Then
                     ' Field 36 must hold a whole number. CInt throws on other text, and nothing in
                     ' this method catches it. The same holds for field 37.
-                    If oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(36))) = True Then
+                    If IsNumeric(sLine(36)) AndAlso oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(36))) = True Then
                         nSectionID = oSectionsById.Item(nScreenID).Item(CInt(sLine(36)))
                     Else
                         If sErrors <> "" Then
@@ -80,11 +80,12 @@ Partial Public Class frmImportFullGenericCSV
                 End If
             End If
             If sLine(37) = "" Then
-                sErrors = "No column id"
+                If sErrors <> "" Then sErrors = sErrors & ","
+                sErrors = sErrors & "No column id"
                 bFatalError = True
             Else
                 If oColumnsById.ContainsKey(nScreenID) = True Then
-                    If oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(37))) = True Then
+                    If IsNumeric(sLine(37)) AndAlso oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(37))) = True Then
                         nColumnID = oColumnsById.Item(nScreenID).Item(CInt(sLine(37)))
                     Else
                         If sErrors <> "" Then
@@ -324,7 +325,7 @@ Partial Public Class frmImportFullGenericCSV
                 bFatalError = True
             Else
                 If oSectionsById.ContainsKey(nScreenID) = True Then
-                    If oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(22))) = True Then
+                    If IsNumeric(sLine(22)) AndAlso oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(22))) = True Then
                         nSectionID = oSectionsById.Item(nScreenID).Item(CInt(sLine(22)))
                     Else
                         If sErrors <> "" Then
@@ -342,11 +343,12 @@ Partial Public Class frmImportFullGenericCSV
                 End If
             End If
             If sLine(23) = "" Then
-                sErrors = "No column id"
+                If sErrors <> "" Then sErrors = sErrors & ","
+                sErrors = sErrors & "No column id"
                 bFatalError = True
             Else
                 If oColumnsById.ContainsKey(nScreenID) = True Then
-                    If oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(23))) = True Then
+                    If IsNumeric(sLine(23)) AndAlso oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(23))) = True Then
                         nColumnID = oColumnsById.Item(nScreenID).Item(CInt(sLine(23)))
                     Else
                         If sErrors <> "" Then
@@ -525,7 +527,7 @@ Partial Public Class frmImportFullGenericCSV
                 bFatalError = True
             Else
                 If oSectionsById.ContainsKey(nScreenID) = True Then
-                    If oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(21))) = True Then
+                    If IsNumeric(sLine(21)) AndAlso oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(21))) = True Then
                         nSectionID = oSectionsById.Item(nScreenID).Item(CInt(sLine(21)))
                     Else
                         If sErrors <> "" Then
@@ -543,11 +545,12 @@ Partial Public Class frmImportFullGenericCSV
                 End If
             End If
             If sLine(22) = "" Then
-                sErrors = "No column id"
+                If sErrors <> "" Then sErrors = sErrors & ","
+                sErrors = sErrors & "No column id"
                 bFatalError = True
             Else
                 If oColumnsById.ContainsKey(nScreenID) = True Then
-                    If oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(22))) = True Then
+                    If IsNumeric(sLine(22)) AndAlso oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(22))) = True Then
                         nColumnID = oColumnsById.Item(nScreenID).Item(CInt(sLine(22)))
                     Else
                         If sErrors <> "" Then

@@ -49,7 +49,7 @@ Partial Public Class frmImportFullGenericCSV
                 bErrorFatal = True
             Else
                 If oSectionsById.ContainsKey(nScreenID) Then
-                    If oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(10))) Then
+                    If IsNumeric(sLine(10)) AndAlso oSectionsById.Item(nScreenID).ContainsKey(CInt(sLine(10))) Then
                         nSectionID = oSectionsById.Item(nScreenID).Item(CInt(sLine(10)))
                     Else
                         If sErrorMessage <> "" Then sErrorMessage = sErrorMessage & ","
@@ -63,11 +63,12 @@ Partial Public Class frmImportFullGenericCSV
                 End If
             End If
             If sLine(11) = "" Then
-                sErrorMessage = "No column id"
+                If sErrorMessage <> "" Then sErrorMessage = sErrorMessage & ","
+                sErrorMessage = sErrorMessage & "No column id"
                 bErrorFatal = True
             Else
                 If oColumnsById.ContainsKey(nScreenID) Then
-                    If oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(11))) Then
+                    If IsNumeric(sLine(11)) AndAlso oColumnsById.Item(nScreenID).ContainsKey(CInt(sLine(11))) Then
                         nColumnID = oColumnsById.Item(nScreenID).Item(CInt(sLine(11)))
                     Else
                         If sErrorMessage <> "" Then sErrorMessage = sErrorMessage & ","
@@ -333,7 +334,7 @@ Partial Public Class frmImportFullGenericCSV
                 oPermissives.Add(sLine(2), oRet.Item(0))
             End If
         Catch ex As Exception
-            Stop
+            Log("Error: Failed inserting 'Permissive' record at line # " & nLine & vbCrLf & "  " & ex.Message, False)
         Finally
             If oRet IsNot Nothing Then
                 If oRet.IsClosed = False Then
@@ -391,6 +392,7 @@ Partial Public Class frmImportFullGenericCSV
                 oPermissiveScreens.Add(LCase(sLine(1)), oRet.Item(0))
             End If
         Catch ex As Exception
+            Log("Error: Failed inserting 'Permissive Screen' record at line # " & nLine & vbCrLf & "  " & ex.Message, False)
         Finally
             If oRet IsNot Nothing Then
                 If oRet.IsClosed = False Then
@@ -670,6 +672,7 @@ Partial Public Class frmImportFullGenericCSV
                 [Interface].oXMLItemList = ClassList
             Next Doc
         Catch ex As Exception
+            Log("Error: Failed loading interfaces from '" & sInterfaceXML & "'" & vbCrLf & "  " & ex.Message, True)
         End Try
     End Sub
 
