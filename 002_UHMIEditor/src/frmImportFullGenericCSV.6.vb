@@ -89,7 +89,7 @@ Partial Public Class frmImportFullGenericCSV
                                 Catch ex As Exception
                                 End Try
                             Case "STRING"
-                                Dim sTmp As String = GetCleanValue(sValuePair(1))
+                                Dim sTmp As String = If(UBound(sValuePair) >= 1, GetCleanValue(sValuePair(1)), "")
                                 Dim nTmpIndex As Integer
                                 ' Strings are fixed width: shorter text is zero-padded and longer
                                 ' text cut to nLen. For example, "AB" in 4 bytes gives 41 42 00
@@ -144,7 +144,7 @@ Partial Public Class frmImportFullGenericCSV
         Catch ex As Exception
             ' No reader exists to own the connection when the call fails, so it is closed here
             ' before the error is raised again.
-            If oConn.State <> 0 Then oConn.Close()
+            If oConn IsNot Nothing AndAlso oConn.State <> 0 Then oConn.Close()
             ExecuteSQLWithBinaryInfoWithReturn = Nothing
             Throw ex
         End Try
@@ -173,7 +173,7 @@ Partial Public Class frmImportFullGenericCSV
         Catch ex As Exception
             Throw ex
         Finally
-            If oConn.State <> 0 Then oConn.Close()
+            If oConn IsNot Nothing AndAlso oConn.State <> 0 Then oConn.Close()
         End Try
     End Function
 
@@ -254,10 +254,10 @@ Partial Public Class frmImportFullGenericCSV
         sInfo = Nothing
         nMessageType = 0
         ' Any value other than "false", in any case, counts as enabled.
-        bOriginalEnable = (LCase(sLine(3)) <> "false")
+        bOriginalEnable = (sLine.Length > 3 AndAlso LCase(sLine(3)) <> "false")
         ' Only "memory" gets a record type without an Info block. A type not listed here leaves
         ' RecordType 0 and no Info.
-        Select Case LCase(sLine(2))
+        Select Case If(sLine.Length > 2, LCase(sLine(2)), "")
             Case "memory"
                 nMessageType = crRecordType.Memory
             Case "ethernetip"
@@ -367,6 +367,7 @@ Partial Public Class frmImportFullGenericCSV
 
                 End If
             Catch ex As Exception
+                Log("Error: Failed to insert 'Message' record at line # " & nLine & vbCrLf & "  " & ex.Message, False)
             Finally
                 ' For the Info path, closing this reader also closes its connection.
                 If Not oMessageRecord Is Nothing Then
