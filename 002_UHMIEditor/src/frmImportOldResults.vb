@@ -20,7 +20,7 @@ Public Class frmImportOldResults
     Public nStartingRowNumber As Integer = 9
     Public oImportMessageList As New List(Of ImportMessageInfo)
 
-    Private m_oEventCategories As New Dictionary(Of String, Integer)
+    Private m_oEventCategories As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
     Private m_oDataTypes As New Dictionary(Of String, Integer)
     Private m_oSLCDataTypes As New Dictionary(Of Integer, Integer)
     Private m_nLocalVariableId As Integer = -2
@@ -60,6 +60,7 @@ Public Class frmImportOldResults
                 m_oEventCategories.Add(LCase(sName), oRs("Id"))
             End If
         Loop
+        oRs.Close()
     End Sub
 
     Private Sub GetDataTypes()
@@ -80,6 +81,7 @@ Public Class frmImportOldResults
             m_oSLCDataTypes.Add(nSLCDataType, oRs("Id"))
 
         Loop
+        oRs.Close()
     End Sub
 
     Private Sub AdjustDatabase(oVariable As VariableImport.Variable)
@@ -295,6 +297,7 @@ Public Class frmImportOldResults
         Do While oRs.Read
             lstUnresolvedVariables.Items.Add(FendaToCommon.ADOSupport.GetCleanValue(oRs("Name")))
         Loop
+        oRs.Close()
     End Sub
 
     Private Sub SetupDataAdapterCommands()
@@ -402,6 +405,7 @@ Public Class frmImportOldResults
         SetUserSetting("ImportResults", "Top", Top)
         SetUserSetting("ImportResults", "Width", Width)
         SetUserSetting("ImportResults", "Height", Height)
+        If oConn IsNot Nothing Then oConn.Dispose()
 
     End Sub
 
@@ -506,6 +510,7 @@ Public Class frmImportOldResults
         lblRow.Text = "Updating Database Row # ? / ?"
 
         GetDataTypes()
+        GetEventCategories()
 
         lstVariablesAdded.Items.Clear()
         lstVariablesUpdated.Items.Clear()
@@ -531,6 +536,9 @@ Public Class frmImportOldResults
                 sMessageIds &= oImportMessage.nId
             End If
         Next
+
+        ' An empty list becomes NULL, which matches no message.
+        If sMessageIds = "" Then sMessageIds = "NULL"
 
         ' Update the unresolved variables for all message.
         FendaToCommon.ADOSupport.ExecuteSQL("Update Variables Set Unresolved=1 Where MessageId In (" & sMessageIds & ") And Type=0", gsConnectionString)
