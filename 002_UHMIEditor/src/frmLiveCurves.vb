@@ -141,7 +141,7 @@ Public Class frmLiveCurves
         ' Add Parameters
         oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p1", SqlDbType.VarChar, 0, "Name")
         oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p2", SqlDbType.Int, 0, "ServerId")
-        oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p3", SqlDbType.Real, 0, "SortOrder")
+        oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p3", SqlDbType.Float, 0, "SortOrder")
         oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p4", SqlDbType.VarChar, 0, "Feedback1Title")
         oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p5", SqlDbType.VarChar, 0, "Feedback1Expression")
         oSqlDataAdapterScreens.InsertCommand.Parameters.Add("@p6", SqlDbType.VarChar, 0, "Feedback1Units")
@@ -389,12 +389,12 @@ Public Class frmLiveCurves
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p5", SqlDbType.VarChar, 0, "FeedbackLabel")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p6", SqlDbType.VarChar, 0, "XTag")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p7", SqlDbType.VarChar, 0, "XLabel")
-        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p8", SqlDbType.Real, 0, "XMin")
-        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p9", SqlDbType.Real, 0, "XMax")
+        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p8", SqlDbType.Float, 0, "XMin")
+        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p9", SqlDbType.Float, 0, "XMax")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p10", SqlDbType.VarChar, 0, "YTag")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p11", SqlDbType.VarChar, 0, "YLabel")
-        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p12", SqlDbType.Real, 0, "YMin")
-        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p13", SqlDbType.Real, 0, "YMax")
+        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p12", SqlDbType.Float, 0, "YMin")
+        oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p13", SqlDbType.Float, 0, "YMax")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p14", SqlDbType.Int, 0, "Interval")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p15", SqlDbType.Int, 0, "MaxHistoricalHours")
         oSqlDataAdapterLiveCurves.InsertCommand.Parameters.Add("@p16", SqlDbType.Bit, 0, "Step")
@@ -770,7 +770,7 @@ Public Class frmLiveCurves
 
     Private Sub dgvLiveCurveReferences_DefaultValuesNeeded(sender As Object, e As DataGridViewRowEventArgs) Handles dgvLiveCurveReferences.DefaultValuesNeeded
         If nCurrentLiveCurve = -1 Then
-            If dgvLiveCurves.SelectedRows.Count <> 0 Then Stop
+            If dgvLiveCurves.SelectedRows.Count <> 0 AndAlso System.Diagnostics.Debugger.IsAttached Then Stop
         End If
         ' New references are tied to the curve last entered, or -1 when none is selected.
         e.Row.Cells("LiveCurveId").Value = nCurrentLiveCurve

@@ -174,7 +174,7 @@ Public Class frmUserDefinedDriveDiagnostics
     oSqlDataAdapterWords.InsertCommand.Parameters.Add("@p4", SqlDbType.VarChar, 0, "ClientLabel")
     oSqlDataAdapterWords.InsertCommand.Parameters.Add("@p5", SqlDbType.Bit, 0, "FillInEmptyValues")
     oSqlDataAdapterWords.InsertCommand.Parameters.Add("@p6", SqlDbType.Bit, 0, "Visible")
-    oSqlDataAdapterWords.InsertCommand.Parameters.Add("@p7", SqlDbType.Real, 0, "SortOrder")
+    oSqlDataAdapterWords.InsertCommand.Parameters.Add("@p7", SqlDbType.Float, 0, "SortOrder")
     oSqlParameter = oSqlDataAdapterWords.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
     oSqlParameter.Direction = ParameterDirection.Output
     oSqlDataAdapterWords.Fill(dsWords, "Words")
