@@ -85,6 +85,7 @@ Public Class frmMessages
             Dim oReader As SqlClient.SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Messages", gsConnectionString, 30)
 
             Dim oDT As DataTable = oReader.GetSchemaTable
+            oReader.Close()
 
             ' Do we have the enabled column?
             '
@@ -771,9 +772,13 @@ Public Class frmMessages
         '
         oReader = ADOSupport.ExecuteSQLWithReturn("Select Count(*) From Messages Where " & sInSize, gsConnectionString, 30)
 
-        If oReader.Read Then
-            Return oReader(0)
-        End If
+        Try
+            If oReader.Read Then
+                Return oReader(0)
+            End If
+        Finally
+            oReader.Close()
+        End Try
 
         Return 0
     End Function
@@ -1302,6 +1307,7 @@ Public Class frmMessages
         If oReader.Read Then
             nId = oReader("Id")
         End If
+        oReader.Close()
 
     End Sub
 
@@ -1380,6 +1386,13 @@ Public Class frmMessages
                         Try
 
                             Dim nVal16 As Int16 = ADOSupport.GetCleanShortValue(oDataRow(msNodeItem.Attributes("Caption").Value))
+                            Array.Copy(BitConverter.GetBytes(nVal16), 0, nInfo, nOffset, nItemSize)
+                        Catch ex As Exception
+                        End Try
+
+                    Case "USHORT"
+                        Try
+                            Dim nVal16 As UInt16 = ADOSupport.GetCleanUShortValue(oDataRow(msNodeItem.Attributes("Caption").Value))
                             Array.Copy(BitConverter.GetBytes(nVal16), 0, nInfo, nOffset, nItemSize)
                         Catch ex As Exception
                         End Try
