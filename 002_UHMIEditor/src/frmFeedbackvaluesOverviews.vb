@@ -185,7 +185,9 @@ Public Class frmFeedbackvaluesOverviews
         ' The splitter is stored as a fraction of the height (282 / 564 = 0.5). On load it is
         ' multiplied by the current height, so the split stays proportional after the form is
         ' resized.
-        SetUserRegistryValue("UHMI\Editor\FeedbackValuesOverviews", "SplitterDistance", CDbl(SplitContainer1.SplitterDistance / SplitContainer1.Height))
+        If SplitContainer1.Height > 0 Then
+            SetUserRegistryValue("UHMI\Editor\FeedbackValuesOverviews", "SplitterDistance", CDbl(SplitContainer1.SplitterDistance / SplitContainer1.Height))
+        End If
     End Sub
 
     Private Sub frmOverviews_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -69,7 +69,9 @@ Public Class frmMinMaxOverviews
 
         ' The splitter is stored as a fraction of the height so it scales with the window, for
         ' example 282 / 564 = 0.5, which restores as 300 in a 600 pixel tall container.
-        SetUserRegistryValue("UHMI\Editor\MinMaxOverviews", "SplitterDistance", CDbl(SplitContainer1.SplitterDistance) / CDbl(SplitContainer1.Height))
+        If SplitContainer1.Height > 0 Then
+            SetUserRegistryValue("UHMI\Editor\MinMaxOverviews", "SplitterDistance", CDbl(SplitContainer1.SplitterDistance) / CDbl(SplitContainer1.Height))
+        End If
 
     End Sub
 
@@ -266,8 +268,8 @@ Public Class frmMinMaxOverviews
     End Sub
 
     ''' <summary>
-    ''' Marks this screen's items deleted in dsItems as well; they reach the database only on the
-    ''' next items Update, which runs when a row in the items grid is validated.
+    ''' Marks this screen's items deleted in dsItems as well and writes them to the database before
+    ''' the screen row is removed.
     ''' </summary>
     Private Sub dgvScreens_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles dgvScreens.UserDeletingRow
 
@@ -275,11 +277,14 @@ Public Class frmMinMaxOverviews
 
             Dim nId As Integer = CInt(e.Row.Cells("Id").Value)
 
-            For Each oDataRow As DataRow In dsItems.Tables("Items").Rows
-                If oDataRow("MinMaxOverviewScreenID") = nId Then
+            For Each oDataRow As DataRow In dsItems.Tables("Items").Select("", "", DataViewRowState.CurrentRows)
+                If Not IsDBNull(oDataRow("MinMaxOverviewScreenID")) AndAlso oDataRow("MinMaxOverviewScreenID") = nId Then
                     oDataRow.Delete()
                 End If
             Next oDataRow
+            oSqlDataAdapterItems.Update(dsItems, "Items")
+            dsItems.AcceptChanges()
+            bItemsUpdatePending = False
 
         Catch exc As Exception
 

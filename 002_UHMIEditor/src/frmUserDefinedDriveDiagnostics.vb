@@ -266,8 +266,8 @@ Public Class frmUserDefinedDriveDiagnostics
     Next
     ' The splitter is stored as a fraction of the container height, so it scales when the window
     ' size changes. For example, 94 / 599 ≈ 0.157, which restores to about 126 at a height of 800.
-    FendaToCommon.RegistryFunctions.SetUserRegistryValue("UHMI\Editor\UserDefinedDriveDiagnostics", "SplitterDistance1", SplitContainer1.SplitterDistance / SplitContainer1.Height)
-    FendaToCommon.RegistryFunctions.SetUserRegistryValue("UHMI\Editor\UserDefinedDriveDiagnostics", "SplitterDistance2", SplitContainer2.SplitterDistance / SplitContainer2.Height)
+    If SplitContainer1.Height > 0 Then FendaToCommon.RegistryFunctions.SetUserRegistryValue("UHMI\Editor\UserDefinedDriveDiagnostics", "SplitterDistance1", SplitContainer1.SplitterDistance / SplitContainer1.Height)
+    If SplitContainer2.Height > 0 Then FendaToCommon.RegistryFunctions.SetUserRegistryValue("UHMI\Editor\UserDefinedDriveDiagnostics", "SplitterDistance2", SplitContainer2.SplitterDistance / SplitContainer2.Height)
   End Sub
 
   Private Sub frmUserDefinedDriveDiagnostics_Load(sender As Object, e As EventArgs) Handles MyBase.Load
