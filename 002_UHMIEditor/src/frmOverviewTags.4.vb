@@ -245,15 +245,21 @@ Partial Public Class frmOverviewTags
     End Function
 
     Private Sub GetSectionalControl()
+        Dim rrSet As SqlClient.SqlDataReader = Nothing
         Try
             ' Top 1 keeps the query small, since only the column schema is needed. On any failure
             ' the flag keeps its previous value (False unless set before).
-            Dim rrSet As SqlClient.SqlDataReader = ExecuteSQLWithReturn("Select Top 1 * From OverviewStatuses", UHMIEditorGlobal.gsConnectionString, 30)
+            rrSet = ExecuteSQLWithReturn("Select Top 1 * From OverviewStatuses", UHMIEditorGlobal.gsConnectionString, 30)
             Dim dt As DataTable = rrSet.GetSchemaTable
 
             m_bIncludesSectionalControl = IncludesColumn(dt, "OtherId")
         Catch ex As Exception
             'don't care
+        Finally
+            'clean up
+            If Not rrSet Is Nothing AndAlso Not rrSet.IsClosed Then
+                rrSet.Close()
+            End If
         End Try
     End Sub
 
