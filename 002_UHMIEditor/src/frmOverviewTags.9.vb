@@ -633,6 +633,7 @@ Partial Public Class frmOverviewTags
             Dim oDlg As New frmVerifyResults
             oDlg.txtResults.Text = "The following errors were encountered:" & vbCrLf & sResults
             oDlg.ShowDialog()
+            oDlg.Dispose()
         Else
             MsgBox("Verify successfull.")
         End If
