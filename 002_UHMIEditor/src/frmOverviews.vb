@@ -619,11 +619,12 @@ Public Class frmOverviews
             ' TOP 1 is enough because only the reader's schema is used, and that is the same for
             ' an empty table. If the query or schema read fails, both flags stay False and every
             ' optional column and parameter is left out.
-            Dim oReader As SqlClient.SqlDataReader = FendaToCommon.ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From OverviewColumns", gsConnectionString, 30)
-            Dim dt = oReader.GetSchemaTable()
+            Using oReader As SqlClient.SqlDataReader = FendaToCommon.ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From OverviewColumns", gsConnectionString, 30)
+                Dim dt = oReader.GetSchemaTable()
 
-            m_bIncludesRollCalibration = IncludesColumn(dt, "RollCalibration")
-            m_bIncludesSPAD = IncludesColumn(dt, "SPAD")
+                m_bIncludesRollCalibration = IncludesColumn(dt, "RollCalibration")
+                m_bIncludesSPAD = IncludesColumn(dt, "SPAD")
+            End Using
 
         Catch ex As Exception
         End Try
