@@ -53,6 +53,9 @@ Public Class frmPermissives
                     If oN2.PrevNode IsNot Nothing Then
                         oTreeNodePermissive = CType(oN2.PrevNode, TreeNodePermissive)
                         oN2.fdSortOrder = (oTreeNodePermissive.fdSortOrder + oN2.fdSortOrder) / 2
+                        ' No value fits between equal neighbours, so the screens are renumbered
+                        ' in tree order first.
+                        If oN2.fdSortOrder = oN1.fdSortOrder Then RenumberScreens(oTreeView)
                     Else
                         ' When oN2 is first in the list there is nothing above to take a midpoint
                         ' with. A tie at 0 goes to -1, and a positive tie at 4 is halved to 2.
@@ -76,6 +79,7 @@ Public Class frmPermissives
                     If oN1.PrevNode IsNot Nothing Then
                         oTreeNodePermissive = CType(oN1.PrevNode, TreeNodePermissive)
                         oN1.fdSortOrder = (oTreeNodePermissive.fdSortOrder + oN1.fdSortOrder) / 2
+                        If oN1.fdSortOrder = oN2.fdSortOrder Then RenumberScreens(oTreeView)
                     Else
                         If oN1.fdSortOrder = 0 Then
                             oN1.fdSortOrder = -1
@@ -100,16 +104,26 @@ Public Class frmPermissives
             oN2.fdSortOrder = fTemp
 
             sSQL = ""
-            sSQL &= "Update PermissiveScreens Set SortOrder=" & CStr(oN1.fdSortOrder) &
+            sSQL &= "Update PermissiveScreens Set SortOrder=" & oN1.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
                         " Where Id=" & CStr(oN1.nId)
             ' Both updates go to the server in one batch, separated by ';'.
-            sSQL &= ";Update PermissiveScreens Set SortOrder=" & CStr(oN2.fdSortOrder) &
+            sSQL &= ";Update PermissiveScreens Set SortOrder=" & oN2.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
                         " Where Id=" & CStr(oN2.nId)
             ' oMe is the shared form reference, because this nested class has no form instance of
-            ' its own. The text box shows oN1's new value.
-            oMe.txtSortOrder.Text = CStr(oN1.fdSortOrder)
+            ' its own. The text box shows the new value of whichever node is current.
+            If oMe.oTreeNodePermissiveCurrent IsNot Nothing Then oMe.txtSortOrder.Text = CStr(oMe.oTreeNodePermissiveCurrent.fdSortOrder)
             Call ExecuteSQL(sSQL, gsConnectionString)
 
+        End Sub
+        ''' <summary>
+        ''' Gives every screen its position in the tree as its sort value.
+        ''' </summary>
+        Private Shared Sub RenumberScreens(ByVal oTreeView As TreeView)
+            For Each oTreeNodeScreen As TreeNodePermissive In oTreeView.Nodes
+                oTreeNodeScreen.fdSortOrder = oTreeNodeScreen.Index
+                Call ExecuteSQL("Update PermissiveScreens Set SortOrder=" & CStr(oTreeNodeScreen.Index) &
+                                " Where Id=" & CStr(oTreeNodeScreen.nId), gsConnectionString)
+            Next
         End Sub
         ''' <summary>
         ''' The same swap for permissive nodes. Me.Parent must be the parent node that both nodes
@@ -190,11 +204,11 @@ Public Class frmPermissives
 
             Console.WriteLine("End SwapNodes: oN1.fdSortOrder=" & CStr(oN1.fdSortOrder) & ",oN2.fdSortOrder=" & CStr(oN2.fdSortOrder))
             sSQL = ""
-            sSQL &= "Update Permissives Set SortOrder=" & CStr(oN1.fdSortOrder) &
+            sSQL &= "Update Permissives Set SortOrder=" & oN1.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
                         " Where Id=" & CStr(oN1.nId)
-            sSQL &= ";Update Permissives Set SortOrder=" & CStr(oN2.fdSortOrder) &
+            sSQL &= ";Update Permissives Set SortOrder=" & oN2.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
                         " Where Id=" & CStr(oN2.nId)
-            oMe.txtSortOrder.Text = CStr(oN1.fdSortOrder)
+            If oMe.oTreeNodePermissiveCurrent IsNot Nothing Then oMe.txtSortOrder.Text = CStr(oMe.oTreeNodePermissiveCurrent.fdSortOrder)
 
             Call ExecuteSQL(sSQL, gsConnectionString)
 
@@ -251,7 +265,7 @@ Public Class frmPermissives
             End If
 
             sSQL = "Insert Permissives (Name, ServerId, ScreenId, ParentId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                       "," & Me.nScreenId & "," & CStr(nParentId) & "," & CStr(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
+                                       "," & Me.nScreenId & "," & CStr(nParentId) & "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
             oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
             If oDataReader.Read Then
                 oTreeNodePermissive = New TreeNodePermissive
@@ -263,6 +277,7 @@ Public Class frmPermissives
                 oTreeNodePermissive.fdSortOrder = fdSortOrder
                 Me.Nodes.Add(oTreeNodePermissive)
             End If
+            oDataReader.Close()
         End Sub
         ''' <summary>
         ''' The new sibling goes right after Me. Its sort value is the midpoint to the next sibling,
@@ -289,7 +304,7 @@ Public Class frmPermissives
                     fdSortOrder = (Me.fdSortOrder + oTreeNodePermissive.fdSortOrder) / 2
                 End If
                 sSQL = "Insert Permissives (Name, ServerId, ScreenId, ParentId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                           "," & Me.nScreenId & "," & CStr(Me.nParentId) & "," & CStr(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
+                                           "," & Me.nScreenId & "," & CStr(Me.nParentId) & "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
                 oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
                 If oDataReader.Read Then
                     oTreeNodePermissive = New TreeNodePermissive
@@ -312,7 +327,7 @@ Public Class frmPermissives
                     fdSortOrder = (Me.fdSortOrder + oTreeNodePermissive.fdSortOrder) / 2
                 End If
                 sSQL = "Insert PermissiveScreens (Name, ServerId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                           "," & CStr(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
+                                           "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
                 oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
                 If oDataReader.Read Then
                     oTreeNodePermissive = New TreeNodePermissive
@@ -326,6 +341,7 @@ Public Class frmPermissives
                     Me.TreeView.Nodes.Insert(nPosition, oTreeNodePermissive)
                 End If
             End If
+            oDataReader.Close()
         End Sub
         ''' <summary>
         ''' Copies the editor controls into this node and writes the node to the database. The
@@ -385,7 +401,7 @@ Public Class frmPermissives
                 sSQL &= "," & "IsBlank=" & IIf(bIsBlank, 1, 0) & ""
                 sSQL &= "," & "IsHeader=" & IIf(bIsHeader, 1, 0) & ""
                 sSQL &= "," & "ExternalHelp=" & IIf(bExternalHelp, 1, 0) & ""
-                sSQL &= ",SortOrder=" & CStr(fdSortOrder) & ""
+                sSQL &= ",SortOrder=" & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & ""
                 sSQL &= " Where Id=" & CStr(nId)
             Else
                 oMe.txtPermissiveName.Text = Strings.Left(oMe.txtPermissiveName.Text, 50)
@@ -396,7 +412,7 @@ Public Class frmPermissives
                     End If
                 End If
                 sSQL = "Update PermissiveScreens Set Name ='" & Replace(Text, "'", "''") & "'"
-                sSQL &= ",SortOrder=" & CStr(fdSortOrder) & ""
+                sSQL &= ",SortOrder=" & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & ""
                 sSQL &= " Where Id=" & CStr(nId)
             End If
             Try
@@ -567,7 +583,9 @@ Public Class frmPermissives
             Exit Sub
         End If
         ' Setting the name box fires TextChanged, which marks the form dirty.
-        txtPermissiveName.Text = e.Label
+        If e.Node Is oTreeNodePermissiveCurrent Then
+            txtPermissiveName.Text = e.Label
+        End If
 
         oTreeNodePermissive = CType(e.Node, TreeNodePermissive)
         If oTreeNodePermissive.eType = PermissiveRecordType.Permissive Then
@@ -809,6 +827,7 @@ Public Class frmPermissives
                 tvServers.Nodes.Add(oTreeNodePermissive)
                 Call BuildPermissiveList(oTreeNodePermissive.Nodes, oTreeNodePermissive.nId, 0)
             Loop
+            oDataReader.Close()
 
         Catch ex As Exception
             MsgBox(ex.ToString)
@@ -838,7 +857,7 @@ Public Class frmPermissives
         Try
             oDataReader = ExecuteSQLWithReturn("Select Top 1 * From Permissives", gsConnectionString, 30)
             oDataTable = oDataReader.GetSchemaTable
-            ' Errors inside the column loop are swallowed here and never reach the message below.
+            ' Errors inside the column loop are reported by the inner handler.
             Try
                 For Each oColumn In oDataTable.Rows
                     Select Case LCase(oColumn(0))
@@ -852,7 +871,7 @@ Public Class frmPermissives
                     End Select
                 Next
             Catch ex As Exception
-
+                MsgBox("Error trying to change SortOrder Column to type float:" & ex.ToString)
             End Try
         Catch exp As Exception
             MsgBox("Error trying to change SortOrder Column to type float:" & exp.ToString)
@@ -979,8 +998,7 @@ Public Class frmPermissives
     End Sub
 
     ''' <summary>
-    ''' The insert leaves SortOrder out, so the new row takes the column default. The node holds
-    ''' fdValue until a Save or a swap writes it.
+    ''' The insert stores fdValue as SortOrder, so the new screen sorts after the last one.
     ''' </summary>
     Private Sub btnAddScreen_Click(sender As System.Object, e As System.EventArgs) Handles btnAddScreen.Click
 
@@ -999,8 +1017,8 @@ Public Class frmPermissives
             fdValue = oTreeNodePermissive.fdSortOrder + 1
         End If
 
-        sSQL = "Insert PermissiveScreens (Name, ServerId) Values ('" & sText & "'," & gnServerId &
-                                       "); Select SCOPE_IDENTITY() As Id;"
+        sSQL = "Insert PermissiveScreens (Name, ServerId, SortOrder) Values ('" & sText & "'," & gnServerId &
+                                       "," & fdValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
         oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
         If oDataReader.Read Then
             oTreeNodePermissive = New TreeNodePermissive
@@ -1011,6 +1029,7 @@ Public Class frmPermissives
             oTreeNodePermissive.fdSortOrder = fdValue
             tvServers.Nodes.Add(oTreeNodePermissive)
         End If
+        oDataReader.Close()
 
     End Sub
 
@@ -1117,7 +1136,7 @@ Public Class frmPermissives
         goNonMdiMain.lblCurrentProgress.Visible = True
         goNonMdiMain.lblCurrentProgress.Text = "Paste"
 
-        If bStates Then
+        If bStates And Not (m_oCopyClass Is oTreeNodePermissiveCurrent) Then
             'First remove any existing states.
             sSQL = "[permissiveid]=" & CStr(oTreeNodePermissiveCurrent.nId)
             ' Select skips rows already marked deleted, and Delete marks these rows to be removed
