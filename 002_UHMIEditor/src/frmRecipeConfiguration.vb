@@ -162,6 +162,8 @@ Public Class frmRecipeConfiguration
                 End If
             Next
         Catch ex As Exception
+            btnAddDataColumn.Enabled = False
+            MsgBox("Error trying to read field names from Table SimpleRecipeData:" & ex.ToString)
         Finally
             If Not oDataReader Is Nothing AndAlso oDataReader.IsClosed = False Then oDataReader.Close()
         End Try
