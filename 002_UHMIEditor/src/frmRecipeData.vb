@@ -2,6 +2,7 @@ Public Class frmRecipeData
     Private oSqlDataAdapter As New SqlClient.SqlDataAdapter("Select * From SimpleRecipeData Where ServerId=" & gnServerId, gsConnectionString)
     Private oDataSet As New DataSet
     Private oFieldInfo As New SortedList(Of Integer, FieldInfo)
+    Private bSetupFailed As Boolean = False
 
     Public Class FieldInfo
         Public ColumnName As String
@@ -66,6 +67,8 @@ Public Class frmRecipeData
         Catch ex As Exception
             ' On failure the grid keeps whatever element columns were added before the error.
             FendaToCommon.CommonGlobal.LogToFile(ex.ToString)
+            bSetupFailed = True
+            MsgBox("The recipe element definitions could not be read.  Recipe data will not be loaded or saved.")
         Finally
             If (oDR IsNot Nothing) Then
                 If (oDR.IsClosed = False) Then
@@ -164,7 +167,11 @@ Public Class frmRecipeData
     Private Sub _Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         ' Must run before LoadData, which builds its commands from oFieldInfo.
         SetupGrid()
-        LoadData()
+        If bSetupFailed = False Then
+            LoadData()
+        Else
+            oDataGridView.Enabled = False
+        End If
     End Sub
 
     Private Sub _DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.DefaultValuesNeeded
