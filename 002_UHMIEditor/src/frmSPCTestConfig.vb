@@ -10,6 +10,7 @@ Public Class frmSPCTestConfig
     ''' gnServerId does not affect an open form.
     ''' </summary>
     Private oSqlDataAdapter As New SqlClient.SqlDataAdapter("Select * From SPCTestConfig Where ServerId=" & gnServerId, gsConnectionString)
+    Private ReadOnly nFormServerId As Integer = gnServerId
     Private oDataSet As New DataSet
     ''' <summary>
     ''' Set by ListChanged while the DataSet holds unsaved edits. Cleared only after a save has run.
@@ -175,7 +176,7 @@ Public Class frmSPCTestConfig
         LoadData()
     End Sub
     Private Sub _DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.DefaultValuesNeeded
-        e.Row.Cells("ServerId").Value = gnServerId
+        e.Row.Cells("ServerId").Value = nFormServerId
     End Sub
 
     Private Sub oBS_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles oBindingSource.ListChanged
