@@ -105,19 +105,23 @@ Public Class frmSelectSQLServer
         Dim connStr As String = ""
         Dim Server As String = cboServerList.Text
         Dim selText As String = cboAuthentication.Text
+        Dim csb As New SqlConnectionStringBuilder()
 
         ' A port is joined with a comma, e.g. ".\SQLExpress,25858". Any other choice leaves the
         ' string empty.
         Select Case selText
             Case "SQL Server Authentication"
                 ' No Database
-                connStr = "Data Source=" + Server & IIf(txtPortNumber.Text = "", "", "," + txtPortNumber.Text) & ";"
-                connStr += " User ID=" + txtUserName.Text + "; Password=" + txtPassword.Text + ";"
+                csb.DataSource = Server & IIf(txtPortNumber.Text = "", "", "," + txtPortNumber.Text)
+                csb.UserID = txtUserName.Text
+                csb.Password = txtPassword.Text
+                connStr = csb.ConnectionString
 
             Case "Windows Authentication"
                 ' No Database
-                connStr = "Data Source=" + Server & IIf(txtPortNumber.Text = "", "", "," + txtPortNumber.Text) & ";"
-                connStr += "Integrated Security=SSPI;"
+                csb.DataSource = Server & IIf(txtPortNumber.Text = "", "", "," + txtPortNumber.Text)
+                csb.IntegratedSecurity = True
+                connStr = csb.ConnectionString
 
             Case Else
         End Select
@@ -143,13 +147,14 @@ Public Class frmSelectSQLServer
 
             ' Create and connect to the initial connection
             Dim connStr As String = txtConnectionString.Text
-            Dim sqlConn As New SqlConnection(connStr)
+            Using sqlConn As New SqlConnection(connStr)
 
-            ' Test connection and populate databases
-            Dim databases As DataTable
-            sqlConn.Open()
-            databases = sqlConn.GetSchema("Databases")
-            sqlConn.Close()
+                ' Test connection and populate databases
+                Dim databases As DataTable
+                sqlConn.Open()
+                databases = sqlConn.GetSchema("Databases")
+                sqlConn.Close()
+            End Using
             ' OK is enabled only if both the open and the schema query succeed. Any exception
             ' leaves it off.
             btnOK.Enabled = True
