@@ -44,6 +44,7 @@ Public Class frmSelectServer
             If oSqlDataReader.Read Then
                 oTreeNodeGroup.nId = oSqlDataReader.Item("Id")
             End If
+            oSqlDataReader.Close()
             Nodes.Add(oTreeNodeGroup)
         End Sub
         ''' <summary>
@@ -73,6 +74,7 @@ Public Class frmSelectServer
                 oTreeNodeServer.sSnapshotDir = ADOSupport.GetCleanValue(oSqlDataReader.Item("SnapshotDirectory"))
                 oTreeNodeServer.nEventCount = ADOSupport.GetCleanIntegerValue(oSqlDataReader.Item("EventHistoryCount"))
             End If
+            oSqlDataReader.Close()
             Nodes.Add(oTreeNodeServer)
         End Sub
         ''' <summary>
@@ -341,6 +343,7 @@ Public Class frmSelectServer
             If oReader.Read Then
                 nParent = oReader.Item("Id")
             End If
+            oReader.Close()
             Dim oTreeNodeServer As TreeNodeServer
             oTreeNodeServer = New TreeNodeServer
             oTreeNodeServer.bTopNode = True
