@@ -15,6 +15,7 @@ Public Class frmTimeOfDayPopup
             ' Duplicate times are not rejected.
             lstTimes.Items.Add(Dlg.DateTimePicker1.Value.ToString("HH:mm:ss"))
         End If
+        Dlg.Dispose()
     End Sub
     Private Sub btnRemoveTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveTime.Click
         If lstTimes.SelectedIndex = -1 Then
