@@ -119,12 +119,12 @@ Public Class ConfigurationScreenTests
             frm = Reopen(Of UHMIEditor.frmLiveCurves)(oUi, frm, "Live Curves", "Live Curves")
             SelectScreen(frm)
             Assert.Equal("Live Curves in Press", frm.lblLiveCurves.Text)
-            AddRow(frm, "dgvLiveCurves", "oBSLiveCurves", "dgvLiveCurves_DefaultValuesNeeded", "dgvLiveCurves_RowValidated", "Name", "Force")
+            AddRow(frm, "dgvLiveCurves", "oBSLiveCurves", "dgvLiveCurves_DefaultValuesNeeded", "dgvLiveCurves_RowValidated", "Name", "Force", "XMin", 0.1)
             frm = Reopen(Of UHMIEditor.frmLiveCurves)(oUi, frm, "Live Curves", "Live Curves")
             SelectScreen(frm)
             Assert.Equal("References in Force", frm.lblLiveCurveReferences.Text)
             AddRow(frm, "dgvLiveCurveReferences", "oBSLiveCurveReferences", "dgvLiveCurveReferences_DefaultValuesNeeded", "dgvLiveCurveReferences_RowValidated", "XReference", "X_POS", "YReference", "Y_FORCE")
-            Assert.Equal("Force", Ui.Sql(sConnection, "Select c.Name From LiveCurves c Inner Join LiveCurveScreens s On s.Id = c.LiveCurveScreenId Where s.Name = 'Press' And c.Interval = 1000"))
+            Assert.Equal("Force", Ui.Sql(sConnection, "Select c.Name From LiveCurves c Inner Join LiveCurveScreens s On s.Id = c.LiveCurveScreenId Where s.Name = 'Press' And c.Interval = 1000 And c.XMin = 0.1"))
             Assert.Equal("Y_FORCE", Ui.Sql(sConnection, "Select r.YReference From LiveCurveReferences r Inner Join LiveCurves c On c.Id = r.LiveCurveId Where c.Name = 'Force'"))
         End Using
     End Sub
@@ -191,7 +191,13 @@ Public Class ConfigurationScreenTests
         Using oUi As New Ui
             LogInAsAdmin(oUi)
             Dim sConnection As String = oUi.StartOnNewDatabase(oSql)
+            ' This server's Admin user without the Admin right gets it; another server's stays as it is.
+            Dim oEncryption As New FendaToCommon.Security.Encryption()
+            For Each nServerId As Integer In {gnServerId, gnServerId + 1}
+                Ui.Sql(sConnection, "Insert Users (ServerId, UserName, PasswordHash, RightsBitMask) Values (" & nServerId & ", 'Admin', '" & oEncryption.MD5Hash("default") & "', " & (nServerId - gnServerId) & ")")
+            Next
             oUi.Click("Users", "Manage")
+            Assert.Equal(1, Ui.Sql(sConnection, "Select RightsBitMask From Users Where ServerId = " & gnServerId + 1))
             Dim frm = oUi.Screen(Of UHMIEditor.frmUsers)("Users")
             Assert.False(frm.dgvUserList.ReadOnly)
             AddRow(frm, "dgvUsers", "oBSUsers", "dgvUser_DefaultValuesNeeded", "dgvUsers_RowValidated", "Name", "Operator", "Bit", 1)
@@ -199,7 +205,6 @@ Public Class ConfigurationScreenTests
             AnswerNewPassword(oUi, {"default", "secret", "secret"})
             ChangePassword(frm, 0)
 
-            Dim oEncryption As New FendaToCommon.Security.Encryption()
             frm = Reopen(Of UHMIEditor.frmUsers)(oUi, frm, "Users", "Users", "Manage")
             Assert.Equal(oEncryption.MD5Hash("secret"), CType(frm.oBSUserList(0), DataRowView)("PasswordHash"))
             Assert.Equal(1, Ui.Sql(sConnection, "Select Bit From UserRights Where Name = 'Operator' And ServerId = " & gnServerId))

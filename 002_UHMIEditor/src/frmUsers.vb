@@ -182,6 +182,10 @@ Public Class frmUsers
 
     Private Sub frmOverviews_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
 
+        If Not Me.RecreatingHandle AndAlso UHMIControls.Login.goLoginChanged IsNot Nothing AndAlso UHMIControls.Login.goLoginChanged.Target Is Me Then
+            UHMIControls.Login.goLoginChanged = Nothing
+        End If
+
         For nColumn As Integer = 0 To dgvUsers.Columns.Count - 1
             SetUserRegistryValue("UHMI\Editor\Users", "dgvUsers" & nColumn, dgvUsers.Columns(nColumn).Width)
         Next
@@ -197,11 +201,15 @@ Public Class frmUsers
         Dim oSqlDataReader As SqlClient.SqlDataReader
 
         oSqlDataReader = ExecuteSQLWithReturn("Select * From Users Where ServerId=" & UHMIEditorGlobal.gnServerId, UHMIEditorGlobal.gsConnectionString, 30)
-        Do While oSqlDataReader.Read
-            If (oSqlDataReader("RightsBitMask") And 2 ^ nAdminBitPos) > 0 Then
-                Return True
-            End If
-        Loop
+        Try
+            Do While oSqlDataReader.Read
+                If (oSqlDataReader("RightsBitMask") And 2 ^ nAdminBitPos) > 0 Then
+                    Return True
+                End If
+            Loop
+        Finally
+            oSqlDataReader.Close()
+        End Try
         Return False
 
     End Function
@@ -213,13 +221,17 @@ Public Class frmUsers
         Dim i As Integer = 0
 
         oSqlDataReader = ExecuteSQLWithReturn("Select * From UserRights Where ServerId=" & UHMIEditorGlobal.gnServerId & " Order By Bit", UHMIEditorGlobal.gsConnectionString, 30)
-        Do While oSqlDataReader.Read
-            bUsedBits(oSqlDataReader("Bit")) = True
-            If oSqlDataReader("Name") = "Admin" Then
-                nAdminBitPos = oSqlDataReader("Bit")
-                Exit Do
-            End If
-        Loop
+        Try
+            Do While oSqlDataReader.Read
+                bUsedBits(oSqlDataReader("Bit")) = True
+                If oSqlDataReader("Name") = "Admin" Then
+                    nAdminBitPos = oSqlDataReader("Bit")
+                    Exit Do
+                End If
+            Loop
+        Finally
+            oSqlDataReader.Close()
+        End Try
 
         If nAdminBitPos = -1 Then
             For i = 0 To 31
@@ -242,7 +254,7 @@ Public Class frmUsers
         If AdminUserExists(nAdminBitPos) = False Then
             Try
                 Dim oEncryption As New FendaToCommon.Security.Encryption()
-                Dim nRowsAffected As Integer = ExecuteSQLWithRowsAffected("UPDATE [Users] Set [RightsBitMask] = [RightsBitMask] + " & 2 ^ nAdminBitPos & " Where UserName='Admin'", UHMIEditorGlobal.gsConnectionString)
+                Dim nRowsAffected As Integer = ExecuteSQLWithRowsAffected("UPDATE [Users] Set [RightsBitMask] = [RightsBitMask] | " & 2 ^ nAdminBitPos & " Where UserName='Admin' And ServerId=" & UHMIEditorGlobal.gnServerId, UHMIEditorGlobal.gsConnectionString)
                 If nRowsAffected = 0 Then
                     ExecuteSQL("INSERT INTO [Users] ([ServerId], [UserName], [PasswordHash], [RightsBitMask]) VALUES (" & UHMIEditorGlobal.gnServerId & ", 'Admin', '" & oEncryption.MD5Hash("default") & "', " & 2 ^ nAdminBitPos & ")", UHMIEditorGlobal.gsConnectionString)
                     MsgBox("User: 'Admin' Password: 'default' inserted.")
@@ -290,7 +302,7 @@ Public Class frmUsers
 
     Private Sub dgvUserList_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvUserList.CellClick
 
-        If dgvUserList.ReadOnly Then
+        If dgvUserList.ReadOnly OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then
             Exit Sub
         End If
 
