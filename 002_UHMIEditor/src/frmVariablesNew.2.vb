@@ -30,10 +30,11 @@ Partial Public Class frmVariablesNew
     ''' </summary>
     Private Sub IncludesColumn(sColumnName As String)
         Try
-            Dim oReader As SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Variables", gsConnectionString, 30)
-            Dim oDT As DataTable = oReader.GetSchemaTable()
-            m_bIncludesEventFlags = IncludesColumn(oDT, "EventFlags")
-            m_bIncludesEventClassMask = IncludesColumn(oDT, "EventClassMask")
+            Using oReader As SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Variables", gsConnectionString, 30)
+                Dim oDT As DataTable = oReader.GetSchemaTable()
+                m_bIncludesEventFlags = IncludesColumn(oDT, "EventFlags")
+                m_bIncludesEventClassMask = IncludesColumn(oDT, "EventClassMask")
+            End Using
         Catch ex As Exception
 
         End Try
@@ -49,10 +50,10 @@ Partial Public Class frmVariablesNew
                 Dim oMessageInfo As New MessageInfo
                 oMessageInfo.InputSize = ADOSupport.GetCleanIntegerValue(r("InputSize"))
                 oMessageInfo.OutputSize = ADOSupport.GetCleanIntegerValue(r("OutputSize"))
-                ' ReDim takes an upper bound, so an InputSize of 4 gives 33 entries, indices 0 to
-                ' 32.
-                ReDim Preserve oMessageInfo.InputBitInUse(oMessageInfo.InputSize * 8)
-                ReDim Preserve oMessageInfo.OutputBitInUse(oMessageInfo.OutputSize * 8)
+                ' ReDim takes an upper bound, so an InputSize of 4 gives 32 entries, indices 0 to
+                ' 31.
+                ReDim Preserve oMessageInfo.InputBitInUse(oMessageInfo.InputSize * 8 - 1)
+                ReDim Preserve oMessageInfo.OutputBitInUse(oMessageInfo.OutputSize * 8 - 1)
                 oMessageInfoList.Add(r("Id"), oMessageInfo)
             End If
         Next
