@@ -8,6 +8,8 @@ Partial Public Class frmVariablesNew
 
 #Region "Declarations"
 
+    ' True while a child is clearing its parent's check, so the parent does not clear its children.
+    Private m_bUncheckingParent As Boolean = False
 
 #End Region
 
@@ -292,8 +294,8 @@ Partial Public Class frmVariablesNew
         Dim oReader As SqlDataReader = Nothing
 
         Try
-            ' Each item carries the class's BitNumber as its value. Any error is swallowed, which
-            ' can leave the list empty or only partly filled.
+            ' Each item carries the class's BitNumber as its value. Any error is reported to the
+            ' user, and the list may be left empty or only partly filled.
             oReader = ADOSupport.ExecuteSQLWithReturn("Select * From EventClasses Where ServerId=" & UHMIEditorGlobal.gnServerId, UHMIEditorGlobal.gsConnectionString, 30)
 
             While oReader.Read
@@ -301,6 +303,7 @@ Partial Public Class frmVariablesNew
             End While
 
         Catch ex As Exception
+            MsgBox("Unable to load the event classes: " & ex.Message)
 
         Finally
             ' The reader is closed on both the success and the error path.
@@ -444,14 +447,17 @@ Partial Public Class frmVariablesNew
     Private Sub tvUHMITags_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvUHMITags.AfterCheck
         ' If we uncheck a child make sure the parent is also unchecked
         Dim oTreeNode As TreeNodeVariable = CType(e.Node, TreeNodeVariable)
+        Dim bFromChild As Boolean = m_bUncheckingParent
 
         ' Clearing the parent raises AfterCheck for the parent as well.
         If Not oTreeNode.Checked AndAlso Not oTreeNode.Parent Is Nothing AndAlso oTreeNode.Parent.Checked Then
+            m_bUncheckingParent = True
             oTreeNode.Parent.Checked = False
+            m_bUncheckingParent = bFromChild
         End If
 
         ' If its a group, we also want to check/uncheck all children
-        If oTreeNode.eType = VariableRecordType.VariableGroup Or oTreeNode.eType = VariableRecordType.VariableRoot Then
+        If (oTreeNode.eType = VariableRecordType.VariableGroup Or oTreeNode.eType = VariableRecordType.VariableRoot) AndAlso Not bFromChild Then
             ' Setting each child's Checked raises AfterCheck for that child, so a check on a group
             ' spreads to every descendant. Every child node must be a TreeNodeVariable, or the
             ' loop cast fails.
