@@ -580,6 +580,7 @@ Public Class frmPermissives
         Dim oTreeNodePermissive As TreeNodePermissive
 
         If e.Label = "" Then
+            e.CancelEdit = True
             Exit Sub
         End If
         ' Setting the name box fires TextChanged, which marks the form dirty.
@@ -601,13 +602,13 @@ Public Class frmPermissives
 
     End Sub
     ''' <summary>
-    ''' Nothing is shown until a first right-click on a node has built the menu.
+    ''' Nothing is shown off a node, or until a first right-click on a node has built the menu.
     ''' </summary>
     Private Sub tvServers_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles tvServers.MouseUp
         Dim oControl As Control
         If e.Button = Windows.Forms.MouseButtons.Right Then
             oControl = CType(sender, Control)
-            If m_oPopupMenu IsNot Nothing Then
+            If m_oPopupMenu IsNot Nothing AndAlso tvServers.GetNodeAt(e.X, e.Y) IsNot Nothing Then
                 m_oPopupMenu.TrackPopup(oControl.PointToScreen(New Point(e.X, e.Y)))
             End If
         End If

@@ -229,6 +229,7 @@ Public Class frmSelectServer
         ' A cancelled edit gives a Label of Nothing, which VB treats as equal to "", so both
         ' cancelled and emptied edits leave the name unchanged.
         If e.Label = "" Then
+            e.CancelEdit = True
             Exit Sub
         End If
         ' The new name is copied into the name box so a later Save of the current node writes this
@@ -255,9 +256,9 @@ Public Class frmSelectServer
     Private Sub tvServers_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvServers.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim oControl As Control = CType(sender, Control)
-            ' Nothing is shown until some node has been right-clicked, because the menu is only
-            ' created then.
-            If Not m_oPopupMenu Is Nothing Then
+            ' Nothing is shown off a node, or until some node has been right-clicked, because the
+            ' menu is only created then.
+            If Not m_oPopupMenu Is Nothing AndAlso tvServers.GetNodeAt(e.X, e.Y) IsNot Nothing Then
                 m_oPopupMenu.TrackPopup(oControl.PointToScreen(New Point(e.X, e.Y)))
             End If
         End If

@@ -184,9 +184,9 @@ Partial Public Class frmVariablesNew
     Private Sub dgvUHMITags_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvUHMITags.CellValueChanged
 
         If dgvUHMITags.Columns(e.ColumnIndex).Name = "InputOutput" Or dgvUHMITags.Columns(e.ColumnIndex).Name = "MessageId" Or dgvUHMITags.Columns(e.ColumnIndex).Name = "DataTypeId" Then
-            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("ByteOffset").DisplayIndex, e.RowIndex)
-            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("BitOffset").DisplayIndex, e.RowIndex)
-            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("MessageId").DisplayIndex, e.RowIndex)
+            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("ByteOffset").Index, e.RowIndex)
+            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("BitOffset").Index, e.RowIndex)
+            dgvUHMITags.InvalidateCell(dgvUHMITags.Columns("MessageId").Index, e.RowIndex)
         ElseIf dgvUHMITags.Columns(e.ColumnIndex).Name = "Name" Then
 
             ' A rename in the grid is copied to the matching child node in the tree. The new-row
@@ -368,7 +368,10 @@ Partial Public Class frmVariablesNew
 
         ' An edit that is cancelled leaves e.Label as Nothing, and Nothing = "" is True in VB, so
         ' both a cancel and an empty name leave the row unchanged.
-        If e.Label = "" Then Exit Sub
+        If e.Label = "" Then
+            e.CancelEdit = True
+            Exit Sub
+        End If
 
         txtVariableName.Text = e.Label
 
@@ -423,7 +426,7 @@ Partial Public Class frmVariablesNew
                 ' The node under the cursor becomes the selection before the menu opens.
                 tvUHMITags.SelectedNode = tvUHMITags.GetNodeAt(e.X, e.Y)
                 Dim oTreeView As Control = CType(sender, Control)
-                If m_oPopupMenu IsNot Nothing Then
+                If m_oPopupMenu IsNot Nothing AndAlso tvUHMITags.GetNodeAt(e.X, e.Y) IsNot Nothing Then
                     m_oPopupMenu.TrackPopup(oTreeView.PointToScreen(New Point(e.X, e.Y)))
                 End If
             End If
@@ -470,6 +473,7 @@ Partial Public Class frmVariablesNew
         While oSqlDataReader.Read
             cboControl.Items.Add(New ListItemWithId(oSqlDataReader("Name"), oSqlDataReader("Id")))
         End While
+        oSqlDataReader.Close()
 
     End Sub
 
@@ -482,6 +486,7 @@ Partial Public Class frmVariablesNew
         While oSqlDataReader.Read
             cboControl.Items.Add(New ListItemWithId(oSqlDataReader("Name"), oSqlDataReader("Id")))
         End While
+        oSqlDataReader.Close()
 
     End Sub
 
@@ -495,6 +500,7 @@ Partial Public Class frmVariablesNew
         While oSqlDataReader.Read
             cboControl.Items.Add(New ListItemWithId(oSqlDataReader("Name"), oSqlDataReader("Id")))
         End While
+        oSqlDataReader.Close()
 
     End Sub
 
@@ -520,6 +526,7 @@ Partial Public Class frmVariablesNew
         While oSqlDataReader.Read
             cboControl.Items.Add(New ListItemWithId(oSqlDataReader("Name"), oSqlDataReader("Id")))
         End While
+        oSqlDataReader.Close()
     End Sub
 
     ''' <summary>
