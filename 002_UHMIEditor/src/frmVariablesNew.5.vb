@@ -740,11 +740,12 @@ Partial Public Class frmVariablesNew
         'Avoid clearing the search tree twice if called from MenuOnSearch with an empty search string.
         Me.m_bDontClearSearch = False
 
-        ' The view gets clones of oTagArray, never the nodes themselves, so clearing it never
-        ' loses the full list; oTagArray must hold at least one node for Nodes(0) below.
+        ' The view gets the nodes of oTagArray themselves, so edits made outside search reach the
+        ' full list; clearing the view only detaches them, and oTagArray still holds them.
+        ' oTagArray must hold at least one node for Nodes(0) below.
         tvUHMITags.Nodes.Clear()
         For Each oTreeNode As TreeNode In oTagArray
-            tvUHMITags.Nodes.Add(oTreeNode.Clone)
+            tvUHMITags.Nodes.Add(oTreeNode)
         Next
         tvUHMITags.Nodes(0).Expand()
 
