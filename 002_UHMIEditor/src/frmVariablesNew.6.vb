@@ -464,13 +464,20 @@ Partial Public Class frmVariablesNew
             nParent = oGroupListItem.Id
             oDataRow.Item("Parent") = nParent
 
-            ' The node is detached from its old parent before it is added to the target.
+            ' The node is detached from its old parent before it is added to the target. While a
+            ' search is active the full-tree counterpart is the node that is moved.
             DirectCast(Parent, TreeNodeVariable).Nodes.RemoveAt(Index)
+            Dim oMoveNode As TreeNodeVariable = Me
+            If oMe.bSearchActive Then
+                oMoveNode = oOriginalTreeNode
+                oMoveNode.nParent = nParent
+                oMoveNode.Remove()
+            End If
 
             ' Variables simply go last. Groups are placed after the last existing group with that
             ' group's sort order plus one, or 0 if the target has no groups.
             If eType = VariableRecordType.Variable Then
-                oGroupListItem.oTreeNode.Nodes.Add(Me)
+                oGroupListItem.oTreeNode.Nodes.Add(oMoveNode)
             Else
                 Dim fdNewNodeSortOrder As Double
                 'Add the treenode as the last VariableGroup type node.  There may be Variable type nodes after it
@@ -491,6 +498,7 @@ Partial Public Class frmVariablesNew
                 End If
 
                 fdSortOrder = fdNewNodeSortOrder
+                oMoveNode.fdSortOrder = fdNewNodeSortOrder
                 oDataRow.Item("SortOrder") = fdNewNodeSortOrder
 
                 If oGroupListItem.oTreeNode.Nodes.Count > 0 Then
@@ -503,12 +511,12 @@ Partial Public Class frmVariablesNew
                         End If
                     Next
                     If oInsertNode Is Nothing Then
-                        oGroupListItem.oTreeNode.Nodes.Insert(oGroupListItem.oTreeNode.Nodes(oGroupListItem.oTreeNode.Nodes.Count - 1).Index + 1, Me)
+                        oGroupListItem.oTreeNode.Nodes.Insert(oGroupListItem.oTreeNode.Nodes(oGroupListItem.oTreeNode.Nodes.Count - 1).Index + 1, oMoveNode)
                     Else
-                        oGroupListItem.oTreeNode.Nodes.Insert(oInsertNode.Index, Me)
+                        oGroupListItem.oTreeNode.Nodes.Insert(oInsertNode.Index, oMoveNode)
                     End If
                 Else
-                    oGroupListItem.oTreeNode.Nodes.Add(Me)
+                    oGroupListItem.oTreeNode.Nodes.Add(oMoveNode)
                 End If
 
             End If
@@ -567,7 +575,7 @@ Partial Public Class frmVariablesNew
             Dim strToBeDeleted As String
             ' GetNodeCount(False) counts direct children only. While a search is active the
             ' visible children may be fewer than the stored ones.
-            If GetNodeCount(False) > 0 Then
+            If GetNodeCount(False) > 0 Or (oMe.bSearchActive AndAlso oOriginalTreeNode.GetNodeCount(False) > 0) Then
                 If oMe.bSearchActive Then
                     strToBeDeleted = "This item has children.  Since there is a search active, it is possible that you CANNOT see all the nodes.  Delete this item and all children even if not visible?  (NOT RECOMMENDED)"
                 Else
