@@ -10,8 +10,10 @@ Partial Public Class frmVariablesNew : Inherits System.Windows.Forms.Form
         ' component disposal throws.
         Try
             ' The grid is unbound first so it stops following its data source before the container
-            ' disposes the components; this runs whether or not disposing is True.
-            Me.dgvUHMITags.DataSource = Nothing
+            ' disposes the components; this runs only on an explicit Dispose, not from the finalizer.
+            If disposing Then
+                Me.dgvUHMITags.DataSource = Nothing
+            End If
             ' components stays Nothing when the designer created no container-owned components.
             ' Components are released only on an explicit Dispose, not from the finalizer path.
             If disposing AndAlso components IsNot Nothing Then
