@@ -96,6 +96,7 @@ Public Class frmVerify
             (lstInvalidDatatype.Items.Count = 0) Then
         chkDupVars.BackColor = Color.LightGreen
       Else
+        chkDupVars.ResetBackColor()
         chkDupVars.Checked = False
       End If
 
@@ -104,6 +105,11 @@ Public Class frmVerify
       ' We do like information so we can validate that the variable names used in the
       ' message are contained with the message as an input, output or result variable.
       VerifySupport.VerifyMessages(prbVerify, TabPage2, lstMessageEmpty, VerifyInfo)
+    End If
+    If ReportFile IsNot Nothing Then
+      ReportFile.Close()
+      ReportFile.Dispose()
+      ReportFile = Nothing
     End If
     ' Reset progress bar information.
     prbVerify.Value = 100
@@ -153,6 +159,7 @@ Public Class frmVerify
       ' Display the dialog.
       If (.ShowDialog() = Windows.Forms.DialogResult.OK) Then
         ' Open file for output
+        If ReportFile IsNot Nothing Then ReportFile.Dispose()
         ReportFile = New System.IO.StreamWriter(.FileName)
 
         ReportFile.WriteLine("Verify Report for: " & LogSource)
