@@ -5,7 +5,7 @@ Namespace FendaToCommon
     ''' (DBNull or Nothing) gives the type's empty value: "" for text, -1 for an id, 0 for numbers,
     ''' False for flags. An empty string counts as NULL for the numeric conversions. Any other value
     ''' goes through VB's conversion and throws when it cannot be converted, as the import code
-    ''' expects (frmImportFullGenericCSV.6.vb skips a value that fails).
+    ''' expects (frmImportFullGenericCSV.Messages.vb skips a value that fails).
     ''' </summary>
     Public Module ADOSupport
 

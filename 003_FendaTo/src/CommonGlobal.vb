@@ -10,7 +10,7 @@ Namespace FendaToCommon
         ''' <summary>
         ''' Kinds of word on a user-defined drive diagnostics screen, as stored in
         ''' UserDefinedDriveDiagnosticsScreenWords.Type: the import accepts exactly 1, 16, 32 and 255
-        ''' (frmImportFullGenericCSV.7.vb, "Type must be 1, 16, 32, or 255").
+        ''' (frmImportFullGenericCSV.OverviewScreensAndTrends.vb, "Type must be 1, 16, 32, or 255").
         ''' </summary>
         Public Enum UserDefinedWordType
             Bit = 1
@@ -126,7 +126,7 @@ Namespace FendaToCommon
     End Class
 
     ''' <summary>
-    ''' Messages.RecordType as the message import (frmImportFullGenericCSV.6.vb) writes it. The
+    ''' Messages.RecordType as the message import (frmImportFullGenericCSV.Messages.vb) writes it. The
     ''' export (frmExportFullGenericCSV.vb) turns MessageTypeEnum back into the same names, so each
     ''' member equals its MessageTypeEnum twin. The numbers follow the export's order, with 2 for
     ''' EthernetIP: frmMessages.vb opens interface 2 as "OUTPUT (2)" and gives it the Logix

@@ -2,7 +2,7 @@ Namespace FendaTo.UHMIControls
 
     ''' <summary>
     ''' Drive status types of a caption pushbutton column. Each value is the OverviewDriveInfo.FaultType
-    ''' the overview editor stores for that model (frmOverviewTags.6.vb: ".Net Custom" 5, "DCS800" 3,
+    ''' the overview editor stores for that model (frmOverviewTags.Save.vb: ".Net Custom" 5, "DCS800" 3,
     ''' ...; "None" 0; "Events" has no case of its own and is stored as 1, the list order of
     ''' DriveType.DriveTypeEnum in frmExportFullGenericCSV.vb).
     ''' </summary>
