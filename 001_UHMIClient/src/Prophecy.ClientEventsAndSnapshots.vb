@@ -72,16 +72,16 @@ Partial Friend Class Prophecy
                 oSetClientEvent.bTagName(nTagIndex, nCharIndex) = 0
             End If
             ' Every tag is requested with the same type code and an 8-byte size at offset 0.
-            oSetClientEvent.nDataType(nTagIndex) = &H40
+            oSetClientEvent.nDataType(nTagIndex) = UHMI.Tag.DataType.DoubleFloatingPoint
             oSetClientEvent.nOffset(nTagIndex) = 0
             oSetClientEvent.nSize(nTagIndex) = 8
         Next
 
         'Calculates packet size and type.
-        nPacketSize = 290 + nTagQuantity * (ProphecyTagNameLength + 6)
+        nPacketSize = ProphecySetClientEventRqstLength + nTagQuantity * (ProphecyTagNameLength + 6)
         ' At the 601-tag cap this is 34 + 601 * 8 = 4842.
-        nPacketLength = 34 + nTagQuantity * 8
-        nPacketType = &H41S
+        nPacketLength = ProphecySetClientEventRecvLength + nTagQuantity * 8
+        nPacketType = ProphecySetClientEventRequest
         'Sends packet and returns the tag quantity if all goes well.
         If ProphecyRequest(oSetClientEvent.ToByteArray, oSetClientEvent.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oSetClientEvent.FunctionStatus(bMsgBuffer)
@@ -95,8 +95,6 @@ Partial Friend Class Prophecy
                 ' SortedList.Add throws on a duplicate key, so an existing registration for this
                 ' id is removed first and the new delegate replaces it.
                 If oIndex >= 0 Then
-                    Dim oEventHandler As UHMI.ClientEventScaledDelegate = oClientEventScaledList.GetByIndex(oIndex)
-                    oEventHandler = Nothing
                     oClientEventScaledList.Remove(lEventId)
                 End If
 
@@ -121,7 +119,6 @@ Partial Friend Class Prophecy
         'Builds command packet header.
         'Sends command packet.
 
-        Dim nClientEventDelegate As [Delegate]
         Dim nIndex As Integer
 
         Dim nPacketSize As Short
@@ -132,8 +129,6 @@ Partial Friend Class Prophecy
 
         nIndex = oClientEventRawList.IndexOfKey(lEventId)
         If nIndex >= 0 Then
-            nClientEventDelegate = oClientEventRawList.GetByIndex(nIndex)
-            nClientEventDelegate = Nothing
             SyncLock oClientEventRawList
                 oClientEventRawList.Remove(lEventId)
                 ' Dropping the timer when no events remain stops polling. Setting it to Nothing lets
@@ -146,8 +141,6 @@ Partial Friend Class Prophecy
         Else
             nIndex = oClientEventScaledList.IndexOfKey(lEventId)
             If nIndex >= 0 Then
-                nClientEventDelegate = oClientEventScaledList.GetByIndex(nIndex)
-                nClientEventDelegate = Nothing
                 SyncLock oClientEventScaledList
                     oClientEventScaledList.Remove(lEventId)
                     If oClientEventScaledList.Count = 0 Then
@@ -161,9 +154,9 @@ Partial Friend Class Prophecy
         Dim oCancelClientEvent As New ProphecyCancelClientEvent
         oCancelClientEvent.lEventId = lEventId
 
-        nPacketSize = 32
-        nPacketLength = 32
-        nPacketType = &H42S
+        nPacketSize = ProphecyCancelClientEventRqstLength
+        nPacketLength = ProphecyCancelClientEventRecvLength
+        nPacketType = ProphecyCancelClientEventRequest
         If ProphecyRequest(oCancelClientEvent.ToByteArray, oCancelClientEvent.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oCancelClientEvent.FunctionStatus(bMsgBuffer)
         End If
@@ -189,9 +182,9 @@ Partial Friend Class Prophecy
         ClearFunctionStatus()
         Dim oClientEvent As New ProphecyGetClientEvent
         ' The expected response grows 16 bytes per value slot; 10 slots give 46 + 10 * 16 = 206.
-        nPacketSize = 46 + lTagValue.Length * ProphecySystemNameLength
-        nPacketLength = 28
-        nPacketType = &H43S
+        nPacketSize = ProphecyGetClientEventRecvLength + lTagValue.Length * 16
+        nPacketLength = ProphecyGetClientEventRqstLength
+        nPacketType = ProphecyGetClientEventRequest
         ' The fixed 28 is passed before the computed size here, the reverse of the order used by
         ' SetClientEventScaled.
         If ProphecyRequest(oClientEvent.ToByteArray, oClientEvent.Header, nPacketLength, nPacketSize, nPacketType, 5000) > 0 Then
@@ -199,7 +192,7 @@ Partial Friend Class Prophecy
             lFunctionStatus = oClientEvent.FunctionStatus(bMsgBuffer)
             ' Status -2 is cleared to 0, so the caller sees no error, but the False return still
             ' ends the polling loop.
-            If lFunctionStatus = -2 Then
+            If lFunctionStatus = ProphecyNoData Then
                 lFunctionStatus = 0
                 Return False
             ElseIf lFunctionStatus <> 0 Then
@@ -245,13 +238,13 @@ Partial Friend Class Prophecy
         ClearFunctionStatus()
         Dim oClientEvent As New ProphecyGetClientEvent
         ' Here each value slot takes 20 bytes; 10 slots give 46 + 10 * 20 = 246.
-        nPacketSize = 46 + fdTagValue.Length * 20
-        nPacketLength = 28
-        nPacketType = &H43S
+        nPacketSize = ProphecyGetClientEventRecvLength + fdTagValue.Length * 20
+        nPacketLength = ProphecyGetClientEventRqstLength
+        nPacketType = ProphecyGetClientEventRequest
         If ProphecyRequest(oClientEvent.ToByteArray, oClientEvent.Header, nPacketLength, nPacketSize, nPacketType, 5000) > 0 Then
             'for now, it is important to return the status even if it is an error
             lFunctionStatus = oClientEvent.FunctionStatus(bMsgBuffer)
-            If lFunctionStatus = -2 Then
+            If lFunctionStatus = ProphecyNoData Then
                 lFunctionStatus = 0
                 Return False
             ElseIf lFunctionStatus <> 0 Then
@@ -294,13 +287,13 @@ Partial Friend Class Prophecy
         ClearFunctionStatus()
         Dim oClientEvent As New ProphecyGetClientEvent
 
-        nPacketSize = 46
-        nPacketLength = 28
-        nPacketType = &H44S
+        nPacketSize = ProphecyGetClientEventRecvLength
+        nPacketLength = ProphecyGetClientEventRqstLength
+        nPacketType = ProphecyPeekClientEventRequest
         If ProphecyRequest(oClientEvent.ToByteArray, oClientEvent.Header, nPacketLength, nPacketSize, nPacketType, 5000) > 0 Then
             'for now, it is important to return the status even if it is an error
             lFunctionStatus = oClientEvent.FunctionStatus(bMsgBuffer)
-            If lFunctionStatus = -2 Then
+            If lFunctionStatus = ProphecyNoData Then
                 lFunctionStatus = 0
                 Return False
             ElseIf lFunctionStatus <> 0 Then
@@ -400,7 +393,7 @@ Partial Friend Class Prophecy
         'generates a snapshot from the historian, all tags
 
         Dim bString(ProphecySnapshotNameLength - 1) As Byte
-        Dim bString2(127) As Byte
+        Dim bString2(ProphecySnapshotDescriptionLength - 1) As Byte
         Dim nCharIndex As Short
 
         Dim nPacketSize As Short
@@ -433,8 +426,8 @@ Partial Friend Class Prophecy
             oGenerateSnapshot.bDescription(0) = 0
         Else
             ' Descriptions are cut to 127 characters so the terminator fits the 128-byte field.
-            If sDescription.Length >= 128 Then
-                sDescription = Microsoft.VisualBasic.Left(sDescription, 127)
+            If sDescription.Length >= ProphecySnapshotDescriptionLength Then
+                sDescription = Microsoft.VisualBasic.Left(sDescription, ProphecySnapshotDescriptionLength - 1)
             End If
 
             Encoding.ASCII.GetBytes(sDescription, 0, sDescription.Length, bString2, 0)
@@ -451,10 +444,11 @@ Partial Friend Class Prophecy
         oGenerateSnapshot.lReductionFactor = lReductionFactor
 
         'Calculates packet size and type.
-        nPacketSize = 238
-        nPacketLength = 32
-        ' &H31 builds a full snapshot. GenerateReducedSnapshot sends the same packet as &H47.
-        nPacketType = &H31S
+        nPacketSize = ProphecyGenerateSnapshotRqstLength
+        nPacketLength = ProphecyGenerateSnapshotRecvLength
+        ' ProphecyGenerateSnapshotRequest builds a full snapshot. GenerateReducedSnapshot sends the
+        ' same packet as ProphecyGenerateReducedSnapshotRequest.
+        nPacketType = ProphecyGenerateSnapshotRequest
         'Sends packet and stores the function status.
         If ProphecyRequest(oGenerateSnapshot.ToByteArray, oGenerateSnapshot.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oGenerateSnapshot.FunctionStatus(bMsgBuffer)
@@ -476,7 +470,7 @@ Partial Friend Class Prophecy
         'generates a snapshot from the historian
 
         Dim bString(ProphecySnapshotNameLength - 1) As Byte
-        Dim bString2(127) As Byte
+        Dim bString2(ProphecySnapshotDescriptionLength - 1) As Byte
         Dim nCharIndex As Short
         Dim nTagIndex As Short
         Dim nTagQuantity As Short
@@ -501,9 +495,7 @@ Partial Friend Class Prophecy
         If sSnapshotName Is Nothing Then
             oGenerateSnapshot.bSnapshotName(0) = 0
         Else
-            ' The check uses the 48-character tag-name limit but cuts to 63. Names of 48 to 63
-            ' characters pass unchanged, and longer ones end up as 63.
-            If sSnapshotName.Length >= ProphecyTagNameLength Then
+            If sSnapshotName.Length >= ProphecySnapshotNameLength Then
                 sSnapshotName = Microsoft.VisualBasic.Left(sSnapshotName, ProphecySnapshotNameLength - 1)
             End If
 
@@ -519,8 +511,8 @@ Partial Friend Class Prophecy
             oGenerateSnapshot.bDescription(0) = 0
         Else
             ' Descriptions up to 127 characters pass unchanged; longer ones are cut to 127.
-            If sDescription.Length >= ProphecyTagNameLength Then
-                sDescription = Microsoft.VisualBasic.Left(sDescription, 127)
+            If sDescription.Length >= ProphecySnapshotDescriptionLength Then
+                sDescription = Microsoft.VisualBasic.Left(sDescription, ProphecySnapshotDescriptionLength - 1)
             End If
 
             Encoding.ASCII.GetBytes(sDescription, 0, sDescription.Length, bString2, 0)
@@ -541,9 +533,9 @@ Partial Friend Class Prophecy
         Next
 
         'Calculates packet size and type.
-        nPacketSize = 238 + nTagQuantity * 4
-        nPacketLength = 32
-        nPacketType = &H31S
+        nPacketSize = ProphecyGenerateSnapshotRqstLength + nTagQuantity * 4
+        nPacketLength = ProphecyGenerateSnapshotRecvLength
+        nPacketType = ProphecyGenerateSnapshotRequest
         'Sends packet and stores the function status.
         If ProphecyRequest(oGenerateSnapshot.ToByteArray, oGenerateSnapshot.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oGenerateSnapshot.FunctionStatus(bMsgBuffer)
@@ -561,7 +553,7 @@ Partial Friend Class Prophecy
         'generates a snapshot from the historian, all tags
 
         Dim bString(ProphecySnapshotNameLength - 1) As Byte
-        Dim bString2(127) As Byte
+        Dim bString2(ProphecySnapshotDescriptionLength - 1) As Byte
         Dim nCharIndex As Short
 
         Dim nPacketSize As Short
@@ -591,8 +583,8 @@ Partial Friend Class Prophecy
         If sDescription Is Nothing Then
             oGenerateSnapshot.bDescription(0) = 0
         Else
-            If sDescription.Length >= 128 Then
-                sDescription = Microsoft.VisualBasic.Left(sDescription, 127)
+            If sDescription.Length >= ProphecySnapshotDescriptionLength Then
+                sDescription = Microsoft.VisualBasic.Left(sDescription, ProphecySnapshotDescriptionLength - 1)
             End If
 
             Encoding.ASCII.GetBytes(sDescription, 0, sDescription.Length, bString2, 0)
@@ -609,9 +601,9 @@ Partial Friend Class Prophecy
         oGenerateSnapshot.lReductionFactor = lReductionFactor
 
         'Calculates packet size and type.
-        nPacketSize = 238
-        nPacketLength = 32
-        nPacketType = &H47S
+        nPacketSize = ProphecyGenerateSnapshotRqstLength
+        nPacketLength = ProphecyGenerateSnapshotRecvLength
+        nPacketType = ProphecyGenerateReducedSnapshotRequest
         'Sends packet and stores the function status.
         If ProphecyRequest(oGenerateSnapshot.ToByteArray, oGenerateSnapshot.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oGenerateSnapshot.FunctionStatus(bMsgBuffer)
@@ -633,7 +625,7 @@ Partial Friend Class Prophecy
         'generates a snapshot from the historian
 
         Dim bString(ProphecySnapshotNameLength - 1) As Byte
-        Dim bString2(127) As Byte
+        Dim bString2(ProphecySnapshotDescriptionLength - 1) As Byte
         Dim nCharIndex As Short
         Dim nTagIndex As Short
         Dim nTagQuantity As Short
@@ -658,9 +650,7 @@ Partial Friend Class Prophecy
         If sSnapshotName Is Nothing Then
             oGenerateSnapshot.bSnapshotName(0) = 0
         Else
-            ' The check uses the 48-character tag-name limit but cuts to 63. Names of 48 to 63
-            ' characters pass unchanged, and longer ones end up as 63.
-            If sSnapshotName.Length >= ProphecyTagNameLength Then
+            If sSnapshotName.Length >= ProphecySnapshotNameLength Then
                 sSnapshotName = Microsoft.VisualBasic.Left(sSnapshotName, ProphecySnapshotNameLength - 1)
             End If
 
@@ -675,8 +665,8 @@ Partial Friend Class Prophecy
         If sDescription Is Nothing Then
             oGenerateSnapshot.bDescription(0) = 0
         Else
-            If sDescription.Length >= ProphecyTagNameLength Then
-                sDescription = Microsoft.VisualBasic.Left(sDescription, 127)
+            If sDescription.Length >= ProphecySnapshotDescriptionLength Then
+                sDescription = Microsoft.VisualBasic.Left(sDescription, ProphecySnapshotDescriptionLength - 1)
             End If
 
             Encoding.ASCII.GetBytes(sDescription, 0, sDescription.Length, bString2, 0)
@@ -696,9 +686,9 @@ Partial Friend Class Prophecy
         Next
 
         'Calculates packet size and type.
-        nPacketSize = 238 + nTagQuantity * 4
-        nPacketLength = 32
-        nPacketType = &H47S
+        nPacketSize = ProphecyGenerateSnapshotRqstLength + nTagQuantity * 4
+        nPacketLength = ProphecyGenerateSnapshotRecvLength
+        nPacketType = ProphecyGenerateReducedSnapshotRequest
         'Sends packet and stores the function status.
         If ProphecyRequest(oGenerateSnapshot.ToByteArray, oGenerateSnapshot.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oGenerateSnapshot.FunctionStatus(bMsgBuffer)
@@ -740,10 +730,9 @@ Partial Friend Class Prophecy
             oGetSnapshot.bFileName(nCharIndex) = 0
         End If
 
-        nPacketSize = 296
-        nPacketLength = ProphecySnapshotNameLength
-        ' 51 is &H33.
-        nPacketType = 51
+        nPacketSize = ProphecyNamedSnapshotRecvLength
+        nPacketLength = ProphecyNamedSnapshotRqstLength
+        nPacketType = ProphecyGetNamedSnapshotRequest
         If ProphecyRequest(oGetSnapshot.ToByteArray, oGetSnapshot.Header, nPacketLength, nPacketSize, nPacketType, 5000) > 0 Then
             lFunctionStatus = oGetSnapshot.FunctionStatus(bMsgBuffer)
             oSnapshot.SnapshotName = oGetSnapshot.SnapshotName(bMsgBuffer)
@@ -804,11 +793,11 @@ Partial Friend Class Prophecy
 
         ' Determines the total inbound packet size by calculating or estimating
         ' the response number of records.
-        nInPacketSize = 34 + oSnapshotInfo.nSnapshotQty * 392
+        nInPacketSize = ProphecySnapshotRecvLength + oSnapshotInfo.nSnapshotQty * 392
         ' 83 records of 392 bytes give 34 + 83 * 392 = 32570 inbound bytes, which fits a Short.
         ' With 84 records it would be 32962 and overflow.
-        nOutPacketLength = 32
-        nPacketType = &H32S
+        nOutPacketLength = ProphecySnapshotRqstLength
+        nPacketType = ProphecyGetSnapshotRequest
 
         ' Transmits and receives data from the PAI.
         Do
@@ -900,9 +889,9 @@ Partial Friend Class Prophecy
             oOpenSnapshot.bFileName(nCharIndex) = 0
         End If
 
-        nPacketSize = 48
-        nPacketLength = ProphecySnapshotNameLength
-        nPacketType = &H34S
+        nPacketSize = ProphecyOpenSnapshotRecvLength
+        nPacketLength = ProphecyOpenSnapshotRqstLength
+        nPacketType = ProphecyOpenSnapshotRequest
         If ProphecyRequest(oOpenSnapshot.ToByteArray, oOpenSnapshot.Header, nPacketLength, nPacketSize, nPacketType, 5000) > 0 Then
             lFunctionStatus = oOpenSnapshot.FunctionStatus(bMsgBuffer)
             dlFileSize = oOpenSnapshot.FileSize(bMsgBuffer)
@@ -926,9 +915,9 @@ Partial Friend Class Prophecy
 
         Dim oCloseSnapshot As New ProphecyCloseSnapshot
         oCloseSnapshot.dlFileHandle = dlFileHandle
-        nPacketSize = 36
-        nPacketLength = 32
-        nPacketType = &H36S
+        nPacketSize = ProphecyCloseSnapshotRqstLength
+        nPacketLength = ProphecyCloseSnapshotRecvLength
+        nPacketType = ProphecyCloseSnapshotRequest
         If ProphecyRequest(oCloseSnapshot.ToByteArray, oCloseSnapshot.Header, nPacketSize, nPacketLength, nPacketType, 5000) > 0 Then
             lFunctionStatus = oCloseSnapshot.FunctionStatus(bMsgBuffer)
         End If
@@ -951,7 +940,7 @@ Partial Friend Class Prophecy
         Dim nIterationBytes As Integer
         Dim dlServerFilePointer As Long = 0
         Dim nStatus As Integer = 0
-        Dim nTransmitPacketSize As Short
+        Dim nRecvPacketSize As Short
         Dim nPacketLength As Short
         Dim nPacketType As Short
         ' Temporary local name: every ".SNP" in the remote name becomes ".SIP", ignoring case. The
@@ -987,13 +976,13 @@ Partial Friend Class Prophecy
                     oSnapFile = New FileStream(sLocalDirectory & "\" & sLocalSIPFileName, FileMode.Create, FileAccess.ReadWrite, FileShare.Read)
                 Catch
                     'File In Use
-                    nStatus = 7
+                    nStatus = UHMI.FileAttribute.FileLockedCannotOpen
                 End Try
                 Dim oRetrieveSnapshot As New ProphecyRetrieveSnapshot
                 oRetrieveSnapshot.dlFileHandle = lFileHandle
 
-                nPacketLength = 48
-                nPacketType = &H35S
+                nPacketLength = ProphecyRetrieveSnapshotRqstLength
+                nPacketType = ProphecyRetrieveSnapshotRequest
 
                 'Starts retrieve loop.
                 'Repeats while no error is reported and file pointer is lower than file size.
@@ -1001,9 +990,9 @@ Partial Friend Class Prophecy
                     oRetrieveSnapshot.dlFilePointer = dlServerFilePointer
                     'Calculates number of bytes to request.
                     oRetrieveSnapshot.lBytes = IIf(dlServerFilePointer + 32731 < dlServerFileSize, 32731S, dlServerFileSize - dlServerFilePointer)
-                    nTransmitPacketSize = 36 + oRetrieveSnapshot.lBytes
+                    nRecvPacketSize = ProphecyRetrieveSnapshotRecvLength + oRetrieveSnapshot.lBytes
 
-                    If ProphecyRequest(oRetrieveSnapshot.ToByteArray, oRetrieveSnapshot.Header, nPacketLength, nTransmitPacketSize, nPacketType, 5000) > 0 Then
+                    If ProphecyRequest(oRetrieveSnapshot.ToByteArray, oRetrieveSnapshot.Header, nPacketLength, nRecvPacketSize, nPacketType, 5000) > 0 Then
 
                         ' Stores function status and bytes transfered.
                         nStatus = oRetrieveSnapshot.FunctionStatus(bMsgBuffer)

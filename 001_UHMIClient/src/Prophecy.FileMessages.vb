@@ -86,9 +86,9 @@ Partial Friend Class Prophecy
 
         ' Retrieve File 24.01.2012
         Public Function ToByteArray() As Byte()
-            ' The request ends with lBytes at offsets 44 to 47, so ProphecyTagNameLength must be
+            ' The request ends with lBytes at offsets 44 to 47, so ProphecyRetrieveFileRqstLength must be
             ' at least 48.
-            Dim bByteArray(ProphecyTagNameLength - 1) As Byte
+            Dim bByteArray(ProphecyRetrieveFileRqstLength - 1) As Byte
             Array.Copy(BitConverter.GetBytes(dlFileHandle), 0, bByteArray, 28, 8)
             Array.Copy(BitConverter.GetBytes(dlFilePointer), 0, bByteArray, 36, 8)
             Array.Copy(BitConverter.GetBytes(lBytes), 0, bByteArray, 44, 4)

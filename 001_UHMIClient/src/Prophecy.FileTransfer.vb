@@ -13,7 +13,7 @@ Partial Class Prophecy
     Dim dlFileSize As Long = 0
     Dim nBytes As Integer = 0
     Dim nMsgLength As Short
-    Dim nFileAttributes As Integer = 0
+    Dim nStatus As Integer = 0
     Dim bCancel As Boolean
 
     Dim sSIPFileName As String
@@ -47,18 +47,18 @@ Partial Class Prophecy
           ' status set here skips the loop and is copied to lFunctionStatus.
           oStream = New System.IO.FileStream(sLocalFolder & "\" & sSIPFileName, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite, System.IO.FileShare.Read)
         Catch
-          nFileAttributes = UHMI.FileAttribute.FileLockedCannotOpen
+          nStatus = UHMI.FileAttribute.FileLockedCannotOpen
         End Try
         Dim oRetrieveFile As New ProphecyRetrieveFile
         oRetrieveFile.dlFileHandle = lHandle
-        While ((nFileAttributes = 0) And (dlFilePointer < dlFileSize))
+        While ((nStatus = 0) And (dlFilePointer < dlFileSize))
           oRetrieveFile.dlFilePointer = dlFilePointer
           ' Chunks are at most 32731 bytes, so the reply length 36 + 32731 = 32767 fits in a
           ' Short. A 70000-byte file goes as 32731, 32731 and 4538.
           oRetrieveFile.lBytes = IIf((dlFilePointer + 32731) < dlFileSize, 32731S, dlFileSize - dlFilePointer)
-          nMsgLength = 36 + oRetrieveFile.lBytes
-          If ProphecyRequest(oRetrieveFile.ToByteArray, oRetrieveFile.Header, ProphecyTagNameLength, nMsgLength, ProphecyCommand.RetrieveFile, 5000) > 0 Then
-            nFileAttributes = oRetrieveFile(bMsgBuffer)
+          nMsgLength = ProphecyRetrieveFileRecvLength + oRetrieveFile.lBytes
+          If ProphecyRequest(oRetrieveFile.ToByteArray, oRetrieveFile.Header, ProphecyRetrieveFileRqstLength, nMsgLength, ProphecyCommand.RetrieveFile, 5000) > 0 Then
+            nStatus = oRetrieveFile(bMsgBuffer)
             nBytes = oRetrieveFile.Bytes(bMsgBuffer)
             ' The chunk data follows a 36-byte reply prefix.
             oStream.Write(bMsgBuffer, 36, nBytes)
@@ -106,8 +106,8 @@ Partial Class Prophecy
         Catch
         End Try
         CloseFile(lHandle)
-        If nFileAttributes <> 0 Then
-          lFunctionStatus = nFileAttributes
+        If nStatus <> 0 Then
+          lFunctionStatus = nStatus
         End If
       End Try
     End If
@@ -137,7 +137,7 @@ Partial Class Prophecy
 
       ' The request is the 28-byte header plus the 260-byte name. The reply is the header plus a
       ' 4-byte status. If the request fails, lFunctionStatus keeps its cleared value.
-      If ProphecyRequest(.ToByteArray, .Header, 28 + ProphecyMaxPathLength, 28 + 4, ProphecyCommand.DeleteFile, 5000) > 0 Then
+      If ProphecyRequest(.ToByteArray, .Header, ProphecyDeleteFileRqstLength, ProphecyDeleteFileRecvLength, ProphecyCommand.DeleteFile, 5000) > 0 Then
         lFunctionStatus = .Status(bMsgBuffer)
       End If
     End With

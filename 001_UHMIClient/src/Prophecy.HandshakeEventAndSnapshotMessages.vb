@@ -148,7 +148,7 @@ Partial Friend Class Prophecy
         ''' </summary>
         Public Function ToByteArray() As Byte()
             Dim nTagIndex As Short,
-                nAliasIndex As Short
+                nByteIndex As Short
             Dim bByteArray(290 + (nTagQty * 54) - 1) As Byte
 
             Array.Copy(System.BitConverter.GetBytes(lEventId), 0, bByteArray, 28, 4)
@@ -161,8 +161,8 @@ Partial Friend Class Prophecy
 
                 ' Copies exactly 48 bytes per tag, so each bTagName row must have at least 48
                 ' columns.
-                For nAliasIndex = 0 To 47
-                    bByteArray(290 + (nTagIndex * 54) + nAliasIndex) = bTagName(nTagIndex, nAliasIndex)
+                For nByteIndex = 0 To ProphecyTagNameLength - 1
+                    bByteArray(290 + (nTagIndex * 54) + nByteIndex) = bTagName(nTagIndex, nByteIndex)
                 Next
 
                 Array.Copy(System.BitConverter.GetBytes(nDataType(nTagIndex)), 0, bByteArray, 338 + (nTagIndex * 54), 2)
@@ -387,7 +387,7 @@ Partial Friend Class Prophecy
 
         Public Header As ProphecyHeader = New ProphecyHeader
         Public bSnapshotName() As Byte = New Byte(ProphecySnapshotNameLength - 1) {}
-        Public bDescription() As Byte = New Byte(127) {}
+        Public bDescription() As Byte = New Byte(ProphecySnapshotDescriptionLength - 1) {}
         Public dlStartTime As Long
         Public lSeconds As Integer
         Public lReductionFactor As Integer
@@ -419,7 +419,7 @@ Partial Friend Class Prophecy
             Array.Copy(System.BitConverter.GetBytes(lSeconds), 0, bByteArray, 100, 4)
             Array.Copy(System.BitConverter.GetBytes(lReductionFactor), 0, bByteArray, 104, 4)
             Array.Copy(System.BitConverter.GetBytes(nTagIdQty), 0, bByteArray, 108, 2)
-            Array.Copy(bDescription, 0, bByteArray, 110, 128)
+            Array.Copy(bDescription, 0, bByteArray, 110, ProphecySnapshotDescriptionLength)
             For nTagIdIndex = 0 To nTagIdQty - 1
                 Array.Copy(System.BitConverter.GetBytes(lTagId(nTagIdIndex)), 0, bByteArray, 238 + (nTagIdIndex * 4), 4)
             Next
@@ -507,9 +507,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nLength As Integer
 
-                nLength = Array.IndexOf(bByteArray, CByte(&H0), 98 + (nSnapshotIndex * 264), 128)
+                nLength = Array.IndexOf(bByteArray, CByte(&H0), 98 + (nSnapshotIndex * 264), ProphecySnapshotDescriptionLength)
                 If nLength < 0 Then
-                    nLength = 128
+                    nLength = ProphecySnapshotDescriptionLength
                 Else
                     nLength -= (98 + (nSnapshotIndex * 264))
                 End If
@@ -571,7 +571,7 @@ Partial Friend Class Prophecy
         Public bFileName() As Byte = New Byte(35) {}
 
         Public Function ToByteArray() As Byte()
-            Dim bByteArray(ProphecySnapshotNameLength - 1) As Byte
+            Dim bByteArray(ProphecyNamedSnapshotRqstLength - 1) As Byte
 
             Array.Copy(bFileName, 0, bByteArray, 28, 36)
 
@@ -612,9 +612,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nLength As Integer
 
-                nLength = Array.IndexOf(bByteArray, CByte(&H0), 96, 128)
+                nLength = Array.IndexOf(bByteArray, CByte(&H0), 96, ProphecySnapshotDescriptionLength)
                 If nLength < 0 Then
-                    nLength = 128
+                    nLength = ProphecySnapshotDescriptionLength
                 Else
                     nLength -= 96
                 End If
@@ -676,7 +676,7 @@ Partial Friend Class Prophecy
         Public bFileName() As Byte = New Byte(35) {}
 
         Public Function ToByteArray() As Byte()
-            Dim bByteArray(ProphecySnapshotNameLength - 1) As Byte
+            Dim bByteArray(ProphecyOpenSnapshotRqstLength - 1) As Byte
 
             Array.Copy(bFileName, 0, bByteArray, 28, 36)
 
@@ -723,7 +723,7 @@ Partial Friend Class Prophecy
         ''' Handle at 28, file position at 36, requested byte count at 44.
         ''' </summary>
         Public Function ToByteArray() As Byte()
-            Dim bByteArray(ProphecyTagNameLength - 1) As Byte
+            Dim bByteArray(ProphecyRetrieveSnapshotRqstLength - 1) As Byte
 
             Array.Copy(System.BitConverter.GetBytes(dlFileHandle), 0, bByteArray, 28, 8)
             Array.Copy(System.BitConverter.GetBytes(dlFilePointer), 0, bByteArray, 36, 8)
@@ -788,7 +788,7 @@ Partial Friend Class Prophecy
         Public bFileName() As Byte = New Byte(35) {}
 
         Public Function ToByteArray() As Byte()
-            Dim bByteArray(ProphecySnapshotNameLength - 1) As Byte
+            Dim bByteArray(ProphecyDeleteSnapshotRqstLength - 1) As Byte
 
             Array.Copy(bFileName, 0, bByteArray, 28, 36)
 
@@ -834,7 +834,7 @@ Partial Friend Class Prophecy
         ''' </summary>
         Public Sub Read(ByVal oBinaryReader As System.IO.BinaryReader)
             SnapshotName = GetASCIIZString(oBinaryReader.ReadBytes(ProphecySnapshotNameLength))
-            Description = GetASCIIZString(oBinaryReader.ReadBytes(128))
+            Description = GetASCIIZString(oBinaryReader.ReadBytes(ProphecySnapshotDescriptionLength))
             SystemName = GetASCIIZString(oBinaryReader.ReadBytes(ProphecySystemNameLength))
             StartTime = oBinaryReader.ReadInt64
             Seconds = oBinaryReader.ReadInt32
@@ -948,8 +948,8 @@ Partial Friend Class Prophecy
 
         Public Sub Read(ByVal oBinaryReader As System.IO.BinaryReader)
             TagName = GetASCIIZString(oBinaryReader.ReadBytes(ProphecyTagNameLength))
-            Description = GetASCIIZString(oBinaryReader.ReadBytes(128))
-            Units = GetASCIIZString(oBinaryReader.ReadBytes(32))
+            Description = GetASCIIZString(oBinaryReader.ReadBytes(ProphecyTagDescriptionLength))
+            Units = GetASCIIZString(oBinaryReader.ReadBytes(ProphecyTagUnitsLength))
             GroupId = oBinaryReader.ReadInt32
             Flags = oBinaryReader.ReadInt32
         End Sub

@@ -60,9 +60,9 @@ Partial Friend Class Prophecy
                 ' 128 bytes are taken. Tag 1's field starts at 414, so a zero at 424 gives a
                 ' 10-character description. IndexOf throws if the buffer ends before the field
                 ' does, even for short text.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), (nTagIndex * 278) + 136, 128)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), (nTagIndex * 278) + 136, ProphecyTagDescriptionLength)
                 If nIndex < 0 Then
-                    nIndex = 128
+                    nIndex = ProphecyTagDescriptionLength
                 Else
                     nIndex = nIndex - ((nTagIndex * 278) + 136)
                 End If
@@ -75,9 +75,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nIndex As Integer
                 ' Same rule with a 32-byte field at 264 + 278n.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), (nTagIndex * 278) + 264, 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), (nTagIndex * 278) + 264, ProphecyTagUnitsLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyTagUnitsLength
                 Else
                     nIndex = nIndex - ((nTagIndex * 278) + 264)
                 End If
@@ -174,9 +174,7 @@ Partial Friend Class Prophecy
                     Case Tag.DataType.Int16, _
                          Tag.DataType.Int32, _
                          Tag.DataType.Real32, _
-                         Tag.DataType.Real64, _
-                         ProphecySystemNameLength, _
-                         ProphecySnapshotNameLength
+                         Tag.DataType.Real64
                         ' Only the listed codes pass through. Any other value read at 132 becomes
                         ' Tag.DataType.Undefined, so callers never get an unlisted code.
                         DataType = nValue
@@ -250,9 +248,9 @@ Partial Friend Class Prophecy
         Public ReadOnly Property Description(ByVal bByteArray() As Byte) As String
             Get
                 Dim nIndex As Integer
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 180, 128)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 180, ProphecyTagDescriptionLength)
                 If nIndex < 0 Then
-                    nIndex = 128
+                    nIndex = ProphecyTagDescriptionLength
                 Else
                     ' Length counts from the field start at 180. A zero at 190 gives 10
                     ' characters.
@@ -265,9 +263,9 @@ Partial Friend Class Prophecy
         Public ReadOnly Property Units(ByVal bByteArray() As Byte) As String
             Get
                 Dim nIndex As Integer
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 308, 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 308, ProphecyTagUnitsLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyTagUnitsLength
                 Else
                     ' 32-byte field at 308, ending where TrendSampleRate begins at 340.
                     nIndex = nIndex - 308
@@ -337,9 +335,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nIndex As Integer
                 ' 32-byte name field at 40, ending where ForeColor begins at 72.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 40, 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 40, ProphecyEventCategoryNameLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyEventCategoryNameLength
                 Else
                     nIndex = nIndex - 40
                 End If
@@ -461,9 +459,9 @@ Partial Friend Class Prophecy
                 Dim nIndex As Integer
                 ' Null-terminated 128-byte field at 46 + 252n. With no zero byte the full 128
                 ' bytes are returned.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 46 + (nEventIndex * 252), 128)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 46 + (nEventIndex * 252), ProphecyEventMessageLength)
                 If nIndex < 0 Then
-                    nIndex = 128
+                    nIndex = ProphecyEventMessageLength
                 Else
                     nIndex = nIndex - (46 + (nEventIndex * 252))
                 End If
@@ -516,9 +514,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nIndex As Integer
                 ' 32-byte name field at 238 + 252n, ending where EventTime begins at 270.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 238 + (nEventIndex * 252), 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 238 + (nEventIndex * 252), ProphecyEventCategoryNameLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyEventCategoryNameLength
                 Else
                     nIndex = nIndex - (238 + (nEventIndex * 252))
                 End If
@@ -838,9 +836,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nIndex As Integer
                 ' 32-byte null-terminated field at 32, so the reply must be at least 64 bytes.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 32, 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 32, ProphecyClassNameLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyClassNameLength
                 Else
                     nIndex = nIndex - 32
                 End If
@@ -886,9 +884,9 @@ Partial Friend Class Prophecy
             Get
                 Dim nIndex As Integer
                 ' 32-byte name field at 40, ending where Type begins at 72.
-                nIndex = Array.IndexOf(bByteArray, CByte(0), 40, 32)
+                nIndex = Array.IndexOf(bByteArray, CByte(0), 40, ProphecyMessageNameLength)
                 If nIndex < 0 Then
-                    nIndex = 32
+                    nIndex = ProphecyMessageNameLength
                 Else
                     nIndex = nIndex - 40
                 End If

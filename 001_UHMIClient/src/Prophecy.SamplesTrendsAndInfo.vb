@@ -32,7 +32,7 @@ Partial Friend Class Prophecy
             ByVal fsSamples() As Single) As Integer
 
         Dim lMsgLength As Short
-        Dim lMsgTimeout As Short
+        Dim lMsgRqstLength As Short
         Dim lTagCount As Short
         Dim lBufOffset As Integer
         Dim lTagIndex As Short
@@ -95,13 +95,13 @@ Partial Friend Class Prophecy
                     oRequest.lSamples = IIf((lSampleMax - GetRawStreamSamples) > lTrendSampleMax, _
                             lTrendSampleMax, lSampleMax - GetRawStreamSamples)
 
-                    lMsgTimeout = 50 + (lTagCount * 4)
-                    ' Samples start at byte ProphecyTagNameLength (48) of the reply, so the
+                    lMsgRqstLength = ProphecyTrendSampleRqstLength + (lTagCount * 4)
+                    ' Samples start after the 48-byte reply head (ProphecyTrendSampleRecvLength), so the
                     ' expected length is 48 plus 4 bytes per sample per tag.
-                    lMsgLength = ProphecyTagNameLength + ((oRequest.lSamples) * lTagCount * 4)
+                    lMsgLength = ProphecyTrendSampleRecvLength + ((oRequest.lSamples) * lTagCount * 4)
 
-                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgTimeout, lMsgLength, _
-                            69, 10000) > 0 Then
+                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgRqstLength, lMsgLength, _
+                            ProphecyGetRawStreamSampleRequest, 10000) > 0 Then
 
                         ' Only the first nonzero status is kept, so a later good chunk does not
                         ' hide an earlier failure.
@@ -118,7 +118,7 @@ Partial Friend Class Prophecy
                             For lStartIndex = GetRawStreamSamples To GetRawStreamSamples + lTotalSamples - 1
 
                                 fsSamples((lTagNumber * lSampleMax) + lStartIndex) = _
-                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTagNameLength + lBufOffset)
+                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTrendSampleRecvLength + lBufOffset)
 
                                 lBufOffset = lBufOffset + 4
 
@@ -182,7 +182,7 @@ Partial Friend Class Prophecy
             ByVal fsSamples() As Single) As Integer
 
         Dim lMsgLength As Short
-        Dim lMsgTimeout As Short
+        Dim lMsgRqstLength As Short
         Dim lTagCount As Short
         Dim lBufOffset As Integer
         Dim lTagIndex As Short
@@ -232,11 +232,11 @@ Partial Friend Class Prophecy
                     oRequest.lSamples = IIf((lSampleMax - GetReducedTrendSamples) > lTrendSampleMax, _
                             lTrendSampleMax, lSampleMax - GetReducedTrendSamples)
 
-                    lMsgTimeout = 50 + (lTagCount * 4)
-                    lMsgLength = ProphecyTagNameLength + ((oRequest.lSamples) * lTagCount * 4)
+                    lMsgRqstLength = ProphecyTrendSampleRqstLength + (lTagCount * 4)
+                    lMsgLength = ProphecyTrendSampleRecvLength + ((oRequest.lSamples) * lTagCount * 4)
 
-                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgTimeout, lMsgLength, _
-                            41, 10000) > 0 Then
+                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgRqstLength, lMsgLength, _
+                            ProphecyGetReducedTrendSampleRequest, 10000) > 0 Then
 
                         If lFunctionStatus = 0 Then lFunctionStatus = oRequest(bMsgBuffer)
 
@@ -249,7 +249,7 @@ Partial Friend Class Prophecy
                             For lStartIndex = GetReducedTrendSamples To GetReducedTrendSamples + lTotalSamples - 1
 
                                 fsSamples((lTagNumber * lSampleMax) + lStartIndex) = _
-                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTagNameLength + lBufOffset)
+                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTrendSampleRecvLength + lBufOffset)
 
                                 lBufOffset = lBufOffset + 4
 
@@ -305,7 +305,7 @@ Partial Friend Class Prophecy
             ByVal fsSamples() As Single) As Integer
 
         Dim lMsgLength As Short
-        Dim lMsgTimeout As Short
+        Dim lMsgRqstLength As Short
         Dim lTagCount As Short
         Dim lBufOffset As Integer
         Dim lTagIndex As Short
@@ -355,11 +355,11 @@ Partial Friend Class Prophecy
                     oRequest.lSamples = IIf((lSampleMax - GetReducedStreamSamples) > lTrendSampleMax, _
                             lTrendSampleMax, lSampleMax - GetReducedStreamSamples)
 
-                    lMsgTimeout = 50 + (lTagCount * 4)
-                    lMsgLength = ProphecyTagNameLength + ((oRequest.lSamples) * lTagCount * 4)
+                    lMsgRqstLength = ProphecyTrendSampleRqstLength + (lTagCount * 4)
+                    lMsgLength = ProphecyTrendSampleRecvLength + ((oRequest.lSamples) * lTagCount * 4)
 
-                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgTimeout, lMsgLength, _
-                            70, 10000) > 0 Then
+                    If ProphecyRequest(oRequest.ToByteArray, oRequest.Header, lMsgRqstLength, lMsgLength, _
+                            ProphecyGetReducedStreamSampleRequest, 10000) > 0 Then
 
                         If lFunctionStatus = 0 Then lFunctionStatus = oRequest(bMsgBuffer)
 
@@ -372,7 +372,7 @@ Partial Friend Class Prophecy
                             For lStartIndex = GetReducedStreamSamples To GetReducedStreamSamples + lTotalSamples - 1
 
                                 fsSamples((lTagNumber * lSampleMax) + lStartIndex) = _
-                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTagNameLength + lBufOffset)
+                                        BitConverter.ToSingle(bMsgBuffer, ProphecyTrendSampleRecvLength + lBufOffset)
 
                                 lBufOffset = lBufOffset + 4
 
@@ -436,7 +436,7 @@ Partial Friend Class Prophecy
 
         oMsg.lTrendId = lTrendId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, 56, 42, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyTrendTimeRqstLength, ProphecyTrendTimeRecvLength, ProphecyGetRawTrendTimeRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             dFirstTime = Date.FromFileTime(oMsg.FirstTime(bMsgBuffer))
@@ -459,7 +459,7 @@ Partial Friend Class Prophecy
 
         oMsg.lTrendId = lTrendId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, 56, 42, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyTrendTimeRqstLength, ProphecyTrendTimeRecvLength, ProphecyGetRawTrendTimeRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             dSynchTime = Date.FromFileTime(oMsg.SynchTime(bMsgBuffer))
@@ -482,7 +482,7 @@ Partial Friend Class Prophecy
 
         oMsg.lTrendId = lTrendId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, 56, 43, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyTrendTimeRqstLength, ProphecyTrendTimeRecvLength, ProphecyGetReducedTrendTimeRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             dFirstTime = Date.FromFileTime(oMsg.FirstTime(bMsgBuffer))
@@ -502,7 +502,7 @@ Partial Friend Class Prophecy
 
         oMsg.lTrendId = lTrendId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, 56, 43, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyTrendTimeRqstLength, ProphecyTrendTimeRecvLength, ProphecyGetReducedTrendTimeRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             dSynchTime = Date.FromFileTime(oMsg.SynchTime(bMsgBuffer))
@@ -528,7 +528,7 @@ Partial Friend Class Prophecy
         Dim oMsg As New ProphecyClassName
 
         oMsg.lBit = lBit
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, ProphecySnapshotNameLength, 44, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyClassNameRqstLength, ProphecyClassNameRecvLength, ProphecyGetClassNameRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             Return oMsg.ClassName(bMsgBuffer)
@@ -548,7 +548,7 @@ Partial Friend Class Prophecy
         Dim oMsg As New ProphecyMessageInfo
 
         oMsg.lMessageId = lMessageId
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 116, 45, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyMessageRqstLength, ProphecyMessageRecvLength, ProphecyGetMessageRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -581,7 +581,7 @@ Partial Friend Class Prophecy
         Dim oMsg As New ProphecyMessageStats
 
         oMsg.lMessageId = lMessageId
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 68, 46, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyMessageStatsRqstLength, ProphecyMessageStatsRecvLength, ProphecyGetMessageStatsRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -610,7 +610,7 @@ Partial Friend Class Prophecy
         Dim oMsg As New ProphecyGroupInfo
 
         oMsg.lGroupId = lGroupId
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 220, 47, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyGroupRqstLength, ProphecyGroupRecvLength, ProphecyGetGroupRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -636,7 +636,7 @@ Partial Friend Class Prophecy
         oMsg.lTagId = lTagId
         oMsg.lAliasIndex = lAliasIndex
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 80, 48, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyAliasNameRqstLength, ProphecyAliasNameRecvLength, ProphecyGetAliasNameRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             Return oMsg.AliasName(bMsgBuffer)
@@ -661,7 +661,7 @@ Partial Friend Class Prophecy
 
         oMsg.lRequestTagId = lRequestTagId
         oMsg.lResponseTagId = lResponseTagId
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 36, 60, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyHandshakeRqstLength, ProphecyHandshakeRecvLength, ProphecyHandshakeRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             Handshake = oMsg.HandshakeId(bMsgBuffer)
@@ -710,7 +710,7 @@ Partial Friend Class Prophecy
 
         End If
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 124, 36, 63, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyHandshakeNamedRqstLength, ProphecyHandshakeNamedRecvLength, ProphecyHandshakeNamedRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
             Handshake = oMsg.HandshakeId(bMsgBuffer)
@@ -735,7 +735,7 @@ Partial Friend Class Prophecy
 
         oMsg.lHandshakeId = lHandshakeId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 32, 32, 61, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyHandshakeStatusRqstLength, ProphecyHandshakeStatusRecvLength, ProphecyHandshakeStatusRequest, 5000) > 0 Then
 
             Return oMsg(bMsgBuffer)
 
@@ -759,7 +759,7 @@ Partial Friend Class Prophecy
         oMsg.lRequestTagId = lRequestTagId
         oMsg.lResponseTagId = lResponseTagId
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 36, 36, 62, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyHandshakeRqstLength, ProphecyHandshakeRecvLength, ProphecyHandshakeWaitRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -802,7 +802,7 @@ Partial Friend Class Prophecy
 
         End If
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, 124, 36, 64, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, ProphecyHandshakeNamedRqstLength, ProphecyHandshakeNamedRecvLength, ProphecyHandshakeNamedWaitRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -825,7 +825,7 @@ Partial Friend Class Prophecy
         Dim nTagIndex As Short, nTagIndex2 As Short, nTagIndex3 As Short
         ' The cap of 601 keeps nMsgLength = 290 + 601 * 54 = 32744 within a Short, while 602 tags
         ' would give 32798 and overflow.
-        Dim nMsgLength As Short, nMsgTimeout As Short, nTagMax As Short = 601
+        Dim nMsgLength As Short, nMsgRecvLength As Short, nTagMax As Short = 601
 
         nTagIndex = IIf(sTagName.Length > nTagMax, nTagMax, sTagName.Length)
 
@@ -836,7 +836,6 @@ Partial Friend Class Prophecy
         oMsg.lEventId = lEventId
 
         Dim lIndex As Integer
-        Dim fEvent As ClientEventRawDelegate
 
         If sEventExpression Is Nothing Then
 
@@ -878,16 +877,16 @@ Partial Friend Class Prophecy
             End If
 
             ' Every tag is registered with the same data type, offset 0 and size 4.
-            oMsg.nDataType(nTagIndex3) = 32
+            oMsg.nDataType(nTagIndex3) = UHMI.Tag.DataType.DoubleInteger
             oMsg.nOffset(nTagIndex3) = 0
             oMsg.nSize(nTagIndex3) = 4
 
         Next
 
-        nMsgLength = 290 + (nTagIndex * 54)
-        nMsgTimeout = 34 + (nTagIndex * 8)
+        nMsgLength = ProphecySetClientEventRqstLength + (nTagIndex * 54)
+        nMsgRecvLength = ProphecySetClientEventRecvLength + (nTagIndex * 8)
 
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nMsgLength, nMsgTimeout, 65, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nMsgLength, nMsgRecvLength, ProphecySetClientEventRequest, 5000) > 0 Then
 
             lFunctionStatus = oMsg(bMsgBuffer)
 
@@ -904,10 +903,6 @@ Partial Friend Class Prophecy
                 lIndex = oClientEventRawList.IndexOfKey(lEventId)
 
                 If lIndex >= 0 Then
-
-                    fEvent = DirectCast(oClientEventRawList.GetByIndex(lIndex), ClientEventRawDelegate)
-
-                    fEvent = Nothing
 
                     ' SortedList.Add throws on a duplicate key, so an earlier callback for the
                     ' same event id is removed and replaced.

@@ -102,7 +102,7 @@ Partial Friend Class Prophecy
           ReDim lTagValue(lQuantity - 1)
           If bInitialize Then
             ReDim lInitialTagValue(lQuantity - 1)
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           Else
             lValueSize = 12
           End If
@@ -111,7 +111,7 @@ Partial Friend Class Prophecy
           ReDim fsTagValue(lQuantity - 1)
           If bInitialize Then
             ReDim fsInitialTagValue(lQuantity - 1)
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           Else
             lValueSize = 12
           End If
@@ -123,7 +123,7 @@ Partial Friend Class Prophecy
             ' 8 delay bytes, an 8-byte initial value and the 8-byte value.
             lValueSize = 24
           Else
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           End If
 
       End Select
@@ -351,7 +351,7 @@ Partial Friend Class Prophecy
           ReDim lTagValue(lQuantity - 1)
           If bInitialize Then
             ReDim lInitialTagValue(lQuantity - 1)
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           Else
             lValueSize = 12
           End If
@@ -360,7 +360,7 @@ Partial Friend Class Prophecy
           ReDim fsTagValue(lQuantity - 1)
           If bInitialize Then
             ReDim fsInitialTagValue(lQuantity - 1)
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           Else
             lValueSize = 12
           End If
@@ -371,7 +371,7 @@ Partial Friend Class Prophecy
             ReDim fdInitialTagValue(lQuantity - 1)
             lValueSize = 24
           Else
-            lValueSize = ProphecySystemNameLength
+            lValueSize = 16
           End If
 
       End Select
@@ -392,7 +392,7 @@ Partial Friend Class Prophecy
       For nTagIndex As Short = 0 To nTagQty - 1
         ' All 48 name bytes are copied as they are, with no terminator added. Unused trailing
         ' bytes must already be zero in bTagName.
-        For nByteIndex As Short = 0 To 47
+        For nByteIndex As Short = 0 To ProphecyTagNameLength - 1
           bByteArray(34 + (nTagIndex * (54 + lValueSize)) + nByteIndex) = _
             bTagName(nTagIndex, nByteIndex)
         Next
@@ -633,7 +633,7 @@ Partial Friend Class Prophecy
       ' the loop it again equals the full text length.
       lTotalSize = 0
       For nTagIndex As Short = 0 To nTagQty - 1
-        For nByteIndex As Short = 0 To 47
+        For nByteIndex As Short = 0 To ProphecyTagNameLength - 1
           bByteArray(34 + (nTagIndex * 52 + lTotalSize) + nByteIndex) = _
             bTagName(nTagIndex, nByteIndex)
         Next
@@ -758,7 +758,7 @@ Partial Friend Class Prophecy
         ' Only the listed codes are passed through. Any other value becomes Undefined, so an
         ' unknown server code never reaches callers as an enum value.
         Select Case nDataType
-          Case 2, 4, 8, ProphecySystemNameLength, 32, ProphecySnapshotNameLength
+          Case UHMI.Tag.DataType.Bit, UHMI.Tag.DataType.UInteger8, UHMI.Tag.DataType.Integer16, UHMI.Tag.DataType.Float32, UHMI.Tag.DataType.Integer32, UHMI.Tag.DataType.Float64
             Return nDataType
           Case Else
             Return UHMI.Tag.DataType.Undefined

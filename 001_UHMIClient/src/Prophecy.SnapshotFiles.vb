@@ -41,7 +41,7 @@ Friend Partial Class Prophecy
 
         ' lFunctionStatus is reassigned only when ProphecyRequest returns more than zero.
         ' Otherwise it keeps whatever ClearFunctionStatus left.
-        If ProphecyRequest(DeleteSnapshotMessage.ToByteArray, DeleteSnapshotMessage.Header, ProphecySnapshotNameLength, 32, 55, 5000) > 0 Then
+        If ProphecyRequest(DeleteSnapshotMessage.ToByteArray, DeleteSnapshotMessage.Header, ProphecyDeleteSnapshotRqstLength, ProphecyDeleteSnapshotRecvLength, ProphecyDeleteSnapshotRequest, 5000) > 0 Then
             lFunctionStatus = DeleteSnapshotMessage(bMsgBuffer)
         End If
 

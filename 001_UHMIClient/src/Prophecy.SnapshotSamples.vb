@@ -93,7 +93,7 @@ Partial Friend Class Prophecy
                     ' Read the first SnapshotRate
 
                     Dim rate As New SnapshotRate()
-                    Dim header As New SnapshotBlock()
+                    Dim block As New SnapshotBlock()
 
                     ' ToFileTime treats a Local or Unspecified dStartTime as local time and
                     ' converts it to UTC ticks.
@@ -102,7 +102,7 @@ Partial Friend Class Prophecy
                     Dim tagValue() As Object = New Object(lTagId.Length - 1) {}
 
                     Dim stinfo As SnapshotTagInfo
-                    Dim snf_tagInfoList As SortedList = New SortedList()
+                    Dim tagInfoList As SortedList = New SortedList()
                     Dim abBuffer() As Byte = Nothing
                     Dim visitedFP As New HashSet(Of Long)()
 
@@ -118,17 +118,17 @@ Partial Friend Class Prophecy
                         rate.Read(pReader)
 
                         ' Read in each Block
-                        header.Read(pReader)
+                        block.Read(pReader)
 
                         ' If the next snapshot block has some tags that pertain 
                         ' to the tag set we are acquiring samples from
                         ' then process it, otherwise, skip it
-                        If lTagId(0) >= tagOffset AndAlso lTagId(0) < tagOffset + header.TagQuantity Then
+                        If lTagId(0) >= tagOffset AndAlso lTagId(0) < tagOffset + block.TagQuantity Then
 
                             ' All requested tags must belong to the same rate; a set spanning two
                             ' rates throws.
                             If lTagId(lTagId.Length - 1) >= tagOffset + _
-                              header.TagQuantity Then Throw New ArgumentOutOfRangeException()
+                              block.TagQuantity Then Throw New ArgumentOutOfRangeException()
 
                             ' Times are FILETIME ticks of 100 ns, so SampleRateMs * 10000 is one
                             ' sample period. Samples run backwards from dStartTime: 100 samples at
@@ -149,39 +149,39 @@ Partial Friend Class Prophecy
                                 ' of the block. For example, 250 total with 100 per chunk gives
                                 ' 50, while an exact multiple such as 300 gives a full 100.
                                 iTotalSamplesForInterval = _
-                                  CType(header.TotalSampleCount Mod header.BlockSampleCount, Integer)
+                                  block.TotalSampleCount Mod block.BlockSampleCount
                                 If iTotalSamplesForInterval = 0 Then
-                                    iTotalSamplesForInterval = header.BlockSampleCount
+                                    iTotalSamplesForInterval = block.BlockSampleCount
                                 End If
 
                                 Dim lBlockSampleTimeDiff As Long = CType(CType(iTotalSamplesForInterval, Long) * _
                                   rate.SampleRateMs * 10000, Long)
 
                                 ' If the sample requested is inside the snapshot block search for the first sample to be return
-                                If header.FirstDataTime <> -1 And lDesiredStartTime > header.FirstDataTime - _
+                                If block.FirstDataTime <> -1 And lDesiredStartTime > block.FirstDataTime - _
                                   lBlockSampleTimeDiff Then
 
                                     ' If the requested sample is greater than the last sample of the block, this block is ignored
-                                    If lDesiredStartTime <= header.LastDataTime Then
+                                    If lDesiredStartTime <= block.LastDataTime Then
 
                                         ' Samples are expressed as block relative values
-                                        lBlockIteration = CType((header.LastDataTime - lDesiredStartTime) \ _
-                                          CType(CType(header.BlockSampleCount, Long) * rate.SampleRateMs * _
+                                        lBlockIteration = CType((block.LastDataTime - lDesiredStartTime) \ _
+                                          CType(CType(block.BlockSampleCount, Long) * rate.SampleRateMs * _
                                           CType(10000, Long), Long), Integer)
                                         ' Only the oldest chunk of a block may hold fewer than
                                         ' BlockSampleCount samples.
-                                        lBlockSampleDiff = IIf((header.BlockSampleCount * (lBlockIteration + 1)) > _
-                                          header.TotalSampleCount, iTotalSamplesForInterval, _
-                                          header.BlockSampleCount)
+                                        lBlockSampleDiff = IIf((block.BlockSampleCount * (lBlockIteration + 1)) > _
+                                          block.TotalSampleCount, iTotalSamplesForInterval, _
+                                          block.BlockSampleCount)
 
                                         lBlockIterationDiff = lBlockSampleDiff * _
-                                        CType(header.SnapshotByteCount, Long)
+                                        CType(block.SnapshotByteCount, Long)
 
                                         lBlockSampleCount = CType(lBlockSampleDiff * rate.SampleRateMs * 10000 _
                                           , Long)
                                         lTotalSamples = 0
-                                        lBlockStartTime = CType(header.LastDataTime - CType(lBlockIteration, Long) * _
-                                          (CType(header.BlockSampleCount, Long) * rate.SampleRateMs * 10000) _
+                                        lBlockStartTime = CType(block.LastDataTime - CType(lBlockIteration, Long) * _
+                                          (CType(block.BlockSampleCount, Long) * rate.SampleRateMs * 10000) _
                                           , Long)
                                         lStartSampleTime = lBlockStartTime - lBlockSampleCount
                                         ' Worked case: LastDataTime 250 s after dStartTime with
@@ -194,19 +194,19 @@ Partial Friend Class Prophecy
                                         ' Chunks sit one after another from LastDataFP, newest
                                         ' first, each BlockSampleCount * SnapshotByteCount bytes
                                         ' long, so moving forward in the file moves back in time.
-                                        lCurByte = CType(header.LastDataFP + CType(lBlockIteration, Long) * _
-                                          CType(header.BlockSampleCount, Long) * _
-                                          header.SnapshotByteCount, Long)
+                                        lCurByte = block.LastDataFP + CType(lBlockIteration, Long) * _
+                                          CType(block.BlockSampleCount, Long) * _
+                                          block.SnapshotByteCount
 
                                         ' For first sample interval, get the last sample in the block
                                     Else
 
                                         ' If there a next block fp, view it
-                                        If lEndDataTime <= header.LastDataTime Then
+                                        If lEndDataTime <= block.LastDataTime Then
                                             lBlockIteration = 0
-                                            lBlockSampleDiff = header.BlockSampleCount
+                                            lBlockSampleDiff = block.BlockSampleCount
                                             lBlockIterationDiff = lBlockSampleDiff * _
-                                              CType(header.SnapshotByteCount, Long)
+                                              CType(block.SnapshotByteCount, Long)
                                             lBlockSampleCount = CType(lBlockSampleDiff * rate.SampleRateMs * 10000, _
                                               Long)
                                             ' Here / yields a Double and CType rounds it to the
@@ -215,12 +215,12 @@ Partial Friend Class Prophecy
                                             ' and the block's newest sample hold no data and are
                                             ' only counted off.
                                             lTotalSamples = _
-                                              CType((lStartSampleTime - header.LastDataTime) / (rate.SampleRateMs * _
+                                              CType((lStartSampleTime - block.LastDataTime) / (rate.SampleRateMs * _
                                               10000), Integer)
-                                            lBlockStartTime = CType(header.LastDataTime, Long)
+                                            lBlockStartTime = block.LastDataTime
                                             lStartSampleTime = lBlockStartTime - lBlockSampleCount
                                             lCurSample = 0
-                                            lCurByte = header.LastDataFP
+                                            lCurByte = block.LastDataFP
                                         Else
                                             ' The whole window lies after this block's data, so
                                             ' every slot is counted off as a gap and no bytes are
@@ -234,7 +234,7 @@ Partial Friend Class Prophecy
                                     If lCurByte > 0 Then
 
                                         ' List for select tags and sort by tag info offset
-                                        snf_tagInfoList.Clear()
+                                        tagInfoList.Clear()
                                         ' Save the current file position
                                         lSaveOffset = pFile.Position
 
@@ -246,16 +246,16 @@ Partial Friend Class Prophecy
                                             ' 24-byte entries. Either way the entry index is
                                             ' lTagId - tagOffset.
                                             If bRetrieveOverbundarySamples Then
-                                                pFile.Position = lSaveOffset + ((header.TagQuantity - _
-                                                  ((tagOffset + header.TagQuantity) - lTagId(lCount))) * 240) + 216
+                                                pFile.Position = lSaveOffset + ((block.TagQuantity - _
+                                                  ((tagOffset + block.TagQuantity) - lTagId(lCount))) * 240) + 216
                                             Else
-                                                pFile.Position = lSaveOffset + ((header.TagQuantity - _
-                                                  ((tagOffset + header.TagQuantity) - lTagId(lCount))) * 24)
+                                                pFile.Position = lSaveOffset + ((block.TagQuantity - _
+                                                  ((tagOffset + block.TagQuantity) - lTagId(lCount))) * 24)
                                             End If
                                             stinfo = New SnapshotTagInfo(pReader)
                                             ' Duplicate ids in lSnapshotTagId make SortedList.Add
                                             ' throw ArgumentException.
-                                            snf_tagInfoList.Add(lTagId(lCount), stinfo)
+                                            tagInfoList.Add(lTagId(lCount), stinfo)
                                         Next lCount
 
                                         For lCount = 0 To lTagId.Length - 1
@@ -265,12 +265,12 @@ Partial Friend Class Prophecy
                                             ' * samples in the chunk. For example, BlockOffset 32
                                             ' in a 100-sample chunk starts at bit 3200, and
                                             ' Float32 sample 5 sits at bit 3360, byte 420.
-                                            offsetArr(lCount) = CType(snf_tagInfoList(lTagId(lCount)).BlockOffset * lBlockSampleDiff + _
+                                            offsetArr(lCount) = CType(tagInfoList(lTagId(lCount)).BlockOffset * lBlockSampleDiff + _
                                               lCurSample * _
                                                   IIf( _
-                                                    snf_tagInfoList(lTagId(lCount)).DataType = UHMI.Tag.DataType.Bit, _
-                                                      snf_tagInfoList(lTagId(lCount)).Size, _
-                                                      snf_tagInfoList(lTagId(lCount)).Size * 8 _
+                                                    tagInfoList(lTagId(lCount)).DataType = UHMI.Tag.DataType.Bit, _
+                                                      tagInfoList(lTagId(lCount)).Size, _
+                                                      tagInfoList(lTagId(lCount)).Size * 8 _
                                                     ) _
                                             , Integer)
                                         Next lCount
@@ -302,10 +302,10 @@ Partial Friend Class Prophecy
                                             Else
                                                 iValueCount = iValueCount + 1
                                                 For lCount = 0 To lTagId.Length - 1
-                                                    If snf_tagInfoList(lTagId(lCount)).Size = 0 Then
+                                                    If tagInfoList(lTagId(lCount)).Size = 0 Then
                                                         Continue For
                                                     End If
-                                                    Select Case CType(snf_tagInfoList(lTagId(lCount)).DataType, UHMI.Tag.DataType)
+                                                    Select Case CType(tagInfoList(lTagId(lCount)).DataType, UHMI.Tag.DataType)
                                                         Case UHMI.Tag.DataType.Bit
 
                                                             ' Bits are numbered from the least significant bit
@@ -341,54 +341,54 @@ Partial Friend Class Prophecy
                                                   ((lAvgCount < iInterval) Or (lSampleIndex + 1 < lSamples)) Then
                                                     ' An older chunk exists in this block while its
                                                     ' start time is not before FirstDataTime.
-                                                    If (lBlockStartTime - lBlockSampleCount) >= header.FirstDataTime Then
+                                                    If (lBlockStartTime - lBlockSampleCount) >= block.FirstDataTime Then
                                                         lCurByte = lCurByte + lBlockIterationDiff
                                                         lBlockIteration = lBlockIteration + 1
                                                         lBlockSampleDiff = _
                                                           CType( _
                                                             IIf( _
-                                                              (header.BlockSampleCount * (lBlockIteration + 1)) > _
-                                                                header.TotalSampleCount, _
-                                                              iTotalSamplesForInterval, header.BlockSampleCount), Integer)
+                                                              (block.BlockSampleCount * (lBlockIteration + 1)) > _
+                                                                block.TotalSampleCount, _
+                                                              iTotalSamplesForInterval, block.BlockSampleCount), Integer)
                                                         lBlockIterationDiff = _
-                                                          lBlockSampleDiff * CType(header.SnapshotByteCount, Long)
+                                                          lBlockSampleDiff * CType(block.SnapshotByteCount, Long)
                                                         lBlockSampleCount = CType(lBlockSampleDiff * _
                                                           rate.SampleRateMs * 10000, Long)
                                                         lBlockStartTime = lStartSampleTime
                                                         lStartSampleTime = lStartSampleTime - lBlockSampleCount
                                                     Else
                                                         lCurByte = 0
-                                                        If header.NextFP > 0 Then
+                                                        If block.NextFP > 0 Then
                                                             ' One visitedFP set covers both rate and block
                                                             ' pointers, so a pointer reached twice ends the read
                                                             ' with ArgumentOutOfRangeException instead of
                                                             ' looping.
-                                                            If Not visitedFP.Add(CType(header.NextFP, Long)) Then Throw New ArgumentOutOfRangeException()
-                                                            pFile.Position = CType(header.NextFP, Long)
-                                                            header.Read(pReader)
+                                                            If Not visitedFP.Add(block.NextFP) Then Throw New ArgumentOutOfRangeException()
+                                                            pFile.Position = block.NextFP
+                                                            block.Read(pReader)
                                                             iTotalSamplesForInterval = _
-                                                              CType(header.TotalSampleCount Mod header.BlockSampleCount, Integer)
+                                                              block.TotalSampleCount Mod block.BlockSampleCount
                                                             If iTotalSamplesForInterval = 0 Then
-                                                                iTotalSamplesForInterval = header.BlockSampleCount
+                                                                iTotalSamplesForInterval = block.BlockSampleCount
                                                             End If
                                                             lBlockSampleTimeDiff = CType(CType(iTotalSamplesForInterval, Long) * _
                                                               rate.SampleRateMs * 10000, Long)
-                                                            If lEndDataTime <= CType(header.LastDataTime, Long) Then
+                                                            If lEndDataTime <= block.LastDataTime Then
                                                                 lBlockIteration = 0
-                                                                lBlockSampleDiff = header.BlockSampleCount
+                                                                lBlockSampleDiff = block.BlockSampleCount
                                                                 lBlockIterationDiff = lBlockSampleDiff * _
-                                                                  CType(header.SnapshotByteCount, Long)
+                                                                  CType(block.SnapshotByteCount, Long)
                                                                 lBlockSampleCount = CType(lBlockSampleDiff * _
                                                                   rate.SampleRateMs * 10000, Long)
                                                                 lTotalSamples = _
-                                                                  CType((lStartSampleTime - header.LastDataTime) / ( _
+                                                                  CType((lStartSampleTime - block.LastDataTime) / ( _
                                                                   rate.SampleRateMs * 10000), Integer)
-                                                                lBlockStartTime = CType(header.LastDataTime, Long)
+                                                                lBlockStartTime = block.LastDataTime
                                                                 lStartSampleTime = lBlockStartTime - lBlockSampleCount
-                                                                lCurByte = header.LastDataFP
+                                                                lCurByte = block.LastDataFP
 
 
-                                                                snf_tagInfoList.Clear()
+                                                                tagInfoList.Clear()
                                                                 ' Save the current file position
                                                                 lSaveOffset = pFile.Position
 
@@ -396,10 +396,10 @@ Partial Friend Class Prophecy
                                                                 For lCount = 0 To lTagId.Length - 1
                                                                     ' Blocks reached through NextFP always use the
                                                                     ' 24-byte tag entry stride.
-                                                                    pFile.Position = lSaveOffset + ((header.TagQuantity - _
-                                                                      ((tagOffset + header.TagQuantity) - lTagId(lCount))) * 24)
+                                                                    pFile.Position = lSaveOffset + ((block.TagQuantity - _
+                                                                      ((tagOffset + block.TagQuantity) - lTagId(lCount))) * 24)
                                                                     stinfo = New SnapshotTagInfo(pReader)
-                                                                    snf_tagInfoList.Add(lTagId(lCount), stinfo)
+                                                                    tagInfoList.Add(lTagId(lCount), stinfo)
                                                                 Next lCount
 
 
@@ -422,7 +422,7 @@ Partial Friend Class Prophecy
                                                         For lCount = 0 To lTagId.Length - 1
                                                             ' A fresh chunk starts at sample 0, so each offset
                                                             ' is just the tag's column start.
-                                                            offsetArr(lCount) = CType(snf_tagInfoList(lTagId(lCount)).BlockOffset * _
+                                                            offsetArr(lCount) = CType(tagInfoList(lTagId(lCount)).BlockOffset * _
                                                                 lBlockSampleDiff, Integer)
                                                         Next lCount
                                                         abBuffer = ReadBlockBytes(pFile, pReader, lCurByte, lBlockIterationDiff)
@@ -438,7 +438,7 @@ Partial Friend Class Prophecy
                                             For lCount = 0 To lTagId.Length - 1
                                                 ' Scale and Offset apply to the mean over real
                                                 ' samples: sum / iValueCount * Scale + Offset.
-                                                If (iValueCount = 0) OrElse snf_tagInfoList(lTagId(lCount)).Size = 0 _
+                                                If (iValueCount = 0) OrElse tagInfoList(lTagId(lCount)).Size = 0 _
                                                     Then
                                                     ' Output is tag-major: tag k of the caller's array
                                                     ' owns slots k * lSamples through k * lSamples +
@@ -447,43 +447,43 @@ Partial Friend Class Prophecy
                                                     ' zero.
                                                     fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = Single.NegativeInfinity
                                                 Else
-                                                    Select Case CType(snf_tagInfoList(lTagId(lCount)).DataType, UHMI.Tag.DataType)
+                                                    Select Case CType(tagInfoList(lTagId(lCount)).DataType, UHMI.Tag.DataType)
                                                         Case UHMI.Tag.DataType.Bit
                                                             ' Bit results are not averaged: zero maps to Offset,
                                                             ' anything else to Scale + Offset.
                                                             If CType(tagValue(lCount), Byte) = 0 Then
                                                                 fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
-                                                                CType(snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                                CType(tagInfoList(lTagId(lCount)).Offset, Single)
                                                             Else
                                                                 fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
-                                                                CType(snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                                snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                                CType(tagInfoList(lTagId(lCount)).Scale + _
+                                                                tagInfoList(lTagId(lCount)).Offset, Single)
                                                             End If
                                                         Case UHMI.Tag.DataType.UInteger8
                                                             fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
                                                             CType(CType(tagValue(lCount), Short) / iValueCount * _
-                                                              snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                              snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                              tagInfoList(lTagId(lCount)).Scale + _
+                                                              tagInfoList(lTagId(lCount)).Offset, Single)
                                                         Case UHMI.Tag.DataType.Integer16
                                                             fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
                                                             CType(CType(tagValue(lCount), Integer) / iValueCount * _
-                                                              snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                              snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                              tagInfoList(lTagId(lCount)).Scale + _
+                                                              tagInfoList(lTagId(lCount)).Offset, Single)
                                                         Case UHMI.Tag.DataType.Float32
                                                             fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
                                                             CType(CType(tagValue(lCount), Double) / iValueCount * _
-                                                              snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                              snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                              tagInfoList(lTagId(lCount)).Scale + _
+                                                              tagInfoList(lTagId(lCount)).Offset, Single)
                                                         Case UHMI.Tag.DataType.Integer32
                                                             fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
                                                             CType(CType(tagValue(lCount), Long) / iValueCount * _
-                                                              snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                              snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                              tagInfoList(lTagId(lCount)).Scale + _
+                                                              tagInfoList(lTagId(lCount)).Offset, Single)
                                                         Case UHMI.Tag.DataType.Float64
                                                             fsSamples(lIndexArray(lCount) * lSamples + lSampleIndex) = _
                                                             CType(CType(tagValue(lCount), Double) / iValueCount * _
-                                                              snf_tagInfoList(lTagId(lCount)).Scale + _
-                                                              snf_tagInfoList(lTagId(lCount)).Offset, Single)
+                                                              tagInfoList(lTagId(lCount)).Scale + _
+                                                              tagInfoList(lTagId(lCount)).Offset, Single)
                                                     End Select
                                                 End If
                                             Next lCount
@@ -498,10 +498,10 @@ Partial Friend Class Prophecy
 
                                 ' Read the next snapshot block
                                 ' ----------------------------------------
-                                If (header.NextFP > 0) And (lSampleIndex < lSamples) Then
-                                    If Not visitedFP.Add(CType(header.NextFP, Long)) Then Throw New ArgumentOutOfRangeException()
-                                    pFile.Position = header.NextFP
-                                    header.Read(pReader)
+                                If (block.NextFP > 0) And (lSampleIndex < lSamples) Then
+                                    If Not visitedFP.Add(block.NextFP) Then Throw New ArgumentOutOfRangeException()
+                                    pFile.Position = block.NextFP
+                                    block.Read(pReader)
                                 Else
                                     Exit While
                                 End If
@@ -512,11 +512,11 @@ Partial Friend Class Prophecy
 
                         ' Read the next snapshot rate
                         ' ----------------------------------------
-                        tagOffset += header.TagQuantity
+                        tagOffset += block.TagQuantity
                         ' Rates follow one another through NextFP; reading stops at the last rate
                         ' or once every sample is filled.
                         If (rate.NextFP > 0) And (lSampleIndex < lSamples) Then
-                            If Not visitedFP.Add(CType(rate.NextFP, Long)) Then Throw New ArgumentOutOfRangeException()
+                            If Not visitedFP.Add(rate.NextFP) Then Throw New ArgumentOutOfRangeException()
                             pFile.Position = rate.NextFP
                             'Read the next SnapshotRate
                         Else
@@ -604,7 +604,7 @@ Partial Friend Class Prophecy
                         iCount = iCount + 1
 
                         ' Read the next snapshot rate
-                        If srate.NextFP <> -1 AndAlso Not visitedFP.Add(CType(srate.NextFP, Long)) Then Throw New ArgumentOutOfRangeException()
+                        If srate.NextFP <> -1 AndAlso Not visitedFP.Add(srate.NextFP) Then Throw New ArgumentOutOfRangeException()
                         If srate.NextFP <> -1 Then pFile.Position = srate.NextFP
 
                         ' A NextFP of -1 ends the chain, so a trend id past the last rate, or a
@@ -649,7 +649,7 @@ Partial Friend Class Prophecy
         Dim bFolder(ProphecyMaxPathLength - 1) As Byte
         Dim nResults As Short
         Dim nStruct As Short
-        Dim nUpdateQty As Short
+        Dim nRecvLength As Short
         Dim slstReturn As New SortedList()
         Dim file As UHMI.File
         nStruct = 110
@@ -678,11 +678,11 @@ Partial Friend Class Prophecy
 
         ' This is the reply size for one page, and it must fit a Short, which caps nFileQty at
         ' 110: 34 + 110 * 296 = 32,594.
-        nUpdateQty = CType((34 + (ffiles.nFileQty * 296)), Short)
+        nRecvLength = CType((ProphecyFolderFilesRecvLength + (ffiles.nFileQty * 296)), Short)
 
         Do
-            If ProphecyRequest(ffiles.ToByteArray, ffiles.Header, 292, _
-              nUpdateQty, 72, 5000) > 0 Then
+            If ProphecyRequest(ffiles.ToByteArray, ffiles.Header, ProphecyFolderFilesRqstLength, _
+              nRecvLength, ProphecyFolderFilesRequest, 5000) > 0 Then
                 ' Only the first nonzero status is kept across pages.
                 If (lFunctionStatus = 0) Then lFunctionStatus = ffiles(Me.bMsgBuffer)
                 nResults = ffiles.Quantity(Me.bMsgBuffer)
@@ -702,7 +702,7 @@ Partial Friend Class Prophecy
             End If
             ' The next page starts after the files already received; a page shorter than nFileQty
             ' is the last.
-            ffiles.nStartIndex = CType((ffiles.nStartIndex + nResults), Short)
+            ffiles.nStartIndex = ffiles.nStartIndex + nResults
         Loop While nResults >= ffiles.nFileQty
         Return slstReturn
     End Function
@@ -727,8 +727,8 @@ Partial Friend Class Prophecy
         End If
 
         ' On a failed request -1 is returned and dlFileSize is left unchanged.
-        If ProphecyRequest(ofile.ToByteArray, ofile.Header, 288, _
-          ProphecyTagNameLength, 73, 5000) > 0 Then
+        If ProphecyRequest(ofile.ToByteArray, ofile.Header, ProphecyOpenFileRqstLength, _
+          ProphecyOpenFileRecvLength, ProphecyOpenFileRequest, 5000) > 0 Then
             lFunctionStatus = ofile(Me.bMsgBuffer)
             dlFileSize = ofile.FileSize(Me.bMsgBuffer)
             Return (ofile.FileHandle(Me.bMsgBuffer))
@@ -742,8 +742,8 @@ Partial Friend Class Prophecy
         Dim cfile As New ProphecyCloseFile()
         cfile.dlFileHandle = dlFileHandle
         ' On a failed request lFunctionStatus stays as ClearFunctionStatus left it.
-        If ProphecyRequest(cfile.ToByteArray, cfile.Header, 36, _
-          ProphecySystemNameLength * 2, 75, 5000) > 0 Then
+        If ProphecyRequest(cfile.ToByteArray, cfile.Header, ProphecyCloseFileRqstLength, _
+          ProphecyCloseFileRecvLength, ProphecyCloseFileRequest, 5000) > 0 Then
             lFunctionStatus = cfile(Me.bMsgBuffer)
         End If
     End Sub

@@ -81,15 +81,15 @@ Partial Friend Class Prophecy
         ' Declarations
         Dim lTagId As Int32
         Dim lByte As Int16
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim bNameBuffer() As Byte
         ' One byte for each position of the 48-byte name field, terminator included.
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         ClearFunctionStatus()
         Dim oMsg As New ProphecyTagId(1)
         ' Create the message
-        nResponseSize = 82
-        nMsgSize = 42
+        nRqstLength = 82
+        nRecvLength = 42
         ' A null name is sent as an empty name, with only the terminator at index 0 set.
         If sTagName Is Nothing Then
             ' Set the message length 
@@ -114,11 +114,11 @@ Partial Friend Class Prophecy
             oMsg.bTagName(0, lByte) = 0
         End If
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 1, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyTagIdRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
             ' Status 8 is replaced by the tag's own status. The id below is still returned
             ' whatever the status.
-            If lFunctionStatus = 8 Then lFunctionStatus = oMsg.TagStatus(bMsgBuffer, 0)
+            If lFunctionStatus = ProphecyCompoundError Then lFunctionStatus = oMsg.TagStatus(bMsgBuffer, 0)
             Return oMsg.TagId(bMsgBuffer, 0)
         End If
         ' -1 marks a request that got no reply.
@@ -132,14 +132,14 @@ Partial Friend Class Prophecy
     Public Function GetTagId(ByVal sTagName() As String, ByVal lTagId() As Int32) As Int32
         ' Declarations
         Dim I, J As Int16
-        Dim nMsgSize, nResponseSize, nResponseStatusSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim nQuantity As Int16
         Dim nSuccesses As Int16
         Dim nByte As Int16
         Dim bNameBuffer() As Byte
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         Dim oMsg As New ProphecyTagId
-        ' 681 is the largest batch whose status response size fits an Int16: 34 + 681 * 48 =
+        ' 681 is the largest batch whose request size fits an Int16: 34 + 681 * 48 =
         ' 32722, while 682 names would give 32770 and overflow.
         Const nMaximumTagIdPerRequest As Int16 = 681
         ' Only the shorter array's length is used, and extra entries in the longer array are left
@@ -174,10 +174,10 @@ Partial Friend Class Prophecy
             ' Check if reached maximum or end
             If nByte = nMaximumTagIdPerRequest Or I = nQuantity - 1 Then
                 ' Calculate the message size
-                nResponseStatusSize = 34 + (nByte * ProphecyTagNameLength)
-                nResponseSize = 34 + (nByte * 8)
+                nRqstLength = 34 + (nByte * ProphecyTagNameLength)
+                nRecvLength = 34 + (nByte * 8)
                 ' Send the request to the server
-                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseStatusSize, nResponseSize, 1, 5000) > 0 Then
+                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyTagIdRequest, 5000) > 0 Then
                     ' Retrieve function status
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
@@ -205,23 +205,23 @@ Partial Friend Class Prophecy
     Public Function GetRawTagValue(ByVal lTagId As Int32) As Int32
         ' Declarations
         Dim lDoubleIntegerTagValue As Int32
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         ClearFunctionStatus()
         Dim oMsg As New ProphecyGetTagValue(1)
         ' Create the message
-        nResponseSize = 44
-        nMsgSize = 44
+        nRqstLength = 44
+        nRecvLength = 44
         oMsg.lTagId(0) = lTagId
         oMsg.nDataType(0) = UHMI.Tag.DataType.DoubleInteger
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = 4
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 2, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetRawTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
             ' Status 8 is replaced by the tag's own status. When the tag also reports a nonzero
             ' size, the result becomes 9 and the tag's status is kept in lFunctionNativeStatus.
             ' The other single-tag reads and SetRawTagValue follow the same rule.
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -240,14 +240,14 @@ Partial Friend Class Prophecy
         ' Declarations
         Dim lDoubleIntegerTagValue As Int32
         Dim lByte As Int16
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim bNameBuffer() As Byte
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         ClearFunctionStatus()
         Dim oMsg As New ProphecyGetNamedTagValue(1)
         ' Create the message
-        nResponseSize = 88
-        nMsgSize = 44
+        nRqstLength = 88
+        nRecvLength = 44
         If sTagName Is Nothing Then
             ' Set the message length 
             oMsg.bTagName(0, 0) = 0
@@ -268,9 +268,9 @@ Partial Friend Class Prophecy
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = 4
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 6, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetNamedRawTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -290,7 +290,7 @@ Partial Friend Class Prophecy
     Public Function GetRawTagValue(ByVal lTagId() As Int32, ByVal lTagValue() As Int32) As Int32
         ' Declarations
         Dim I, J As Int16
-        Dim nMsgSize, nResponseSize, nResponseStatusSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim nQuantity As Int16
         Dim nSuccesses As Int16
         Dim nByte As Int16
@@ -311,10 +311,10 @@ Partial Friend Class Prophecy
             ' Check if reached maximum or end
             If nByte = nMaximumGetTagValuePerRequest Or I = nQuantity - 1 Then
                 ' Calculate the message size
-                nResponseStatusSize = 34 + (nByte * 10)
-                nResponseSize = 34 + (nByte * 10)
+                nRqstLength = 34 + (nByte * 10)
+                nRecvLength = 34 + (nByte * 10)
                 ' Send the request to the server
-                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseStatusSize, nResponseSize, 2, 5000) > 0 Then
+                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetRawTagValueRequest, 5000) > 0 Then
                     ' Retrieve function status
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
@@ -345,14 +345,14 @@ Partial Friend Class Prophecy
     Public Function GetRawTagValue(ByVal sTagName() As String, ByVal lTagValue() As Int32) As Int32
         ' Declarations
         Dim I, J As Int16
-        Dim nMsgSize, nResponseSize, nResponseStatusSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim nQuantity As Int16
         Dim nSuccesses As Int16
         Dim nByte As Int16
         Dim bNameBuffer() As Byte
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         Dim oMsg As New ProphecyGetNamedTagValue
-        ' 606 is the largest batch whose status size fits an Int16: 34 + 606 * 54 = 32758, while
+        ' 606 is the largest batch whose request size fits an Int16: 34 + 606 * 54 = 32758, while
         ' 607 names would give 32812 and overflow.
         Dim nMaximumGetTagValuePerRequest As Int16 = 606
         nQuantity = IIf(lTagValue.Length > sTagName.Length, sTagName.Length, lTagValue.Length)
@@ -384,10 +384,10 @@ Partial Friend Class Prophecy
             ' Check if reached maximum or end
             If nByte = nMaximumGetTagValuePerRequest Or I = nQuantity - 1 Then
                 ' Calculate the message size
-                nResponseStatusSize = 34 + (nByte * 54)
-                nResponseSize = 34 + (nByte * 10)
+                nRqstLength = 34 + (nByte * 54)
+                nRecvLength = 34 + (nByte * 10)
                 ' Send the request to the server
-                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseStatusSize, nResponseSize, 6, 5000) > 0 Then
+                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetNamedRawTagValueRequest, 5000) > 0 Then
                     ' Retrieve function status
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
@@ -411,20 +411,20 @@ Partial Friend Class Prophecy
     Public Function GetScaledTagValue(ByVal lTagId As Int32) As Double
         ' Declarations
         Dim fdFloatingPointTagValue As Double
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         ClearFunctionStatus()
         Dim oMsg As New ProphecyGetTagValue(1)
         ' Create the message
-        nResponseSize = 44
-        nMsgSize = ProphecyTagNameLength
+        nRqstLength = 44
+        nRecvLength = 48
         oMsg.lTagId(0) = lTagId
-        oMsg.nDataType(0) = ProphecySnapshotNameLength
+        oMsg.nDataType(0) = UHMI.Tag.DataType.DoubleFloatingPoint
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = 8
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 4, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetScaledTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -443,14 +443,14 @@ Partial Friend Class Prophecy
         ' Declarations
         Dim fdFloatingPointTagValue As Double
         Dim lByte As Int16
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim bNameBuffer() As Byte
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         ClearFunctionStatus()
         Dim oMsg As New ProphecyGetNamedTagValue(1)
         ' Create the message
-        nResponseSize = 88
-        nMsgSize = ProphecyTagNameLength
+        nRqstLength = 88
+        nRecvLength = 48
         If sTagName Is Nothing Then
             ' Set the message length 
             oMsg.bTagName(0, 0) = 0
@@ -467,13 +467,13 @@ Partial Friend Class Prophecy
             Next
             oMsg.bTagName(0, lByte) = 0
         End If
-        oMsg.nDataType(0) = ProphecySnapshotNameLength
+        oMsg.nDataType(0) = UHMI.Tag.DataType.DoubleFloatingPoint
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = 8
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 8, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetNamedScaledTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -493,7 +493,7 @@ Partial Friend Class Prophecy
     Public Function GetScaledTagValue(ByVal lTagId() As Int32, ByVal fdTagValue() As Double) As Int32
         ' Declarations
         Dim I, J As Int16
-        Dim nMsgSize, nResponseSize, nResponseStatusSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim nQuantity As Int16
         Dim nSuccesses As Int16
         Dim nByte As Int16
@@ -508,16 +508,16 @@ Partial Friend Class Prophecy
             If nByte = 0 Then oMsg.Quantity = IIf(nQuantity - I > nMaximumGetTagValuePerRequest, nMaximumGetTagValuePerRequest, nQuantity - I)
             nByte += 1
             oMsg.lTagId(nByte - 1) = lTagId(I)
-            oMsg.nDataType(nByte - 1) = ProphecySnapshotNameLength
+            oMsg.nDataType(nByte - 1) = UHMI.Tag.DataType.DoubleFloatingPoint
             oMsg.nOffset(nByte - 1) = 0
             oMsg.nSize(nByte - 1) = 8
             ' Check if reached maximum or end
             If nByte = nMaximumGetTagValuePerRequest Or I = nQuantity - 1 Then
                 ' Calculate the message size
-                nResponseStatusSize = 34 + (nByte * 10)
-                nResponseSize = 34 + (nByte * 14)
+                nRqstLength = 34 + (nByte * 10)
+                nRecvLength = 34 + (nByte * 14)
                 ' Send the request to the server
-                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseStatusSize, nResponseSize, 4, 5000) > 0 Then
+                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetScaledTagValueRequest, 5000) > 0 Then
                     ' Retrieve function status
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
@@ -545,7 +545,7 @@ Partial Friend Class Prophecy
     Public Function GetScaledTagValue(ByVal sTagName() As String, ByVal fdTagValue() As Double) As Int32
         ' Declarations
         Dim I, J As Int16
-        Dim nMsgSize, nResponseSize, nResponseStatusSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim nQuantity As Int16
         Dim nSuccesses As Int16
         Dim nByte As Int16
@@ -578,16 +578,16 @@ Partial Friend Class Prophecy
                 Next
                 oMsg.bTagName(nByte - 1, J) = 0
             End If
-            oMsg.nDataType(nByte - 1) = ProphecySnapshotNameLength
+            oMsg.nDataType(nByte - 1) = UHMI.Tag.DataType.DoubleFloatingPoint
             oMsg.nOffset(nByte - 1) = 0
             oMsg.nSize(nByte - 1) = 8
             ' Check if reached maximum or end
             If nByte = nMaximumGetTagValuePerRequest Or I = nQuantity - 1 Then
                 ' Calculate the message size
-                nResponseStatusSize = 34 + (nByte * 54)
-                nResponseSize = 34 + (nByte * 14)
+                nRqstLength = 34 + (nByte * 54)
+                nRecvLength = 34 + (nByte * 14)
                 ' Send the request to the server
-                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseStatusSize, nResponseSize, 8, 5000) > 0 Then
+                If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetNamedScaledTagValueRequest, 5000) > 0 Then
                     ' Retrieve function status
                     If lFunctionStatus = 0 Then lFunctionStatus = oMsg.Status(bMsgBuffer)
                     ' Retrieve data
@@ -612,23 +612,23 @@ Partial Friend Class Prophecy
     ''' Reads up to lLength bytes of a tag's character data, starting at offset 0.
     ''' </summary>
     Public Function GetCharTagValue(ByVal lTagId As Int32, ByVal lLength As Int32) As Byte()
-        Dim nMsgSize, nResponseSize As Int16
-        ' The cap keeps nMsgSize within an Int16: 40 + 32727 = 32767, so any larger length would
+        Dim nRecvLength, nRqstLength As Int16
+        ' The cap keeps nRecvLength within an Int16: 40 + 32727 = 32767, so any larger length would
         ' overflow it.
         Dim nMaximum As Int16 = 32727
         lLength = IIf(lLength > nMaximum, nMaximum, lLength)
         ClearFunctionStatus()
         Dim oMsg As New ProphecyGetCharTagValue(1)
         ' Create the message
-        nResponseSize = 42
-        nMsgSize = 40 + lLength
+        nRqstLength = 42
+        nRecvLength = 40 + lLength
         oMsg.lTagId(0) = lTagId
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = lLength
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 56, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetCharTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -643,7 +643,7 @@ Partial Friend Class Prophecy
     End Function
 
     Public Function GetCharTagValue(ByVal sTagName As String, ByVal lLength As Int32) As Byte()
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         Dim bNameBuffer() As Byte
         ' This cap keeps 40 + lLength at or below 32767, the Int16 maximum.
         Dim nMaximum As Int16 = 32727
@@ -652,8 +652,8 @@ Partial Friend Class Prophecy
         ReDim bNameBuffer(ProphecyTagNameLength - 1)
         Dim oMsg As New ProphecyGetNamedCharTagValue(1)
         ' Create the message
-        nResponseSize = 86
-        nMsgSize = 40 + lLength
+        nRqstLength = 86
+        nRecvLength = 40 + lLength
         If sTagName Is Nothing Then
             ' Set the message length 
             oMsg.bTagName(0, 0) = 0
@@ -674,9 +674,9 @@ Partial Friend Class Prophecy
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = lLength
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 58, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecyGetNamedCharTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)
@@ -695,20 +695,20 @@ Partial Friend Class Prophecy
     ''' </summary>
     Public Sub SetRawTagValue(ByVal lTagId As Int32, ByVal lTagValue As Int32)
         ' Declarations
-        Dim nMsgSize, nResponseSize As Int16
+        Dim nRecvLength, nRqstLength As Int16
         ClearFunctionStatus()
         Dim oMsg As New ProphecySetTagValue(1, UHMI.Tag.DataType.DoubleInteger)
         ' Create the message
-        nResponseSize = ProphecyTagNameLength
-        nMsgSize = 40
+        nRqstLength = 48
+        nRecvLength = 40
         oMsg.lTagId(0) = lTagId
         oMsg.nOffset(0) = 0
         oMsg.nSize(0) = 4
         oMsg.lTagValue(0) = lTagValue
         ' Send the request to the server
-        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nResponseSize, nMsgSize, 3, 5000) > 0 Then
+        If ProphecyRequest(oMsg.ToByteArray, oMsg.Header, nRqstLength, nRecvLength, ProphecySetRawTagValueRequest, 5000) > 0 Then
             lFunctionStatus = oMsg.Status(bMsgBuffer)
-            If lFunctionStatus = 8 Then
+            If lFunctionStatus = ProphecyCompoundError Then
                 If oMsg.TagSize(bMsgBuffer, 0) > 0 Then
                     lFunctionStatus = 9
                     lFunctionNativeStatus = oMsg.TagStatus(bMsgBuffer, 0)

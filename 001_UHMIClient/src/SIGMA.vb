@@ -216,9 +216,9 @@ Class SIGMA
             End If
             oEndPoint = New IPEndPoint(oHostEntry.AddressList(0), lPort)
             SocketConnect() ' causes Connection state to change...
-        Catch SocketError As SocketException
-            lSocketStatus = SocketError.ErrorCode
-            Throw SocketError
+        Catch oSocketException As SocketException
+            lSocketStatus = oSocketException.ErrorCode
+            Throw oSocketException
         End Try
     End Sub
 
@@ -248,10 +248,10 @@ Class SIGMA
             End If
             oSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.IP)
             oSocket.BeginConnect(oEndPoint, AddressOf SocketConnectComplete, Nothing)
-        Catch SocketError As SocketException
-            lSocketStatus = SocketError.ErrorCode
-        Catch OtherError As Exception
-            Throw OtherError
+        Catch oSocketException As SocketException
+            lSocketStatus = oSocketException.ErrorCode
+        Catch oException As Exception
+            Throw oException
         End Try
     End Sub
 
@@ -521,8 +521,8 @@ Class SIGMA
             dlTrendUpdateTime = oMsgHeader.TrendUpdateTime(bMsgBuffer)
             Return lMsgLength
 
-        Catch SocketError As SocketException
-            lSocketStatus = SocketError.ErrorCode
+        Catch oSocketException As SocketException
+            lSocketStatus = oSocketException.ErrorCode
             If Not oSocket.Connected Then
                 oLocalConnectionState = ConnectionState.Disconnected
                 oConnectionState = oLocalConnectionState
@@ -606,8 +606,8 @@ Class SIGMA
             dlTrendUpdateTime = oMsgHeader.TrendUpdateTime(bMsgBuffer)
             Return lMsgLength
 
-        Catch SocketError As SocketException
-            lSocketStatus = SocketError.ErrorCode
+        Catch oSocketException As SocketException
+            lSocketStatus = oSocketException.ErrorCode
             If Not oSocket.Connected Then
                 oLocalConnectionState = ConnectionState.Disconnected
                 oConnectionState = oLocalConnectionState
@@ -884,7 +884,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagId As New SIGMATagId
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagId.bTagName, 0)
         oSIGMATagId.bTagName(sTagName.Length) = 0
 
@@ -916,7 +916,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagValue As New SIGMATagValue
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagValue.bTagName, 0)
         oSIGMATagValue.bTagName(sTagName.Length) = 0
 
@@ -945,7 +945,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagValue As New SIGMATagValue
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagValue.bTagName, 0)
         oSIGMATagValue.bTagName(sTagName.Length) = 0
 
@@ -979,7 +979,7 @@ Class SIGMA
         Dim oSIGMACharTagValue As New SIGMACharTagValue(lLength)
         Dim nLen As Short
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMACharTagValue.bTagName, 0)
         oSIGMACharTagValue.bTagName(sTagName.Length) = 0
         nLen = CShort(SIGMACharTagValueLength + lLength)
@@ -1006,7 +1006,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagValue As New SIGMATagValue
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagValue.bTagName, 0)
         oSIGMATagValue.bTagName(sTagName.Length) = 0
         oSIGMATagValue.lRawValue = lValue
@@ -1030,7 +1030,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagValue As New SIGMATagValue
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagValue.bTagName, 0)
         oSIGMATagValue.bTagName(sTagName.Length) = 0
         oSIGMATagValue.fdScaledValue = fdValue
@@ -1059,7 +1059,7 @@ Class SIGMA
         Dim oSIGMACharTagValue As New SIGMACharTagValue(lLength)
         Dim nLen As Short
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMACharTagValue.bTagName, 0)
         Array.Copy(bValue, 0, oSIGMACharTagValue.bCharValue, 0, lLength)
         nLen = CShort(SIGMACharTagValueLength + lLength)
@@ -1173,7 +1173,7 @@ Class SIGMA
             If sTagName(i) Is Nothing Then
                 oSIGMAInitializeTemplate.bTagName(nQuantity - 1, 0) = 0
             Else
-                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), 31)
+                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), SIGMATagNameLength - 1)
                 Encoding.ASCII.GetBytes(sTagName(i), 0, sTagName(i).Length, bTagName, 0)
                 For j = 0 To sTagName(i).Length - 1
                     oSIGMAInitializeTemplate.bTagName(nQuantity - 1, j) = bTagName(j)
@@ -1581,7 +1581,7 @@ Class SIGMA
         ClearFunctionStatus()
         Dim oSIGMATagInfo As New SIGMATagInfo
 
-        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, 31)
+        If sTagName.Length >= SIGMATagNameLength Then sTagName = Microsoft.VisualBasic.Left(sTagName, SIGMATagNameLength - 1)
         Encoding.ASCII.GetBytes(sTagName, 0, sTagName.Length, oSIGMATagInfo.bTagName, 0)
         oSIGMATagInfo.bTagName(sTagName.Length) = 0
 
@@ -1610,14 +1610,14 @@ Class SIGMA
         Dim nLoop As Short
         Dim nTagQty As Short
         Dim nLen As Short
-        Dim nTagNamesLen As Short = (SIGMAMaxMsgLength - (SIGMATrendDataRqstLength + 4)) \ 4
+        Dim nMaxSamples As Short = (SIGMAMaxMsgLength - (SIGMATrendDataRqstLength + 4)) \ 4
         Dim nCount As Short
         Dim oTimeSpan As TimeSpan
         Dim lTimeDiff As Long
         Dim nMaxBlocks As Short
 
         n = CInt(If(lTagId.Length * nSamplesRequested > fsData.Length, fsData.Length \ lTagId.Length, nSamplesRequested))
-        nCount = CType(IIf(n > nTagNamesLen, nTagNamesLen, n), Short)
+        nCount = CType(IIf(n > nMaxSamples, nMaxSamples, n), Short)
         nMaxBlocks = (SIGMAMaxMsgLength - (SIGMATrendDataRqstLength + 4)) \ (nCount * 4)
         nMaxBlocks = CType(IIf(nMaxBlocks > 4, 4, nMaxBlocks), Short)
 
@@ -1639,7 +1639,7 @@ Class SIGMA
                 oTimeSpan = dStartTime.Subtract(dTrendBaseTime)
                 lTimeDiff = CType(Math.Round(oTimeSpan.TotalMilliseconds / 10), Long)
                 Do Until m >= n
-                    oSIGMATrendData.nSize = CType(IIf(n - m > nTagNamesLen, nTagNamesLen, n - m), Short)
+                    oSIGMATrendData.nSize = CType(IIf(n - m > nMaxSamples, nMaxSamples, n - m), Short)
                     oSIGMATrendData.nSamples = oSIGMATrendData.nSize
                     nLen = CShort((oSIGMATrendData.nSize * 4 * nTagQty) + (SIGMATrendDataRqstLength + 4))
                     Try
@@ -1685,7 +1685,7 @@ Class SIGMA
     Public Function GetExceptionList(ByVal dStartTime As Date, ByVal dStopTime As Date, ByVal lTypeFilter As Integer, ByVal lExceptionIdFilter() As Integer, ByVal nExceptionSubscript As Short, ByVal bReverseList As Boolean, ByRef dCollectionTime As Date, ByVal oException() As Exceptions) As Short
         Dim i As Short = 0
         Dim nIndex As Short = 0
-        Dim nQuantity As Short
+        Dim nRecvLen As Short
         Dim nLen As Short
         Dim j As Short
         Dim k As Short
@@ -1725,9 +1725,9 @@ Class SIGMA
         nLen = CShort(SIGMAExceptionListRqstLength + (i * 4))
         Do Until nIndex >= nCount
             oSIGMAExceptionList.nExceptionQty = CType(IIf(nCount - nIndex > nMsgQty, nMsgQty, nCount - nIndex), Short)
-            nQuantity = CShort(SIGMAExceptionListRqstLength + (i * 4) + (oSIGMAExceptionList.nExceptionQty * (SIGMAHeaderLength + 136)))
+            nRecvLen = CShort(SIGMAExceptionListRqstLength + (i * 4) + (oSIGMAExceptionList.nExceptionQty * (SIGMAHeaderLength + 136)))
 
-            If SIGMARequest(oSIGMAExceptionList.ToByteArray, oSIGMAExceptionList.Header, nLen, nQuantity, SIGMAExceptionListRequest, 5000) > 0 Then
+            If SIGMARequest(oSIGMAExceptionList.ToByteArray, oSIGMAExceptionList.Header, nLen, nRecvLen, SIGMAExceptionListRequest, 5000) > 0 Then
                 lTimeHSec = CDbl(lTrendBaseTime) * 100 + oSIGMAExceptionList.LastChanged(bMsgBuffer)
                 dCollectionTime = d1970.AddMilliseconds(lTimeHSec * 10)
                 k = oSIGMAExceptionList.ExceptionQty(bMsgBuffer)
@@ -1801,7 +1801,7 @@ Class SIGMA
     Public Function GetExceptionHistory(ByVal dStartTime As Date, ByVal dStopTime As Date, ByVal lTypeFilter As Integer, ByVal lExceptionIdFilter() As Integer, ByVal nExceptionSubscript As Short, ByVal bReverseList As Boolean, ByRef dCollectionTime As Date, ByVal oException() As Exceptions) As Short
         Dim i As Short = 0
         Dim nIndex As Short = 0
-        Dim nQuantity As Short
+        Dim nRecvLen As Short
         Dim nLen As Short
         Dim j As Short
         Dim k As Short
@@ -1841,9 +1841,9 @@ Class SIGMA
         nLen = CShort(SIGMAExceptionListRqstLength + (i * 4))
         Do Until nIndex >= nCount
             oSIGMAExceptionList.nExceptionQty = CType(IIf(nCount - nIndex > nMsgQty, nMsgQty, nCount - nIndex), Short)
-            nQuantity = CShort(SIGMAExceptionListRqstLength + (i * 4) + (oSIGMAExceptionList.nExceptionQty * (SIGMAHeaderLength + 136)))
+            nRecvLen = CShort(SIGMAExceptionListRqstLength + (i * 4) + (oSIGMAExceptionList.nExceptionQty * (SIGMAHeaderLength + 136)))
 
-            If SIGMARequest(oSIGMAExceptionList.ToByteArray, oSIGMAExceptionList.Header, nLen, nQuantity, SIGMAExceptionHistoryRequest, 5000) > 0 Then
+            If SIGMARequest(oSIGMAExceptionList.ToByteArray, oSIGMAExceptionList.Header, nLen, nRecvLen, SIGMAExceptionHistoryRequest, 5000) > 0 Then
                 lTimeHSec = CDbl(lTrendBaseTime) * 100 + oSIGMAExceptionList.LastChanged(bMsgBuffer)
                 dCollectionTime = d1970.AddMilliseconds(lTimeHSec * 10)
                 k = oSIGMAExceptionList.ExceptionQty(bMsgBuffer)
@@ -1955,9 +1955,8 @@ Class SIGMA
         Dim k As Short
         Dim bTagName(SIGMATagNameLength - 1) As Byte
         Dim nLen As Short
-        Dim nLength As Short
+        Dim nIndex As Short
         Dim i As Integer
-        Dim ClientEventRaw As UHMI.ClientEventRawDelegate
 
         Dim nCount As Short = CType(IIf(sTagName.Length > SIGMAMaxInitializeTemplateTags, SIGMAMaxInitializeTemplateTags, sTagName.Length), Short)
         ClearFunctionStatus(nCount)
@@ -1968,7 +1967,7 @@ Class SIGMA
         If sTriggerTagName Is Nothing Then
             oSIGMALogSet.bTriggerTagName(0) = 0
         Else
-            If sTriggerTagName.Length >= SIGMATagNameLength Then sTriggerTagName = Microsoft.VisualBasic.Left(sTriggerTagName, 31)
+            If sTriggerTagName.Length >= SIGMATagNameLength Then sTriggerTagName = Microsoft.VisualBasic.Left(sTriggerTagName, SIGMATagNameLength - 1)
             Encoding.ASCII.GetBytes(sTriggerTagName, 0, sTriggerTagName.Length, bTagName, 0)
             For k = 0 To sTriggerTagName.Length - 1
                 oSIGMALogSet.bTriggerTagName(k) = bTagName(k)
@@ -1980,7 +1979,7 @@ Class SIGMA
             If sTagName(i) Is Nothing Then
                 oSIGMALogSet.bTagName(i, 0) = 0
             Else
-                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), 31)
+                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), SIGMATagNameLength - 1)
                 Encoding.ASCII.GetBytes(sTagName(i), 0, sTagName(i).Length, bTagName, 0)
                 For k = 0 To sTagName(i).Length - 1
                     oSIGMALogSet.bTagName(i, k) = bTagName(k)
@@ -1999,10 +1998,8 @@ Class SIGMA
             Next
 
             If nFunctionStatus = SIGMASuccess And fEventDelegate IsNot Nothing Then
-                nLength = CType(oClientEventRawList.IndexOfKey(lLogId), Short)
-                If nLength >= 0 Then
-                    ClientEventRaw = CType(oClientEventRawList.GetByIndex(nLength), UHMI.ClientEventRawDelegate)
-                    ClientEventRaw = Nothing
+                nIndex = CType(oClientEventRawList.IndexOfKey(lLogId), Short)
+                If nIndex >= 0 Then
                     oClientEventRawList.Remove(lLogId)
                 End If
                 oClientEventRawList.Add(lLogId, fEventDelegate)
@@ -2021,9 +2018,8 @@ Class SIGMA
         Dim k As Short
         Dim bTagName(SIGMATagNameLength - 1) As Byte
         Dim nLen As Short
-        Dim nLength As Short
+        Dim nIndex As Short
         Dim i As Integer
-        Dim ClientEventScaled As UHMI.ClientEventScaledDelegate
 
         Dim nCount As Short = CType(IIf(sTagName.Length > SIGMAMaxInitializeTemplateTags, SIGMAMaxInitializeTemplateTags, sTagName.Length), Short)
         ClearFunctionStatus(nCount)
@@ -2034,7 +2030,7 @@ Class SIGMA
         If sTriggerTagName Is Nothing Then
             oSIGMALogSet.bTriggerTagName(0) = 0
         Else
-            If sTriggerTagName.Length >= SIGMATagNameLength Then sTriggerTagName = Microsoft.VisualBasic.Left(sTriggerTagName, 31)
+            If sTriggerTagName.Length >= SIGMATagNameLength Then sTriggerTagName = Microsoft.VisualBasic.Left(sTriggerTagName, SIGMATagNameLength - 1)
             Encoding.ASCII.GetBytes(sTriggerTagName, 0, sTriggerTagName.Length, bTagName, 0)
             For k = 0 To sTriggerTagName.Length - 1
                 oSIGMALogSet.bTriggerTagName(k) = bTagName(k)
@@ -2046,7 +2042,7 @@ Class SIGMA
             If sTagName(i) Is Nothing Then
                 oSIGMALogSet.bTagName(i, 0) = 0
             Else
-                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), 31)
+                If sTagName(i).Length >= SIGMATagNameLength Then sTagName(i) = Microsoft.VisualBasic.Left(sTagName(i), SIGMATagNameLength - 1)
                 Encoding.ASCII.GetBytes(sTagName(i), 0, sTagName(i).Length, bTagName, 0)
                 For k = 0 To sTagName(i).Length - 1
                     oSIGMALogSet.bTagName(i, k) = bTagName(k)
@@ -2065,10 +2061,8 @@ Class SIGMA
             Next
 
             If nFunctionStatus = SIGMASuccess And fEventDelegate IsNot Nothing Then
-                nLength = CType(oClientEventScaledList.IndexOfKey(lLogId), Short)
-                If nLength >= 0 Then
-                    ClientEventScaled = CType(oClientEventScaledList.GetByIndex(nLength), UHMI.ClientEventScaledDelegate)
-                    ClientEventScaled = Nothing
+                nIndex = CType(oClientEventScaledList.IndexOfKey(lLogId), Short)
+                If nIndex >= 0 Then
                     oClientEventScaledList.Remove(lLogId)
                 End If
                 oClientEventScaledList.Add(lLogId, fEventDelegate)
@@ -2085,13 +2079,9 @@ Class SIGMA
 
     Public Sub LogCancel(ByVal lLogId As Integer)
         ClearFunctionStatus()
-        Dim nLength As Integer = oClientEventRawList.IndexOfKey(lLogId)
-        Dim ClientEventRaw As UHMI.ClientEventRawDelegate
-        Dim ClientEventScaled As UHMI.ClientEventScaledDelegate
+        Dim lIndex As Integer = oClientEventRawList.IndexOfKey(lLogId)
 
-        If nLength >= 0 Then
-            ClientEventRaw = CType(oClientEventRawList.GetByIndex(nLength), UHMI.ClientEventRawDelegate)
-            ClientEventRaw = Nothing
+        If lIndex >= 0 Then
             SyncLock oClientEventRawList
                 oClientEventRawList.Remove(lLogId)
                 If oClientEventRawList.Count = 0 Then
@@ -2100,10 +2090,8 @@ Class SIGMA
                 End If
             End SyncLock
         Else
-            nLength = oClientEventScaledList.IndexOfKey(lLogId)
-            If nLength >= 0 Then
-                ClientEventScaled = CType(oClientEventScaledList.GetByIndex(nLength), UHMI.ClientEventScaledDelegate)
-                ClientEventScaled = Nothing
+            lIndex = oClientEventScaledList.IndexOfKey(lLogId)
+            If lIndex >= 0 Then
                 SyncLock oClientEventScaledList
                     oClientEventScaledList.Remove(lLogId)
                     If oClientEventScaledList.Count = 0 Then
@@ -2144,7 +2132,7 @@ Class SIGMA
             ClearFunctionStatus(nCount)
             For k = 0 To nCount - 1
                 lTagValue(k) = oSIGMALogGet.DoubleIntegerTagValue(bMsgBuffer, k)
-                nCompoundState(k) = CType(IIf(nFunctionStatus = SIGMASuccess, SIGMASuccess, nFunctionStatus), Short)
+                nCompoundState(k) = nFunctionStatus
                 If nCompoundStatus = SIGMASuccess And nCompoundState(k) <> SIGMASuccess Then nCompoundStatus = -1
             Next
         End If
@@ -2174,7 +2162,7 @@ Class SIGMA
             ClearFunctionStatus(nCount)
             For k = 0 To nCount - 1
                 fdTagValue(k) = oSIGMALogGet.DoubleFloatTagValue(bMsgBuffer, k)
-                nCompoundState(k) = CType(IIf(nFunctionStatus = SIGMASuccess, SIGMASuccess, nFunctionStatus), Short)
+                nCompoundState(k) = nFunctionStatus
                 If nCompoundStatus = SIGMASuccess And nCompoundState(k) <> SIGMASuccess Then nCompoundStatus = -1
             Next
         End If
@@ -2353,7 +2341,7 @@ Class SIGMA
 
         Public ReadOnly Property Status(ByVal bByteArray() As Byte) As Short
             Get
-                Status = BitConverter.ToInt16(bByteArray, SIGMAPathLength)
+                Status = BitConverter.ToInt16(bByteArray, 80)
             End Get
         End Property
 
@@ -2434,13 +2422,13 @@ Class SIGMA
 
         Public ReadOnly Property TagStatus(ByVal bByteArray() As Byte, ByVal nTagIndex As Integer) As Short
             Get
-                TagStatus = BitConverter.ToInt16(bByteArray, SIGMAPathLength + (nTagIndex * (SIGMATagNameLength + 8)))
+                TagStatus = BitConverter.ToInt16(bByteArray, 80 + (nTagIndex * (SIGMATagNameLength + 8)))
             End Get
         End Property
 
         Public ReadOnly Property TagId(ByVal bByteArray() As Byte, ByVal nTagIndex As Integer) As Integer
             Get
-                TagId = BitConverter.ToInt32(bByteArray, SIGMAPathLength + 2 + (nTagIndex * (SIGMATagNameLength + 8)))
+                TagId = BitConverter.ToInt32(bByteArray, 80 + 2 + (nTagIndex * (SIGMATagNameLength + 8)))
             End Get
         End Property
     End Class
@@ -2679,7 +2667,7 @@ Class SIGMA
 
         Public ReadOnly Property Offset(ByVal bByteArray() As Byte) As Double
             Get
-                Offset = BitConverter.ToDouble(bByteArray, SIGMAPathLength)
+                Offset = BitConverter.ToDouble(bByteArray, 80)
             End Get
         End Property
 
@@ -3123,11 +3111,11 @@ Class SIGMA
 
         Public Property Quantity() As Short
             Get
-                Return CType(nTagQty, Short)
+                Return nTagQty
             End Get
             Set(ByVal Value As Short)
                 ReDim bTagName(Value - 1, SIGMATagNameLength - 1)
-                nTagQty = CType(Value, Short)
+                nTagQty = Value
             End Set
         End Property
 
@@ -3184,10 +3172,10 @@ Class SIGMA
 
         Public Property Quantity() As Short
             Get
-                Return CType(nTagQty, Short)
+                Return nTagQty
             End Get
             Set(ByVal Value As Short)
-                nTagQty = CType(Value, Short)
+                nTagQty = Value
             End Set
         End Property
 
@@ -3368,9 +3356,9 @@ Class SIGMA
 
                     Else
                         Dim oRandom As New Random
-                        Dim lPX As Integer = oRandom.Next(5, 100)
-                        Dim lPY As Integer = oRandom.Next(100)
-                        Dim lPort As Integer = 256 * lPX + lPY
+                        Dim lPortHigh As Integer = oRandom.Next(5, 100)
+                        Dim lPortLow As Integer = oRandom.Next(100)
+                        Dim lPort As Integer = 256 * lPortHigh + lPortLow
                         Dim oIPAddress As IPAddress = Dns.GetHostEntry(Dns.GetHostName).AddressList(0)
 
                         If oTCPClient.Client IsNot Nothing Then
@@ -3382,7 +3370,7 @@ Class SIGMA
                                 End Try
                             End If
                         End If
-                        WriteToStream("PORT " & oIPAddress.ToString.Replace(".", ",") & "," & lPX.ToString & "," & lPY.ToString)
+                        WriteToStream("PORT " & oIPAddress.ToString.Replace(".", ",") & "," & lPortHigh.ToString & "," & lPortLow.ToString)
                         sInput = oCommandRead.ReadLine
 
                         If sInput.Substring(0, 3) = "200" Then
