@@ -195,10 +195,10 @@ Public Class Session
     End Sub
 
     Private Sub Execute(ByVal s As String, ByVal w As List(Of String), ByVal bFirst As Boolean)
-        Dim k0 As String = w(0).ToUpperInvariant(), k1 As String = If(w.Count > 1, w(1).ToUpperInvariant(), "")
-        Select Case k0
+        Dim sFirstWord As String = w(0).ToUpperInvariant(), sSecondWord As String = If(w.Count > 1, w(1).ToUpperInvariant(), "")
+        Select Case sFirstWord
             Case "SET"
-                Select Case k1
+                Select Case sSecondWord
                     Case "FMTONLY" : bFmtOnly = (w(2).ToUpperInvariant() = "ON")
                     Case "NO_BROWSETABLE" : bBrowse = (w(2).ToUpperInvariant() = "ON")
                     Case "NOCOUNT" : bNoCount = (w(2).ToUpperInvariant() = "ON")
@@ -206,15 +206,15 @@ Public Class Session
             Case "USE" : UseDatabase(Unquote(w(1)))
             Case "CREATE", "ALTER", "DROP"
                 Dim d As List(Of String) = Words(Translate(s))
-                If k1 = "DATABASE" AndAlso k0 = "CREATE" Then
+                If sSecondWord = "DATABASE" AndAlso sFirstWord = "CREATE" Then
                     CreateDatabase(Unquote(w(2)))
-                ElseIf k0 = "CREATE" AndAlso (k1 = "PROC" OrElse k1 = "PROCEDURE") Then
+                ElseIf sFirstWord = "CREATE" AndAlso (sSecondWord = "PROC" OrElse sSecondWord = "PROCEDURE") Then
                     StoreProcedure(s)
-                ElseIf k0 = "CREATE" AndAlso k1 = "TABLE" Then
+                ElseIf sFirstWord = "CREATE" AndAlso sSecondWord = "TABLE" Then
                     RunSql(TranslateCreateTable(s))
-                ElseIf k0 = "ALTER" AndAlso d.Count > 4 AndAlso d(3).ToUpperInvariant() = "ADD" Then
+                ElseIf sFirstWord = "ALTER" AndAlso d.Count > 4 AndAlso d(3).ToUpperInvariant() = "ADD" Then
                     For Each sSql As String In TranslateAddColumns(s) : RunSql(sSql) : Next
-                ElseIf k0 = "ALTER" AndAlso d.Count > 5 AndAlso d(3).ToUpperInvariant() = "ALTER" Then
+                ElseIf sFirstWord = "ALTER" AndAlso d.Count > 5 AndAlso d(3).ToUpperInvariant() = "ALTER" Then
                     AlterColumn(Unquote(d(2)), String.Join(" ", d.Skip(5)))
                 Else
                     RunSql(Translate(s))

@@ -141,7 +141,7 @@ Module SqlTranslator
                 Case "+" : If IsString(t(w(k - 1))) OrElse IsString(t(w(k + 1))) Then t(i) = "||"
                 Case "TOP"
                     ' SELECT TOP n ... becomes SELECT ... LIMIT n, the LIMIT placed where that SELECT ends.
-                    Dim nStart As Integer = k + 1, bParen As Boolean = (Word(k + 1) = "(")
+                    Dim bParen As Boolean = (Word(k + 1) = "(")
                     Dim sCount As String = t(w(k + If(bParen, 2, 1)))
                     For n As Integer = k To k + If(bParen, 3, 1) : t(w(n)) = "" : Next
                     Dim nDepth As Integer = 0, nEnd As Integer = t.Count
