@@ -42,15 +42,15 @@ Public Class frmExportFullGenericCSV
 
 
     Private Sub btnOpenFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenFile.Click
-        Dim cDialogOpen As SaveFileDialog = New SaveFileDialog()
+        Dim dlgSave As SaveFileDialog = New SaveFileDialog()
 
-        cDialogOpen.Title = "File to export"
-        cDialogOpen.Filter = "CSV files (*.CSV)|*.csv|All files (*.*)|*.*"
-        cDialogOpen.FilterIndex = 1
+        dlgSave.Title = "File to export"
+        dlgSave.Filter = "CSV files (*.CSV)|*.csv|All files (*.*)|*.*"
+        dlgSave.FilterIndex = 1
         ' RestoreDirectory puts the process's current directory back after the dialog closes.
-        cDialogOpen.RestoreDirectory = True
-        If cDialogOpen.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            txtFileName.Text = cDialogOpen.FileName
+        dlgSave.RestoreDirectory = True
+        If dlgSave.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            txtFileName.Text = dlgSave.FileName
         End If
     End Sub
 
@@ -415,8 +415,6 @@ Public Class frmExportFullGenericCSV
     ''' name. The match ignores case, and any error returns False.
     ''' </summary>
     Private Function IncludesColumn(ByVal oDT As DataTable, ByVal sColumnName As String) As Boolean
-        Dim bRetVal As Boolean = False
-
         Try
             For Each oRow As DataRow In oDT.Rows
                 If LCase(oRow(0)) = LCase(sColumnName) Then
@@ -427,7 +425,7 @@ Public Class frmExportFullGenericCSV
 
         End Try
 
-        Return bRetVal
+        Return False
     End Function
 
     ''' <summary>
@@ -1036,15 +1034,15 @@ Public Class frmExportFullGenericCSV
                 ' for caption control states, 2 for values, 3 for caption statuses, 4 for
                 ' setpoints and 5 for sectional control. Any other id leaves column 6 empty.
                 Select Case nColumnType
-                    Case 1
+                    Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionFeedback)
                         sColumnType = "Caption Feedback"
-                    Case 2
+                    Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.ValueFeedback)
                         sColumnType = "Value Feedback"
-                    Case 3
+                    Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionPushbutton)
                         sColumnType = "Caption PB Feedback"
-                    Case 4
+                    Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.Setpoint)
                         sColumnType = "Setpoint"
-                    Case 5
+                    Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.SectionControl)
                         sColumnType = "Sectional Control"
 
                 End Select

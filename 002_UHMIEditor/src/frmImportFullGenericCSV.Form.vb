@@ -12,9 +12,9 @@ Partial Public Class frmImportFullGenericCSV
     ''' <summary>
     ''' Maps the error's position in stepping order to its character offset in txtLog.
     ''' </summary>
-    Private oErrorLineNumbers As New Dictionary(Of Integer, Integer)
+    Private oErrorOffsets As New Dictionary(Of Integer, Integer)
     ''' <summary>
-    ''' -1 until the user first steps through errors; otherwise an index into oErrorLineNumbers.
+    ''' -1 until the user first steps through errors; otherwise an index into oErrorOffsets.
     ''' </summary>
     Private nVisibleError As Integer = -1
 
@@ -98,14 +98,14 @@ Partial Public Class frmImportFullGenericCSV
     Private Sub BuildList(ByVal oUnresolvedList As Dictionary(Of Integer, UnresolvedInfo), ByVal sTable As String, ByVal sNameKey As String, ByVal sIdKey As String)
         Dim sdr As SqlDataReader = Nothing
         ' Column list for the select, e.g. "Name,Id".
-        Dim sSQL As String = sNameKey & "," & sIdKey
+        Dim sColumns As String = sNameKey & "," & sIdKey
 
         ' Clearing first means a failed read never leaves entries from an earlier table.
         oUnresolvedList.Clear()
         Try
             ' Table and column names go straight into the SQL text, so they must be real
             ' identifiers.
-            sdr = ExecuteSQLWithReturnLog("Select " & sSQL & " From " & sTable, gsConnectionString, 30)
+            sdr = ExecuteSQLWithReturnLog("Select " & sColumns & " From " & sTable, gsConnectionString, 30)
             Do While sdr.Read
                 Dim oInfo As New UnresolvedInfo
                 oInfo.nId = GetCleanIDValue(sdr(sIdKey))
@@ -201,25 +201,25 @@ Partial Public Class frmImportFullGenericCSV
             nVisibleError = 0
         Else
             ' Mod wraps past the last error back to the first; with 3 errors, index 2 moves to 0.
-            nVisibleError = (nVisibleError + 1) Mod oErrorLineNumbers.Count
+            nVisibleError = (nVisibleError + 1) Mod oErrorOffsets.Count
         End If
         ' Keys must run 0 to Count-1 in log order, and each value is a character offset into
         ' txtLog, not a line number.
-        txtLog.SelectionStart = oErrorLineNumbers.Item(nVisibleError)
+        txtLog.SelectionStart = oErrorOffsets.Item(nVisibleError)
         txtLog.ScrollToCaret()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' With no error shown yet, stepping back starts at the last error.
         If nVisibleError = -1 Then
-            nVisibleError = oErrorLineNumbers.Count - 1
+            nVisibleError = oErrorOffsets.Count - 1
         Else
             nVisibleError -= 1
             ' Wraps below 0 to the last error, the reverse of the Mod in Button1_Click.
-            If nVisibleError < 0 Then nVisibleError = oErrorLineNumbers.Count - 1
+            If nVisibleError < 0 Then nVisibleError = oErrorOffsets.Count - 1
         End If
 
-        txtLog.SelectionStart = oErrorLineNumbers.Item(nVisibleError)
+        txtLog.SelectionStart = oErrorOffsets.Item(nVisibleError)
         txtLog.ScrollToCaret()
     End Sub
 

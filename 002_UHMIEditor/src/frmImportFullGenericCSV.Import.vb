@@ -32,7 +32,7 @@ Partial Public Class frmImportFullGenericCSV
             btnGo.Enabled = True
             btnCancel.Enabled = False
         End Try
-        Log("Import complete at " & Format(Now, "HH:mm:ss") & ", " & oErrorLineNumbers.Count & " errors", False)
+        Log("Import complete at " & Format(Now, "HH:mm:ss") & ", " & oErrorOffsets.Count & " errors", False)
     End Sub
 
     Private Sub ImportFile(ByVal sFileName As String)

@@ -290,7 +290,7 @@ Partial Public Class frmImportFullGenericCSV
         If sLine.Length < nExpectedColumns Then
             Dim nLength As Integer = sLine.Length
             ReDim Preserve sLine(nExpectedColumns - 1)
-            For i As Integer = nLength To CInt(nExpectedColumns - 1)
+            For i As Integer = nLength To nExpectedColumns - 1
                 sLine(i) = ""
             Next
         End If
@@ -415,23 +415,23 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         'Optional initial settings
-        Dim sRequiresAcknowledgeStatus As String = "NULL"
+        Dim sExpression As String = "NULL"
         ' Blank optional fields become SQL NULL; all others become quoted literals. They go to
         ' Expression (field 4), SetpointExpression (field 5), Units (field 16) and FormatString
         ' (field 17).
-        If sLine(4) <> "" Then sRequiresAcknowledgeStatus = "'" & Replace(sLine(4), "'", "''") & "'"
-        Dim sParameter As String = "NULL"
-        If sLine(5) <> "" Then sParameter = "'" & Replace(sLine(5), "'", "''") & "'"
-        Dim sStatus As String = "NULL"
-        If sLine(16) <> "" Then sStatus = "'" & Replace(sLine(16), "'", "''") & "'"
+        If sLine(4) <> "" Then sExpression = "'" & Replace(sLine(4), "'", "''") & "'"
+        Dim sSetpointExpression As String = "NULL"
+        If sLine(5) <> "" Then sSetpointExpression = "'" & Replace(sLine(5), "'", "''") & "'"
         Dim sUnits As String = "NULL"
-        If sLine(17) <> "" Then sUnits = "'" & Replace(Replace(sLine(17), "Z", "0"), "'", "''") & "'"
-        Dim bNoNegatives As String = "0"
+        If sLine(16) <> "" Then sUnits = "'" & Replace(sLine(16), "'", "''") & "'"
+        Dim sFormatString As String = "NULL"
+        If sLine(17) <> "" Then sFormatString = "'" & Replace(Replace(sLine(17), "Z", "0"), "'", "''") & "'"
+        Dim sDatabaseStorage As String = "0"
         ' When IsBoolean accepts field 18, any text other than "false" in any case gives "1".
         ' Blank or other text leaves "0".
-        If IsBoolean(sLine(18)) = True Then bNoNegatives = IIf(LCase(sLine(18)) <> "false", "1", "0")
+        If IsBoolean(sLine(18)) = True Then sDatabaseStorage = IIf(LCase(sLine(18)) <> "false", "1", "0")
         ' FaultType code stored for setpoint rows.
-        Dim sSection As String = "10"
+        Dim sFaultType As String = "10"
         If sErrors <> "" Then
             Log("Error: Bad 'Layout Setpoint' record at line # " & CStr(nLine) & vbNewLine & "  " & sErrors, bFatalError)
             If bFatalError = True Then
@@ -445,20 +445,20 @@ Partial Public Class frmImportFullGenericCSV
         For i As Integer = 1 To 10
             sSQL = sSQL & ", Register" & CStr(i)
         Next
-        ' Columns are listed out of numeric order on purpose. Register12 gets the no-negatives
+        ' Columns are listed out of numeric order on purpose. Register12 gets the database storage
         ' flag, Register11 gets field 19, Register13 gets field 20 and Register14 gets field 21.
         ' Keep this list and the values below aligned.
         sSQL = sSQL & ", Register12, Register11, Register13, Register14"
         sSQL = sSQL & ") Values ("
         sSQL = sSQL & CStr(nColumnID) & ","
         sSQL = sSQL & CStr(nSectionID) & ","
-        sSQL = sSQL & sSection
+        sSQL = sSQL & sFaultType
         ' Register i takes sLine(5 + i), so Register1 to Register10 come from fields 6 to 15.
         For i As Integer = 1 To 10
             sSQL = sSQL & ",'" & Replace(sLine(5 + i), "'", "''") & "'"
         Next
         ' The flag is stored as a quoted string, '1' or '0'.
-        sSQL = sSQL & ",'" & bNoNegatives & "'"
+        sSQL = sSQL & ",'" & sDatabaseStorage & "'"
         sSQL = sSQL & ",'" & Replace(sLine(19), "'", "''") & "'"
         sSQL = sSQL & ",'" & Replace(sLine(20), "'", "''") & "'"
         sSQL = sSQL & ",'" & Replace(sLine(21), "'", "''") & "'"
@@ -470,7 +470,7 @@ Partial Public Class frmImportFullGenericCSV
         ' The OverviewDriveInfo row is already written when this runs. A failure here is logged
         ' with the line number, and nothing in this method removes that first row.
         Try
-            sSQL = "Insert OverviewSectionVColumn (SectionId, ColumnId, Expression, SetpointExpression, Units, FormatString) Values (" & CStr(nSectionID) & ", " & CStr(nColumnID) & ", " & sRequiresAcknowledgeStatus & ", " & sParameter & ", " & sStatus & ", " & sUnits & ")"
+            sSQL = "Insert OverviewSectionVColumn (SectionId, ColumnId, Expression, SetpointExpression, Units, FormatString) Values (" & CStr(nSectionID) & ", " & CStr(nColumnID) & ", " & sExpression & ", " & sSetpointExpression & ", " & sUnits & ", " & sFormatString & ")"
             ExecuteSQLLog(sSQL, UHMIEditorGlobal.gsConnectionString)
         Catch Ex As Exception
             Log("Error: 'Layout Setpoint' record at line # " & CStr(nLine) & vbNewLine & "  " & Ex.ToString, True)
@@ -492,7 +492,7 @@ Partial Public Class frmImportFullGenericCSV
         If sLine.Length < nExpectedColumns Then
             Dim nLength As Integer = sLine.Length
             ReDim Preserve sLine(nExpectedColumns - 1)
-            For i As Integer = nLength To CInt(nExpectedColumns - 1)
+            For i As Integer = nLength To nExpectedColumns - 1
                 sLine(i) = ""
             Next
         End If
@@ -617,7 +617,7 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         ' FaultType code stored for section-control rows.
-        Dim sSection As String = "11"
+        Dim sFaultType As String = "11"
         If sErrors <> "" Then
             Log("Error: Bad 'Layout Sectional Control' record at line # " & CStr(nLine) & vbNewLine & "  " & sErrors, bFatalError)
             If bFatalError = True Then
@@ -634,7 +634,7 @@ Partial Public Class frmImportFullGenericCSV
         sSQL = sSQL & ") Values ("
         sSQL = sSQL & CStr(nColumnID) & ","
         sSQL = sSQL & CStr(nSectionID) & ","
-        sSQL = sSQL & sSection
+        sSQL = sSQL & sFaultType
         ' Register i takes sLine(3 + i), so Register1 to Register15 come from fields 4 to 18.
         ' Field 4 is also the label in the log.
         For i As Integer = 1 To 15

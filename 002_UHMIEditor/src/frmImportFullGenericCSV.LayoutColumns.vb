@@ -37,8 +37,8 @@ Partial Public Class frmImportFullGenericCSV
         Dim bError As Boolean = False
 
         Dim nColumnStringId As Integer = 13
-        ' Version 4 files carry a numeric column id at field 14, while older files end at the roll
-        ' calibration flag in field 13.
+        ' Version 4 files carry a numeric column id at field 14, while older files end at the SPAD
+        ' flag in field 13.
         If nImportFileVersion >= 4 Then
             nColumnStringId = 14
         End If
@@ -103,15 +103,15 @@ Partial Public Class frmImportFullGenericCSV
         Else
             Select Case LCase(sLine(5))
                 Case "caption feedback"
-                    nColumnType = 1
+                    nColumnType = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionFeedback)
                 Case "value feedback"
-                    nColumnType = 2
+                    nColumnType = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.ValueFeedback)
                 Case "caption pb feedback"
-                    nColumnType = 3
+                    nColumnType = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionPushbutton)
                 Case "setpoint"
-                    nColumnType = 4
+                    nColumnType = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.Setpoint)
                 Case "sectional control"
-                    nColumnType = 5
+                    nColumnType = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.SectionControl)
                 Case Else
                     If sError <> "" Then sError = sError & ","
                     sError = sError & "Invalid Column Type"
@@ -181,11 +181,11 @@ Partial Public Class frmImportFullGenericCSV
             End If
         End If
 
-        Dim sSpad As String = "NULL"
-        If IsBoolean(sLine(12)) Then sSpad = IIf(LCase(sLine(12)) <> "false", "1", "0")
-
         Dim sRollCalibration As String = "NULL"
-        If IsBoolean(sLine(13)) Then sRollCalibration = IIf(LCase(sLine(13)) <> "false", "1", "0")
+        If IsBoolean(sLine(12)) Then sRollCalibration = IIf(LCase(sLine(12)) <> "false", "1", "0")
+
+        Dim sSpad As String = "NULL"
+        If IsBoolean(sLine(13)) Then sSpad = IIf(LCase(sLine(13)) <> "false", "1", "0")
 
         'Display our errors.
         If sError <> "" Then
@@ -207,9 +207,9 @@ Partial Public Class frmImportFullGenericCSV
         sSql = sSql & sBarGraphEnabled & ","
         sSql = sSql & sBarGraphMin & ","
         sSql = sSql & sBarGraphMax & ","
-        sSql = sSql & sRollCalibration & ","
+        sSql = sSql & sSpad & ","
         sSql = sSql & sSortOrder & ","
-        sSql = sSql & sSpad
+        sSql = sSql & sRollCalibration
         sSql = sSql & "); Select SCOPE_IDENTITY() As Id;"
         Log("Inserting Layout Column '" & sLine(2) & "'", False)
         Dim oReader As SqlDataReader = Nothing
@@ -277,16 +277,16 @@ Partial Public Class frmImportFullGenericCSV
 
         ' The last field index the row is padded to: 8 for the expression in older files, 10 for
         ' the column id in version 4.
-        Dim nTextCheckNumber As Integer = 8
+        Dim nLastField As Integer = 8
         If nImportFileVersion >= 4 Then
-            nTextCheckNumber = 10
+            nLastField = 10
         End If
 
         'if too small, extend it.
-        If sLine.Length < nTextCheckNumber + 1 Then
+        If sLine.Length < nLastField + 1 Then
             Dim nLen = sLine.Length
-            ReDim Preserve sLine(nTextCheckNumber)
-            For i As Integer = nLen To nTextCheckNumber
+            ReDim Preserve sLine(nLastField)
+            For i As Integer = nLen To nLastField
                 sLine(i) = ""
             Next
         End If
@@ -385,10 +385,10 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         'Get the Sort Order.
-        Dim nOrder As String = "NULL"
+        Dim sIndex As String = "NULL"
         If sLine(4) <> "" Then
             If IsNumeric(sLine(4)) Then
-                nOrder = SqlNumber(sLine(4))
+                sIndex = SqlNumber(sLine(4))
             Else
                 If sError <> "" Then sError = sError & ","
                 ' A bad index sets bError, so the whole row is rejected.
@@ -438,7 +438,7 @@ Partial Public Class frmImportFullGenericCSV
         sSql = sSql & gnServerId & ","
         sSql = sSql & nColumnNameId & ","
         sSql = sSql & nSectionId & ","
-        sSql = sSql & nOrder & ","
+        sSql = sSql & sIndex & ","
         sSql = sSql & sCaption & ","
         sSql = sSql & sForeColor & ","
         sSql = sSql & sBackColor & ","
@@ -464,18 +464,18 @@ Partial Public Class frmImportFullGenericCSV
         Dim sError As String = ""
         Dim bError As Boolean = False
 
-        ' The last field index the row is padded to: 7 for the setpoint expression in older files,
+        ' The last field index the row is padded to: 7 for the format string in older files,
         ' 9 for the column id in version 4.
-        Dim nSectionColumn As Integer = 7
+        Dim nLastField As Integer = 7
         If nImportFileVersion >= 4 Then
-            nSectionColumn = 9
+            nLastField = 9
         End If
 
         'if too small, extend it.
-        If sLine.Length < nSectionColumn + 1 Then
+        If sLine.Length < nLastField + 1 Then
             Dim nLen = sLine.Length
-            ReDim Preserve sLine(nSectionColumn)
-            For i As Integer = nLen To nSectionColumn
+            ReDim Preserve sLine(nLastField)
+            For i As Integer = nLen To nLastField
                 sLine(i) = ""
             Next
         End If
@@ -573,14 +573,14 @@ Partial Public Class frmImportFullGenericCSV
         Dim sValue As String = "NULL"
         If sLine(4) <> "" Then sValue = "'" & Replace(sLine(4), "'", "''") & "'"
 
+        Dim sSetpointExpression As String = "NULL"
+        If sLine(5) <> "" Then sSetpointExpression = "'" & Replace(sLine(5), "'", "''") & "'"
+
         Dim sUnits As String = "NULL"
-        If sLine(5) <> "" Then sUnits = "'" & Replace(sLine(5), "'", "''") & "'"
+        If sLine(6) <> "" Then sUnits = "'" & Replace(sLine(6), "'", "''") & "'"
 
         Dim sFormatString As String = "NULL"
-        If sLine(6) <> "" Then sFormatString = "'" & Replace(sLine(6), "'", "''") & "'"
-
-        Dim sSetPointExpression As String = "NULL"
-        If sLine(7) <> "" Then sSetPointExpression = "'" & Replace(Replace(sLine(7), "Z", "0"), "'", "''") & "'" 'prevent Sql errors.
+        If sLine(7) <> "" Then sFormatString = "'" & Replace(Replace(sLine(7), "Z", "0"), "'", "''") & "'" 'prevent Sql errors.
 
         'Display our errors.
         If sError <> "" Then
@@ -593,9 +593,9 @@ Partial Public Class frmImportFullGenericCSV
         sSql = sSql & nColumnNameId & ","
         sSql = sSql & nSectionId & ","
         sSql = sSql & sValue & ","
+        sSql = sSql & sUnits & ","
         sSql = sSql & sFormatString & ","
-        sSql = sSql & sSetPointExpression & ","
-        sSql = sSql & sUnits
+        sSql = sSql & sSetpointExpression
         sSql = sSql & ")"
         Log("Inserting Layout Value '" & sValue & "' (Screen=" & nScreenId & ", Section=" & nSectionId & ", Column=" & nColumnNameId & ")", False)
         ExecuteSQLLog(sSql, gsConnectionString)

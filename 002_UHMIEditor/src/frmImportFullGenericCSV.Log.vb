@@ -23,8 +23,8 @@ Partial Public Class frmImportFullGenericCSV
     ''' </summary>
     Private Sub Log(ByVal sText As String, ByVal bError As Boolean)
         If bError Then
-            oErrorLineNumbers.Add(oErrorLineNumbers.Count, txtLog.TextLength)
-            txtErrorCount.Text = CStr(oErrorLineNumbers.Count)
+            oErrorOffsets.Add(oErrorOffsets.Count, txtLog.TextLength)
+            txtErrorCount.Text = CStr(oErrorOffsets.Count)
         End If
         txtLog.AppendText(sText & vbCrLf)
     End Sub

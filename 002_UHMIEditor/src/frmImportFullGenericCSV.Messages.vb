@@ -130,17 +130,16 @@ Partial Public Class frmImportFullGenericCSV
             LogError(sSQL)
 
             oConn = New SqlConnection(sDSN)
-            Dim cmdThing As New SqlCommand(sSQL, oConn)
-            cmdThing.CommandType = CommandType.Text
+            Dim oCommand As New SqlCommand(sSQL, oConn)
+            oCommand.CommandType = CommandType.Text
             ' The SQL text must use the placeholder @Info for this parameter.
-            Dim paramThing1 As New SqlParameter("@Info", SqlDbType.VarBinary)
-            paramThing1.Value = bInfo
-            cmdThing.Parameters.Add(paramThing1)
+            Dim oInfoParam As New SqlParameter("@Info", SqlDbType.VarBinary)
+            oInfoParam.Value = bInfo
+            oCommand.Parameters.Add(oInfoParam)
             oConn.Open()
             ' With CloseConnection, closing the reader closes oConn. That is why the connection is
             ' not closed here on success.
-            Dim rd As SqlDataReader = cmdThing.ExecuteReader(CommandBehavior.CloseConnection)
-            ExecuteSQLWithBinaryInfoWithReturn = rd
+            Return oCommand.ExecuteReader(CommandBehavior.CloseConnection)
         Catch ex As Exception
             ' No reader exists to own the connection when the call fails, so it is closed here
             ' before the error is raised again.
@@ -155,21 +154,18 @@ Partial Public Class frmImportFullGenericCSV
     ''' succeeds or fails.
     ''' </summary>
     Private Function ExecuteSQLWithBinaryInfo(ByVal sSQL As String, ByVal bInfo() As Byte, ByVal sDSN As String) As Integer
-        Dim nRows As Integer
         Dim oConn As SqlConnection = Nothing
-        nRows = 0
         Try
             LogError(sSQL)
 
             oConn = New SqlConnection(sDSN)
-            Dim cmdThing As New SqlCommand(sSQL, oConn)
-            cmdThing.CommandType = CommandType.Text
-            Dim paramThing1 As New SqlParameter("@Info", SqlDbType.VarBinary)
-            paramThing1.Value = bInfo
-            cmdThing.Parameters.Add(paramThing1)
+            Dim oCommand As New SqlCommand(sSQL, oConn)
+            oCommand.CommandType = CommandType.Text
+            Dim oInfoParam As New SqlParameter("@Info", SqlDbType.VarBinary)
+            oInfoParam.Value = bInfo
+            oCommand.Parameters.Add(oInfoParam)
             oConn.Open()
-            nRows = cmdThing.ExecuteNonQuery
-            Return nRows
+            Return oCommand.ExecuteNonQuery
         Catch ex As Exception
             Throw ex
         Finally
@@ -185,7 +181,7 @@ Partial Public Class frmImportFullGenericCSV
         Dim sErrors As String
         Dim sSQL As String
         Dim bHasInfo As Boolean
-        Dim sInfo As Byte()
+        Dim aInfo As Byte()
         Dim nMessageType As Integer
         Dim bOriginalEnable As Boolean
         Dim oMessageRecord As SqlDataReader
@@ -251,7 +247,7 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         bHasInfo = False
-        sInfo = Nothing
+        aInfo = Nothing
         nMessageType = 0
         ' Any value other than "false", in any case, counts as enabled.
         bOriginalEnable = (sLine.Length > 3 AndAlso LCase(sLine(3)) <> "false")
@@ -262,38 +258,38 @@ Partial Public Class frmImportFullGenericCSV
                 nMessageType = crRecordType.Memory
             Case "ethernetip"
                 nMessageType = crRecordType.EthernetIP
-                sInfo = GetInfo(nLine, sLine, crRecordType.EthernetIP)
+                aInfo = GetInfo(nLine, sLine, crRecordType.EthernetIP)
                 bHasInfo = True
             Case "plc5"
                 'PLC-5 Record
                 nMessageType = crRecordType.PLC5_Talker
-                sInfo = GetInfo(nLine, sLine, crRecordType.PLC5_Talker)
+                aInfo = GetInfo(nLine, sLine, crRecordType.PLC5_Talker)
                 bHasInfo = True
             Case "generic"
                 'Generic Record
                 nMessageType = crRecordType.Generic
-                sInfo = GetInfo(nLine, sLine, crRecordType.Generic)
+                aInfo = GetInfo(nLine, sLine, crRecordType.Generic)
                 bHasInfo = True
             Case "egd"
                 nMessageType = crRecordType.EGD
-                sInfo = GetInfo(nLine, sLine, crRecordType.EGD)
+                aInfo = GetInfo(nLine, sLine, crRecordType.EGD)
                 bHasInfo = True
             Case "abbvip"
                 nMessageType = crRecordType.ABB_VIP
-                sInfo = GetInfo(nLine, sLine, crRecordType.ABB_VIP)
+                aInfo = GetInfo(nLine, sLine, crRecordType.ABB_VIP)
                 bHasInfo = True
             Case "abbudp"
                 nMessageType = crRecordType.ABB_UDP
-                sInfo = GetInfo(nLine, sLine, crRecordType.ABB_UDP)
+                aInfo = GetInfo(nLine, sLine, crRecordType.ABB_UDP)
                 bHasInfo = True
             ' Both names map to the same RAWUDP record type and interface.
             Case "s7udp", "rawudp"
                 nMessageType = crRecordType.RAWUDP
-                sInfo = GetInfo(nLine, sLine, crRecordType.RAWUDP)
+                aInfo = GetInfo(nLine, sLine, crRecordType.RAWUDP)
                 bHasInfo = True
             Case "gereflectivememory"
                 nMessageType = crRecordType.GE_Reflective_Memory
-                sInfo = GetInfo(nLine, sLine, crRecordType.GE_Reflective_Memory)
+                aInfo = GetInfo(nLine, sLine, crRecordType.GE_Reflective_Memory)
                 bHasInfo = True
             Case Else
         End Select
@@ -334,7 +330,7 @@ Partial Public Class frmImportFullGenericCSV
                     'Log what we are doing
                     Log("Inserting Message '" & sLine(1) & "'", False)
 
-                    oMessageRecord = ExecuteSQLWithBinaryInfoWithReturn(sSQL, sInfo, gsConnectionString)
+                    oMessageRecord = ExecuteSQLWithBinaryInfoWithReturn(sSQL, aInfo, gsConnectionString)
                     If oMessageRecord.Read Then
                         ' Dictionary.Add throws on a name that is already present. The catch below
                         ' absorbs it, so the row stays inserted and the first Id stays mapped.
@@ -387,7 +383,7 @@ Partial Public Class frmImportFullGenericCSV
     ''' </summary>
     Private Sub InsertEventCategory(ByVal nLine As Integer, ByVal sLine As String())
         Dim sErrors As String
-        Dim sSuffixInsert As String
+        Dim sSQL As String
         Dim oEventCategoryRecord As SqlDataReader
 
         'Check for validity (too many, too few, some we ignore -- will still return Nothing 
@@ -431,24 +427,24 @@ Partial Public Class frmImportFullGenericCSV
 
 
             'Now insert the record line
-            sSuffixInsert = ""
+            sSQL = ""
             oEventCategoryRecord = Nothing
             Try
-                sSuffixInsert &= "Insert EventCategories (ServerId,Name,ForeColor,BackColor,Flags,Shortname,SortOrder) Values ("
-                sSuffixInsert &= CStr(gnServerId) & ","
-                sSuffixInsert &= "'" & Replace(sLine(1), "'", "''") & "',"
-                sSuffixInsert &= "'" & Replace(sLine(2), "'", "''") & "',"
-                sSuffixInsert &= "'" & Replace(sLine(3), "'", "''") & "',"
-                sSuffixInsert &= sLine(4) & ","
-                sSuffixInsert &= "'" & Replace(sLine(5), "'", "''") & "',"
-                sSuffixInsert &= sLine(6)
-                sSuffixInsert &= ");"
-                sSuffixInsert &= "Select SCOPE_IDENTITY();"
+                sSQL &= "Insert EventCategories (ServerId,Name,ForeColor,BackColor,Flags,Shortname,SortOrder) Values ("
+                sSQL &= CStr(gnServerId) & ","
+                sSQL &= "'" & Replace(sLine(1), "'", "''") & "',"
+                sSQL &= "'" & Replace(sLine(2), "'", "''") & "',"
+                sSQL &= "'" & Replace(sLine(3), "'", "''") & "',"
+                sSQL &= sLine(4) & ","
+                sSQL &= "'" & Replace(sLine(5), "'", "''") & "',"
+                sSQL &= sLine(6)
+                sSQL &= ");"
+                sSQL &= "Select SCOPE_IDENTITY();"
 
                 'Log what we are doing
                 Log("Inserting Event Category '" & sLine(1) & "'", False)
 
-                oEventCategoryRecord = ExecuteSQLWithReturnLog(sSuffixInsert, gsConnectionString, 30)
+                oEventCategoryRecord = ExecuteSQLWithReturnLog(sSQL, gsConnectionString, 30)
                 If oEventCategoryRecord.Read Then
                     ' Keyed by the lower-cased name. A repeated name throws in Add, is caught
                     ' below, and keeps the first Id.
@@ -471,7 +467,7 @@ Partial Public Class frmImportFullGenericCSV
         Dim nOrigLen As Integer
         Dim bHasError As Boolean = False
         Dim sErrors As String = ""
-        Dim oName As SqlDataReader
+        Dim oReader As SqlDataReader
 
         ' Pads the array to two entries so sLine(1) can be read. For example, a length of 1
         ' becomes 2, with index 1 set to "".
@@ -505,21 +501,21 @@ Partial Public Class frmImportFullGenericCSV
         'Log what we are doing
         Log("Inserting Feedback Values Overview Screen '" & sScreenName & "'", False)
 
-        oName = Nothing
+        oReader = Nothing
         Try
-            oName = ExecuteSQLWithReturnLog(sSQL, gsConnectionString, 30)
-            If oName.Read Then
-                Dim oTmpFVOS As New FeedbackValuesScreen
-                oTmpFVOS.Name = sScreenName
+            oReader = ExecuteSQLWithReturnLog(sSQL, gsConnectionString, 30)
+            If oReader.Read Then
+                Dim oScreen As New FeedbackValuesScreen
+                oScreen.Name = sScreenName
                 ' Reads the identity returned under the alias Id in the batch above.
-                oTmpFVOS.Id = CInt(oName.Item(0))
-                oFeedbackValuesOverviewInsert.Add(LCase(sLine(1)), oTmpFVOS)
+                oScreen.Id = CInt(oReader.Item(0))
+                oFeedbackValuesOverviewInsert.Add(LCase(sLine(1)), oScreen)
             End If
         Catch ex As Exception
         Finally
-            If Not oName Is Nothing Then
-                If Not oName.IsClosed Then
-                    oName.Close()
+            If Not oReader Is Nothing Then
+                If Not oReader.IsClosed Then
+                    oReader.Close()
                 End If
             End If
         End Try

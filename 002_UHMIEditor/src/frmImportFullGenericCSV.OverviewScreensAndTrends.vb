@@ -382,7 +382,7 @@ Partial Public Class frmImportFullGenericCSV
         ' "16.4" is accepted as 16.
         nType = Val(sLine(3))
         Select Case nType
-          Case 1, 16, 32, 255
+          Case CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.Bit), CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.Word16Bit), CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.Word32Bit), CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.IntegerCode)
           Case Else
             sError &= "Type must be 1, 16, 32, or 255"
             bFatal = True
@@ -532,7 +532,7 @@ Partial Public Class frmImportFullGenericCSV
 
     ' The default set color depends on the word's type, so the word must resolve first. An
     ' unresolved word leaves type 0 and the 'Lime' default, but that record is already fatal.
-    Dim sSetColor As String = IIf(nWordType = 255, "'ControlText'", "'Lime'")
+    Dim sSetColor As String = IIf(nWordType = CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.IntegerCode), "'ControlText'", "'Lime'")
     If sLine(5) <> "" Then
         If IsColor(sLine(5)) Then
           sSetColor = "'" & Replace(sLine(5), "'", "''") & "'"
@@ -542,14 +542,14 @@ Partial Public Class frmImportFullGenericCSV
         End If
       End If
 
-    Dim sBackgroundColor As String = "'Control'"
+    Dim sClearColor As String = "'Control'"
     If sLine(6) <> "" Then
       If IsColor(sLine(6)) Then
-        sBackgroundColor = "'" & Replace(sLine(6), "'", "''") & "'"
+        sClearColor = "'" & Replace(sLine(6), "'", "''") & "'"
       Else
         ' For type 255 words a bad background color is not reported and the 'Control' default is
         ' kept. Other types log it as a non-fatal error and still use the default.
-        If nWordType <> 255 Then
+        If nWordType <> CInt(FendaToCommon.CommonGlobal.UserDefinedWordType.IntegerCode) Then
           If sError <> "" Then sError &= ","
           sError &= "Bad Background Color"
         End If
@@ -567,7 +567,7 @@ Partial Public Class frmImportFullGenericCSV
       sSQLInsert &= nWordId & ","
       sSQLInsert &= nIndexValue & ","
       sSQLInsert &= sSetColor & ","
-      sSQLInsert &= sBackgroundColor & ","
+      sSQLInsert &= sClearColor & ","
       sSQLInsert &= sClientLabel
       sSQLInsert &= "); Select SCOPE_IDENTITY() As Id;"
 

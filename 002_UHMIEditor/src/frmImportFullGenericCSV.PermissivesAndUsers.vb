@@ -655,22 +655,20 @@ Partial Public Class frmImportFullGenericCSV
         '' Get our path with our group of xml configuration files
         Dim PathToHere As String = Path.GetDirectoryName(OurUri.LocalPath)
         sInterfaceXML = PathToHere & "\Interfaces.xml"
-        Dim Doc As System.Xml.XmlNode
+        Dim oInterfaceNode As System.Xml.XmlNode
         'Local XmlDocument values
         Try
             Dim xlDoc As New Xml.XmlDocument
             xlDoc.Load(sInterfaceXML)
 
             Dim xlNodelist As Xml.XmlNodeList = xlDoc.GetElementsByTagName("Interfaces")
-            For Each Doc In xlNodelist(0).ChildNodes
+            For Each oInterfaceNode In xlNodelist(0).ChildNodes
                 Dim [Interface] As New InterfaceClass
-                [Interface].nId = CInt(Doc.Attributes("Type").Value)
+                [Interface].nId = CInt(oInterfaceNode.Attributes("Type").Value)
                 oInterfaces.Add([Interface].nId, [Interface])
-                [Interface].sName = Doc.Name.ToString
-                Dim ClassList As Xml.XmlNodeList
-                ClassList = Doc.ChildNodes
-                [Interface].oXMLItemList = ClassList
-            Next Doc
+                [Interface].sName = oInterfaceNode.Name.ToString
+                [Interface].oXMLItemList = oInterfaceNode.ChildNodes
+            Next oInterfaceNode
         Catch ex As Exception
             Log("Error: Failed loading interfaces from '" & sInterfaceXML & "'" & vbCrLf & "  " & ex.Message, True)
         End Try

@@ -10,20 +10,20 @@ Partial Public Class frmImportFullGenericCSV
     Private Function ValidMessage(sInput As String) As Boolean
         If oMessages.ContainsKey(LCase(sInput)) Then Return True
 
-        Dim oData1 As SqlDataReader = Nothing
+        Dim oData As SqlDataReader = Nothing
         Try
             ' Only found names are cached, so each row with an unknown name queries again. Any
             ' exception, including a lost connection, is reported the same as "not found".
-            oData1 = ExecuteSQLWithReturn("Select * From Messages Where Name='" & Replace(sInput, "'", "''") & "' And ServerId = " & gnServerId, gsConnectionString, 30)
-            If oData1.Read Then
-                oMessages.Add(LCase(sInput), oData1("Id"))
+            oData = ExecuteSQLWithReturn("Select * From Messages Where Name='" & Replace(sInput, "'", "''") & "' And ServerId = " & gnServerId, gsConnectionString, 30)
+            If oData.Read Then
+                oMessages.Add(LCase(sInput), oData("Id"))
                 Return True
             End If
         Catch ex As Exception
             'OK to return not valid because not found
         Finally
-            If oData1 IsNot Nothing AndAlso Not oData1.IsClosed Then
-                oData1.Close()
+            If oData IsNot Nothing AndAlso Not oData.IsClosed Then
+                oData.Close()
             End If
         End Try
 
@@ -396,10 +396,10 @@ Partial Public Class frmImportFullGenericCSV
         End If
 
         'Right ID
-        Dim nRightId As String = "NULL"
+        Dim sRightId As String = "NULL"
         If Not sLine(2) = "" Then
-            nRightId = ValidRight(sLine(2))
-            If nRightId = "NULL" Then
+            sRightId = ValidRight(sLine(2))
+            If sRightId = "NULL" Then
                 If Not sError = "" Then sError += ","
                 sError += "Bad Setpoint Rights Field"
                 bInvalid = True
@@ -436,14 +436,14 @@ Partial Public Class frmImportFullGenericCSV
             sInsertSQL = "Insert OverviewScreens (ServerId, Name, UserRightsId, SortOrder) Values ("
             sInsertSQL = sInsertSQL & gnServerId & ","
             sInsertSQL = sInsertSQL & "'" + Replace(sScreenNameValue, "'", "''") & "',"
-            sInsertSQL = sInsertSQL & nRightId & ","
+            sInsertSQL = sInsertSQL & sRightId & ","
             sInsertSQL = sInsertSQL & sSortOrderValue
             sInsertSQL = sInsertSQL & "); Select SCOPE_IDENTITY() As Id;"
         Else
             sInsertSQL = "Insert OverviewScreens (ServerId, Name, UserRightsId) Values ("
             sInsertSQL = sInsertSQL & gnServerId & ","
             sInsertSQL = sInsertSQL & "'" + Replace(sScreenNameValue, "'", "''") & "',"
-            sInsertSQL = sInsertSQL & nRightId
+            sInsertSQL = sInsertSQL & sRightId
             sInsertSQL = sInsertSQL & "); Select SCOPE_IDENTITY() As Id;"
         End If
 
