@@ -340,18 +340,18 @@ Public Class NonMdiMain
 
             Dim oMenuItemTraditional As New Crownwood.DotNetMagic.Menus.MenuCommand("RA Logix EthernetIP Import", New System.EventHandler(AddressOf Me.OnImportTraditionalLogix))
             oMenuImportExport.MenuCommands.Add(oMenuItemTraditional)
-            Dim oMenuItemInsiteImport As New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Tag Import", New System.EventHandler(AddressOf OnImportGenericCSV))
-            oMenuImportExport.MenuCommands.Add(oMenuItemInsiteImport)
+            Dim oMenuItemCsvImport As New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Tag Import", New System.EventHandler(AddressOf OnImportGenericCSV))
+            oMenuImportExport.MenuCommands.Add(oMenuItemCsvImport)
             Dim oMenuItemCsvExport As New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Tag Export", New System.EventHandler(AddressOf Me.OnExportGenericCSV))
             oMenuImportExport.MenuCommands.Add(oMenuItemCsvExport)
 
-            Dim oMenuItemInsiteImportFull As Crownwood.DotNetMagic.Menus.MenuCommand
+            Dim oMenuItemCsvFull As Crownwood.DotNetMagic.Menus.MenuCommand
             oMenuImportExport.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand("-"))
-            oMenuItemInsiteImportFull = New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Full Import", New System.EventHandler(AddressOf Me.OnImportFullGenericCSV))
-            oMenuImportExport.MenuCommands.Add(oMenuItemInsiteImportFull)
+            oMenuItemCsvFull = New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Full Import", New System.EventHandler(AddressOf Me.OnImportFullGenericCSV))
+            oMenuImportExport.MenuCommands.Add(oMenuItemCsvFull)
 
-            oMenuItemInsiteImportFull = New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Full Export", New System.EventHandler(AddressOf Me.OnExportFullGenericCSV))
-            oMenuImportExport.MenuCommands.Add(oMenuItemInsiteImportFull)
+            oMenuItemCsvFull = New Crownwood.DotNetMagic.Menus.MenuCommand("Generic CSV Full Export", New System.EventHandler(AddressOf Me.OnExportFullGenericCSV))
+            oMenuImportExport.MenuCommands.Add(oMenuItemCsvFull)
             oMenuControlTop.MenuCommands.Add(oMenuImportExport)
         End If
 

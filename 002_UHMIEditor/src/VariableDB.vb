@@ -117,22 +117,22 @@ Module VariableDB
     ''' </summary>
     Public Sub ListPcLinks(ByVal sPath As String, ByVal sSigma As String, ByVal cboPcLink As ComboBox)
 
-        Dim cnQuantum As OleDb.OleDbConnection
-        Dim cmdQuantum As OleDb.OleDbCommand
-        Dim rdrQuantum As OleDb.OleDbDataReader
+        Dim cnSigma As OleDb.OleDbConnection
+        Dim cmdPcLinks As OleDb.OleDbCommand
+        Dim rdrPcLinks As OleDb.OleDbDataReader
 
         ' Collate sequence machine results in values from A-Z then a-z.
 
-        cnQuantum = New OleDb.OleDbConnection
+        cnSigma = New OleDb.OleDbConnection
 
-        cmdQuantum = New OleDb.OleDbCommand("Select NETWORK, DROP_NUM, DROP_DEPTH, LISTENER From " & sSigma)
+        cmdPcLinks = New OleDb.OleDbCommand("Select NETWORK, DROP_NUM, DROP_DEPTH, LISTENER From " & sSigma)
 
-        With cmdQuantum
-            .Connection = cnQuantum
+        With cmdPcLinks
+            .Connection = cnSigma
         End With
 
         Try
-        With cnQuantum
+        With cnSigma
             .ConnectionString = "Provider=VFPOLEDB.1;Data Source=" & sPath & ";Mode=Share Deny None;Collating Sequence=MACHINE;"
             .Open()
         End With
@@ -146,25 +146,25 @@ Module VariableDB
 
         ' The table name is part of the query text, so only plain names are read.
         If Not IsValidTableName(sSigma) Then
-            cnQuantum.Close()
+            cnSigma.Close()
             Exit Sub
         End If
 
-        rdrQuantum = cmdQuantum.ExecuteReader()
+        rdrPcLinks = cmdPcLinks.ExecuteReader()
 
-        While rdrQuantum.Read()
+        While rdrPcLinks.Read()
 
             oPCLink = New PcLinkCard
 
             With oPCLink
                 ' CChar keeps only the first character of the NETWORK value.
-                .Network = CChar(rdrQuantum(0))
-                .Drop = CShort(rdrQuantum(1))
-                .Depth = CShort(rdrQuantum(2))
+                .Network = CChar(rdrPcLinks(0))
+                .Drop = CShort(rdrPcLinks(1))
+                .Depth = CShort(rdrPcLinks(2))
                 ' Any non-negative Slot makes ToString show network and drop rather than
                 ' "<None>".
                 .Slot = 1
-                .ListenOnly = CBool(rdrQuantum(3))
+                .ListenOnly = CBool(rdrPcLinks(3))
             End With
 
             ' Add to the pc link dropdown box.
@@ -173,7 +173,7 @@ Module VariableDB
         End While
 
         Finally
-        cnQuantum.Close()
+        cnSigma.Close()
         End Try
 
     End Sub

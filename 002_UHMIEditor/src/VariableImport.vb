@@ -196,7 +196,7 @@ Public Module VariableImport
                     oSLCVariable.Event = GetCleanBooleanValueFromString(oSLCNestedReader("event"))
                     oSLCVariable.ScaleFactor = GetCleanSingleValue(oSLCNestedReader("scale_fact"))
                     oSLCVariable.Offset = GetCleanSingleValue(oSLCNestedReader("offset"))
-                    oSLCVariable.UpperLimt = GetCleanSingleValue(oSLCNestedReader("upper_limi"))
+                    oSLCVariable.UpperLimit = GetCleanSingleValue(oSLCNestedReader("upper_limi"))
                     oSLCVariable.LowerLimit = GetCleanSingleValue(oSLCNestedReader("lower_limi"))
                     oSLCVariable.Units = Trim(GetCleanValue(oSLCNestedReader("units")))
                     oSLCVariable.RawLowerLimit = GetCleanSingleValue(oSLCNestedReader("raw_ll"))
@@ -528,19 +528,19 @@ Public Module VariableImport
                                 For nDimensionIndex = 0 To nDimension - 1
                                     Console.WriteLine(nStartingOffset & ":" & sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ", " & sType & "[" & nDimensionIndex & "]" & ",Desc='" & sDescription & "'")
                                     Dim sTempBitSubTagName As String = ""
-                                    Dim nStructureBitBlock As Integer = InsertDataTypeGroup(sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, ""), oMInfo.nId, nParentId)
+                                    Dim nStructureGroupId As Integer = InsertDataTypeGroup(sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, ""), oMInfo.nId, nParentId)
                                     sTempBitSubTagName = sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ".Dn"
-                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureBitBlock, "bool", nStartingOffset, 29, oMInfo.bRead)
+                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureGroupId, "bool", nStartingOffset, 29, oMInfo.bRead)
                                     sTempBitSubTagName = sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ".TT"
-                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureBitBlock, "bool", nStartingOffset, 30, oMInfo.bRead)
+                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureGroupId, "bool", nStartingOffset, 30, oMInfo.bRead)
                                     sTempBitSubTagName = sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ".EN"
-                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureBitBlock, "bool", nStartingOffset, 31, oMInfo.bRead)
+                                    AddBit(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureGroupId, "bool", nStartingOffset, 31, oMInfo.bRead)
                                     nStartingOffset += 4
                                     sTempBitSubTagName = sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ".Pre"
-                                    AddDINT(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureBitBlock, "dint", nStartingOffset, oMInfo.bRead)
+                                    AddDINT(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureGroupId, "dint", nStartingOffset, oMInfo.bRead)
                                     nStartingOffset += 4
                                     sTempBitSubTagName = sTagName & "." & sSubTagName & IIf(nDimension > 1, "_" & nDimensionIndex, "") & ".Acc"
-                                    AddDINT(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureBitBlock, "dint", nStartingOffset, oMInfo.bRead)
+                                    AddDINT(oXmlNodeMember, sTempBitSubTagName, sDescription, oMInfo.nId, nStructureGroupId, "dint", nStartingOffset, oMInfo.bRead)
                                     nStartingOffset += 4
                                 Next
                             ' Atomic members. "bit" members point into an earlier host member and
@@ -689,8 +689,8 @@ Public Module VariableImport
                             ' its own group, and parsed recursively with the running offset.
                             Case Else
                                 While nStartingOffset Mod 4 <> 0 : nStartingOffset += 1 : End While
-                                Dim nGrouplessStructureBitBlock As Integer = InsertDataTypeGroup(sTagName & "." & sSubTagName, oMInfo.nId, nParentId)
-                                ParseDataType(oXMLDoc, sTagName & "." & sSubTagName, nGrouplessStructureBitBlock, sType, nStartingOffset, oMInfo)
+                                Dim nGrouplessStructureGroupId As Integer = InsertDataTypeGroup(sTagName & "." & sSubTagName, oMInfo.nId, nParentId)
+                                ParseDataType(oXMLDoc, sTagName & "." & sSubTagName, nGrouplessStructureGroupId, sType, nStartingOffset, oMInfo)
                         End Select
                     Next
                     ' The structure size is rounded up to a multiple of 4, and Exit For stops
@@ -1044,12 +1044,10 @@ Public Module VariableImport
                                         ' when the custom parameter FixDegreeCharacters is "true".
                                         Dim oEncoding As Encoding = Encoding.GetEncoding("IBM437")
                                         Dim oBytes() As Byte = oEncoding.GetBytes(oVariable.sDescription)
-                                        Dim sString As String
                                         For nByteLoop = LBound(oBytes) To UBound(oBytes)
                                             If oBytes(nByteLoop) = 63 Then oBytes(nByteLoop) = 167
                                         Next
-                                        sString = oEncoding.GetString(oBytes)
-                                        oVariable.sDescription = sString
+                                        oVariable.sDescription = oEncoding.GetString(oBytes)
                                     End If
                                 End If
                             End If
@@ -1060,11 +1058,11 @@ Public Module VariableImport
                             ' rows are skipped silently.
                             oVariable.nMessageId = -1
 
-                            Dim sComp As String = LCase(sFields(2))
+                            Dim sMessageName As String = LCase(sFields(2))
 
                             For Each oImportMessageInfo As ImportMessageInfo In oImportMessageInfoList
                                 If oImportMessageInfo.bInFile = True Then
-                                    If LCase(oImportMessageInfo.sTagName) = sComp Then
+                                    If LCase(oImportMessageInfo.sTagName) = sMessageName Then
                                         oVariable.nMessageId = oImportMessageInfo.nId
                                         Exit For
                                     End If
@@ -1623,8 +1621,7 @@ Public Module VariableImport
                                                     oOpenFileDialogStructureXml.Title = "Browse to L5X file for this Logix Controller..."
                                                     oOpenFileDialogStructureXml.Filter = "L5X files (*.L5X)|*.L5X|All files (*.*)|*.*"
                                                     oOpenFileDialogStructureXml.FilterIndex = 1
-                                                    Dim dr As DialogResult = oOpenFileDialogStructureXml.ShowDialog()
-                                                    If dr = Windows.Forms.DialogResult.OK Then
+                                                    If oOpenFileDialogStructureXml.ShowDialog() = Windows.Forms.DialogResult.OK Then
                                                         sXmlPath = oOpenFileDialogStructureXml.FileName
                                                     End If
                                                 End If
@@ -1640,13 +1637,13 @@ Public Module VariableImport
                                                     ' not add a second hierarchy.
                                                     DeleteGroups(oImportMessageInfo.nId)
 
-                                                    Dim sTempDType As String = Replace(sFields(2), Chr(34), "")
+                                                    Dim sMessageName As String = Replace(sFields(2), Chr(34), "")
                                                     ' The top group is named after the message as
                                                     ' written in field 2 and sits at the root (parent
                                                     ' 0).
-                                                    Dim nParentId As Integer = InsertDataTypeGroup(sTempDType, oImportMessageInfo.nId, 0)
+                                                    Dim nParentId As Integer = InsertDataTypeGroup(sMessageName, oImportMessageInfo.nId, 0)
 
-                                                    ParseDataType(oXmlDoc, sTempDType, nParentId, sUDT, nStartingOffset, oImportMessageInfo)
+                                                    ParseDataType(oXmlDoc, sMessageName, nParentId, sUDT, nStartingOffset, oImportMessageInfo)
                                                     ' The message size is the parsed structure size
                                                     ' rounded up to 4 bytes. Example: members ending at
                                                     ' offset 22 give 24.
@@ -1708,18 +1705,18 @@ Public Module VariableImport
             End If
         Next
         If bAnyValidMessages = False Then Exit Sub
-        Dim oOpenFileDialog As New FolderBrowserDialog
+        Dim oFolderBrowserDialog As New FolderBrowserDialog
         Dim sSLCPath As String = GetUserRegistryValue("ServerManagement\Import", "SLCPath", "", False)
         If sSLCPath = "" Then
-            oOpenFileDialog.RootFolder = Environment.SpecialFolder.MyComputer
+            oFolderBrowserDialog.RootFolder = Environment.SpecialFolder.MyComputer
         Else
-            oOpenFileDialog.SelectedPath = sSLCPath
+            oFolderBrowserDialog.SelectedPath = sSLCPath
         End If
 
-        If (oOpenFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+        If (oFolderBrowserDialog.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             ' Saved under the current user's registry hive, not per machine.
-            SetUserRegistryValue("ServerManagement\Import", "SLCPath", oOpenFileDialog.SelectedPath)
-            LoadSLC(oImportMessageInfoList, oOpenFileDialog.SelectedPath)
+            SetUserRegistryValue("ServerManagement\Import", "SLCPath", oFolderBrowserDialog.SelectedPath)
+            LoadSLC(oImportMessageInfoList, oFolderBrowserDialog.SelectedPath)
         End If
     End Sub
     Public Class SLCRack
@@ -1758,7 +1755,7 @@ Public Module VariableImport
         Public [Event] As Boolean
         Public ScaleFactor As Single
         Public Offset As Single
-        Public UpperLimt As Single
+        Public UpperLimit As Single
         Public LowerLimit As Single
         Public Units As String
         Public RawLowerLimit As Single

@@ -72,21 +72,21 @@ Public Class frmFileToRestore
     End Sub
     Private Sub FillInOtherDatabasesCombo()
         Dim sSQL As String
-        Dim rsTemp As SqlDataReader = Nothing
+        Dim oReader As SqlDataReader = Nothing
         ' System databases and the current one are left out. Quotes in the current name are
         ' doubled to keep the SQL literal intact.
         sSQL = "SELECT name FROM master..sysdatabases where name not in ('master','tempdb','model','msdb','" & Replace(sCurrent, "'", "''") & "')"
         Try
-            rsTemp = ADOSupport.ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
-            While rsTemp.Read
-                cboOther.Items.Add(ADOSupport.GetCleanValue(rsTemp.Item("name")))
+            oReader = ADOSupport.ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
+            While oReader.Read
+                cboOther.Items.Add(ADOSupport.GetCleanValue(oReader.Item("name")))
             End While
         Catch ex As Exception
             MsgBox(ex.ToString)
         Finally
-            If (rsTemp IsNot Nothing) Then
-                If (Not rsTemp.IsClosed) Then
-                    rsTemp.Close()
+            If (oReader IsNot Nothing) Then
+                If (Not oReader.IsClosed) Then
+                    oReader.Close()
                 End If
             End If
         End Try
@@ -151,10 +151,10 @@ Public Class frmFileToRestore
                                 ' "=" is kept whole. Each kept variable holds the whole "key=value"
                                 ' text, not just the value.
                                 If (UBound(aValues) = 1) Then
-                                    Dim sValue As String = aValues(0)
+                                    Dim sKey As String = aValues(0)
                                     ' Keys match regardless of case, but spaces around "=" are not
                                     ' trimmed, so "Data Source = x" matches nothing.
-                                    Select Case LCase(sValue)
+                                    Select Case LCase(sKey)
                                         Case "integrated security"
                                             If LCase(aValues(1)) = "sspi" OrElse LCase(aValues(1)) = "true" OrElse LCase(aValues(1)) = "yes" Then
                                                 sSSPI = sConnValue
@@ -215,26 +215,26 @@ Public Class frmFileToRestore
     Private Sub GetFirstProphecyServer()
         Dim nServerId As Long
         Dim sName As String
-        Dim rsTemp As SqlDataReader = Nothing
+        Dim oReader As SqlDataReader = Nothing
         Dim sSQL As String = "Select Top 1 * From Servers Where Type = 2"
 
         Try
-            rsTemp = ADOSupport.ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
+            oReader = ADOSupport.ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
 
             ' If no server of type 2 exists, gnServerId and gsServerName keep their previous
             ' values.
-            If rsTemp.Read Then
-                nServerId = rsTemp.Item("Id")
-                sName = ADOSupport.GetCleanValue(rsTemp.Item("LongName"))
+            If oReader.Read Then
+                nServerId = oReader.Item("Id")
+                sName = ADOSupport.GetCleanValue(oReader.Item("LongName"))
                 gnServerId = nServerId
                 gsServerName = sName
             End If
         Catch ex As Exception
             MsgBox(ex.ToString)
         Finally
-            If (rsTemp IsNot Nothing) Then
-                If (Not rsTemp.IsClosed) Then
-                    rsTemp.Close()
+            If (oReader IsNot Nothing) Then
+                If (Not oReader.IsClosed) Then
+                    oReader.Close()
                 End If
             End If
         End Try

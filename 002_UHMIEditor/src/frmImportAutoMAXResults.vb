@@ -42,7 +42,7 @@ Public Class frmImportAutoMAXResults
 
     End Sub '**** End of DisplayUnresolved() *****************************
 
-    Private Sub ImportVariables_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmImportAutoMAXResults_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 
@@ -69,21 +69,21 @@ Public Class frmImportAutoMAXResults
     Private Sub btnDeleteSelectedUnresolved_Click(sender As Object, e As EventArgs) Handles btnDeleteSelectedUnresolved.Click
         Dim sSQL As String
         Dim sItem As String
-        Dim sIDs As String = ""
+        Dim sNames As String = ""
 
         If lstUnresolvedVariables.SelectedItems Is Nothing OrElse lstUnresolvedVariables.SelectedItems.Count = 0 Then Return
 
         For Each sItem In lstUnresolvedVariables.SelectedItems
-            If sIDs <> "" Then sIDs = sIDs & ","
+            If sNames <> "" Then sNames = sNames & ","
             ' Doubling quotes keeps names intact inside the literal list, so items A and B'C give
             ' 'A','B''C'.
-            sIDs = sIDs & "'" & sItem.Replace("'", "''") & "'"
+            sNames = sNames & "'" & sItem.Replace("'", "''") & "'"
         Next
 
         ' Selected rows are matched by name within gnServerId, not by sMessageIds, so a same-named
         ' unresolved variable under another message on this server is also deleted.
         sSQL = "Delete Variables Where ServerId=" & gnServerId & " And UnResolved=1 And Name In ("
-        sSQL = sSQL & sIDs
+        sSQL = sSQL & sNames
         sSQL = sSQL & ")"
 
         Try
@@ -125,17 +125,17 @@ Public Class frmImportAutoMAXResults
     Private Sub btnMarkSelectedResolved_Click(sender As Object, e As EventArgs) Handles btnMarkSelectedResolved.Click
         Dim sSQL As String
         Dim sItem As String
-        Dim sIDs As String = ""
+        Dim sNames As String = ""
 
         If lstUnresolvedVariables.SelectedItems Is Nothing OrElse lstUnresolvedVariables.SelectedItems.Count = 0 Then Return
 
         For Each sItem In lstUnresolvedVariables.SelectedItems
-            If sIDs <> "" Then sIDs = sIDs & ","
-            sIDs = sIDs & "'" & sItem.Replace("'", "''") & "'"
+            If sNames <> "" Then sNames = sNames & ","
+            sNames = sNames & "'" & sItem.Replace("'", "''") & "'"
         Next
 
         sSQL = "Update Variables Set Unresolved=0 Where ServerId=" & gnServerId & " And Unresolved=1 And Name In ("
-        sSQL = sSQL & sIDs
+        sSQL = sSQL & sNames
         sSQL = sSQL & ")"
 
         Try
@@ -161,19 +161,19 @@ Public Class frmImportAutoMAXResults
     Private Sub btnDeleteSelectedUnresolvedMessages_Click(sender As Object, e As EventArgs) Handles btnDeleteSelectedUnresolvedMessages.Click
         Dim sSQL As String
         Dim sItem As String
-        Dim sIDs As String = ""
+        Dim sNames As String = ""
 
         If lstUnresolvedMessages.SelectedItems Is Nothing OrElse lstUnresolvedMessages.SelectedItems.Count = 0 Then Return
 
         For Each sItem In lstUnresolvedMessages.SelectedItems
-            If sIDs <> "" Then sIDs = sIDs & ","
-            sIDs = sIDs & "'" & sItem.Replace("'", "''") & "'"
+            If sNames <> "" Then sNames = sNames & ","
+            sNames = sNames & "'" & sItem.Replace("'", "''") & "'"
         Next
 
         ' This matches by name and server, with the same UnResolved filter the variable actions
         ' use.
         sSQL = "Delete Messages Where ServerId=" & gnServerId & " And UnResolved = 1 And Name In ("
-        sSQL = sSQL & sIDs
+        sSQL = sSQL & sNames
         sSQL = sSQL & ")"
 
         Try

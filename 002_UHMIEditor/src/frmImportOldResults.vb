@@ -118,7 +118,7 @@ Public Class frmImportOldResults
                     oRow("Description") = oVariable.sDescription
                 End If
                 ' Matches the Type=0 filter the table was filled with.
-                oRow("Type") = 0
+                oRow("Type") = CInt(Consts.VariableType.Tag)
                 oRow("MessageId") = oVariable.nMessageId
                 oRow("ServerId") = nServerId
                 oRow("ByteOffset") = oVariable.nByteOffset
@@ -495,7 +495,7 @@ Public Class frmImportOldResults
 
     End Function
 
-    Private Sub ImportVariables_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImportOldResults_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Restores the bounds saved in HandleDestroyed, falling back to the current values when
         ' none are stored.
@@ -743,8 +743,7 @@ Public Class frmImportOldResults
         If sMessage <> "" Then
             sMessage &= vbCrLf & vbCrLf & "Do you want to continue (Yes) or abort (No)?" &
                         "  If you continue, the messages listed above will not be imported." & vbCrLf
-            Dim nResult As MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo)
-            If nResult = MsgBoxResult.No Then
+            If MsgBox(sMessage, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 ' Only a No answer clears bShowDialog. With no missing messages, no question is
                 ' asked.
                 bShowDialog = False
