@@ -101,7 +101,7 @@ Public Class frmCustomOverviews
 
     End Sub
 
-    Private Sub frmOverviews_HandleDestroyed(sender As Object, e As EventArgs) Handles Me.HandleDestroyed
+    Private Sub frmCustomOverviews_HandleDestroyed(sender As Object, e As EventArgs) Handles Me.HandleDestroyed
 
         For Index = 0 To dgvScreens.Columns.Count - 1
             RegistryFunctions.SetUserRegistryValue("UHMI\Editor\CustomOverviewScreens", "dgvScreens" & Index, dgvScreens.Columns(Index).Width)
@@ -109,7 +109,7 @@ Public Class frmCustomOverviews
 
     End Sub
 
-    Private Sub frmOverviews_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmCustomOverviews_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         UHMIEditorGlobal.UpdateCustomOverviewsDatabase()
 

@@ -173,7 +173,7 @@ Public Class frmFeedbackvaluesOverviews
     ''' Column widths and the splitter fraction are written back under the same registry keys that
     ''' the Setup methods and Load read.
     ''' </summary>
-    Private Sub frmOverviews_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
+    Private Sub frmFeedbackvaluesOverviews_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
         For i As Integer = 0 To dgvScreens.Columns.Count - 1
             SetUserRegistryValue("UHMI\Editor\FeedbackValuesOverviews", "dgvScreens" & i, dgvScreens.Columns(i).Width)
         Next
@@ -186,11 +186,11 @@ Public Class frmFeedbackvaluesOverviews
         ' multiplied by the current height, so the split stays proportional after the form is
         ' resized.
         If SplitContainer1.Height > 0 Then
-            SetUserRegistryValue("UHMI\Editor\FeedbackValuesOverviews", "SplitterDistance", CDbl(SplitContainer1.SplitterDistance / SplitContainer1.Height))
+            SetUserRegistryValue("UHMI\Editor\FeedbackValuesOverviews", "SplitterDistance", SplitContainer1.SplitterDistance / SplitContainer1.Height)
         End If
     End Sub
 
-    Private Sub frmOverviews_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmFeedbackvaluesOverviews_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         UpdateFeedbackValuesDatabase()
 
         ' This must run before the adapters are created and the grids are filled.
@@ -218,8 +218,7 @@ Public Class frmFeedbackvaluesOverviews
             nCurrentScreen = CInt(dgvScreens.Rows(e.RowIndex).Cells("Id").Value)
             ' For example "[FeedbackValuesOverviewScreenId]=7". Only items of the current screen
             ' stay visible.
-            Dim sFilter As String = "[FeedbackValuesOverviewScreenId]=" & nCurrentScreen
-            oBSItems.Filter = sFilter
+            oBSItems.Filter = "[FeedbackValuesOverviewScreenId]=" & nCurrentScreen
         End If
     End Sub
 
@@ -242,8 +241,7 @@ Public Class frmFeedbackvaluesOverviews
         If dgvScreens.SelectedRows.Count <> 0 Then
             If Not IsDBNull(dgvScreens.SelectedRows.Item(0).Cells("Id").Value) Then
                 nCurrentScreen = CInt(dgvScreens.SelectedRows.Item(0).Cells("Id").Value)
-                Dim sFilter As String = "[FeedbackValuesOverviewScreenId]=" & nCurrentScreen
-                oBSItems.Filter = sFilter
+                oBSItems.Filter = "[FeedbackValuesOverviewScreenId]=" & nCurrentScreen
             End If
         End If
     End Sub

@@ -197,8 +197,7 @@ Public Class frmMinMaxOverviews
         ' previous screen's items.
         If Not IsDBNull(dgvScreens.Rows(e.RowIndex).Cells("Id").Value) Then
             nCurrentScreen = CInt(dgvScreens.Rows(e.RowIndex).Cells("Id").Value)
-            Dim sFilter As String = "[MinMaxOverviewScreenId]=" & nCurrentScreen
-            oBSItems.Filter = sFilter
+            oBSItems.Filter = "[MinMaxOverviewScreenId]=" & nCurrentScreen
         End If
 
     End Sub
@@ -230,8 +229,7 @@ Public Class frmMinMaxOverviews
 
             If Not IsDBNull(dgvScreens.SelectedRows(0).Cells("Id").Value) Then
                 nCurrentScreen = CInt(dgvScreens.SelectedRows(0).Cells("Id").Value)
-                Dim sFilter As String = "[MinMaxOverviewScreenId]=" & nCurrentScreen
-                oBSItems.Filter = sFilter
+                oBSItems.Filter = "[MinMaxOverviewScreenId]=" & nCurrentScreen
             End If
 
         End If

@@ -145,7 +145,7 @@ Partial Public Class frmOverviewTags
                 Dim nStatusTypeId As Integer = -1
                 If cboStatusType.SelectedItem IsNot Nothing Then
                     oComboBoxItem = CType(cboStatusType.SelectedItem, ValueIdComboBoxItem)
-                    nStatusTypeId = CInt(oComboBoxItem.Id)
+                    nStatusTypeId = oComboBoxItem.Id
                 End If
                 ' A missing selection leaves the id at -1. Both that case and a status type that
                 ' SetStatusRegistersUserDefined does not accept fall back to

@@ -363,7 +363,7 @@ Partial Public Class frmOverviewTags
 			gbStatusRegisters.Controls("txtRegister" & nIndex).Text = sRegisters(nIndex)
 		Next
 		Select Case nFaultType
-			Case 32
+			Case DriveType.DriveTypeEnum.DTE_UserDefined
 				UpdateStatusTypeByString(GetRowValue(oRow, "UserDefinedDriveDiagnosticsScreenName"))
 			Case Else
 				UpdateStatusType(nFaultType)

@@ -225,8 +225,6 @@ Partial Public Class frmOverviewTags
     End Sub
 
     Private Function IncludesColumn(ByVal oDT As DataTable, ByVal sColumnName As String) As Boolean
-        Dim bResult As Boolean = False
-
         Try
 
             For Each oRow As DataRow In oDT.Rows
@@ -241,7 +239,7 @@ Partial Public Class frmOverviewTags
             'don't care
         End Try
 
-        Return bResult
+        Return False
     End Function
 
     Private Sub GetSectionalControl()
@@ -250,9 +248,7 @@ Partial Public Class frmOverviewTags
             ' Top 1 keeps the query small, since only the column schema is needed. On any failure
             ' the flag keeps its previous value (False unless set before).
             rrSet = ExecuteSQLWithReturn("Select Top 1 * From OverviewStatuses", UHMIEditorGlobal.gsConnectionString, 30)
-            Dim dt As DataTable = rrSet.GetSchemaTable
-
-            m_bIncludesSectionalControl = IncludesColumn(dt, "OtherId")
+            m_bIncludesSectionalControl = IncludesColumn(rrSet.GetSchemaTable, "OtherId")
         Catch ex As Exception
             'don't care
         Finally
@@ -335,11 +331,9 @@ Partial Public Class frmOverviewTags
         tvUHMITags.ExpandAll()
 
         If tvUHMITags.Nodes.Count > 0 Then
-            Dim oTN As TreeNode = tvUHMITags.Nodes(0)
-            Dim oTVEA As New TreeViewEventArgs(oTN)
             ' Selecting the first result copies its name to the clipboard, but only if that node
             ' is a variable.
-            tvUHMITags_AfterSelect(Nothing, oTVEA)
+            tvUHMITags_AfterSelect(Nothing, New TreeViewEventArgs(tvUHMITags.Nodes(0)))
         End If
 
     End Sub
@@ -350,7 +344,7 @@ Partial Public Class frmOverviewTags
         ' Tag 0 marks a variable, as set in BuildTagList. A variable's text includes " -
         ' description", so the search also matches on description. The copy carries no children
         ' and leaves the master nodes in oTagArray untouched.
-        If oTopNode.Tag = 0 Then
+        If oTopNode.Tag = CInt(Consts.VariableType.Tag) Then
 
             If InStr(LCase(oTopNode.Text), LCase(sSearchText)) > 0 Then
 
@@ -414,7 +408,7 @@ Partial Public Class frmOverviewTags
 
 
         ' Folders (Tag 1) are ignored, so only variable names reach the clipboard.
-        If e.Node.Tag <> 0 Then
+        If e.Node.Tag <> CInt(Consts.VariableType.Tag) Then
             Exit Sub
         End If
 
@@ -423,8 +417,7 @@ Partial Public Class frmOverviewTags
         ' Only the text before the first " - " is kept. This strips the description that
         ' BuildTagList appends. A name that itself contains " - " is cut at that point too.
         If InStr(sTagName, " - ") > 0 Then
-            Dim sSplit : sSplit = Split(sTagName, " - ")
-            sTagName = sSplit(0)
+            sTagName = Split(sTagName, " - ")(0)
         End If
 
         ' Clipboard.SetText throws on an empty string.
@@ -453,9 +446,7 @@ Partial Public Class frmOverviewTags
         ' oTagArray must hold at least one node, or Nodes(0) throws.
         tvUHMITags.Nodes.Item(0).Expand()
 
-        Dim oSelectedNode As TreeNode = tvUHMITags.Nodes(0)
-        Dim oTVEA As New TreeViewEventArgs(oSelectedNode)
-        tvUHMITags_AfterSelect(Nothing, oTVEA)
+        tvUHMITags_AfterSelect(Nothing, New TreeViewEventArgs(tvUHMITags.Nodes(0)))
 
     End Sub
 
@@ -516,7 +507,7 @@ Partial Public Class frmOverviewTags
             Dim oNode As New TreeNode
             oNode.Text = ADOSupport.GetCleanValue(dr("Name"))
             oNode.Tag = dr("Type") '0 = var, 1 = folder
-            If oNode.Tag = 0 Then
+            If oNode.Tag = CInt(Consts.VariableType.Tag) Then
                 Dim sDescription As String = ADOSupport.GetCleanValue(dr("Description"))
                 If sDescription <> "" Then oNode.Text &= " - " & sDescription
             End If
@@ -525,7 +516,7 @@ Partial Public Class frmOverviewTags
 
             ' Only folders (Type 1) are descended into, using their own Id as the parent of the
             ' next level.
-            If dr("Type") = 1 Then
+            If dr("Type") = CInt(VariableUHMITagTypesEnum.uttMenu) Then
                 BuildTagList(oNode.Nodes, CInt(dr("Id")))
             End If
 
@@ -593,7 +584,7 @@ Partial Public Class frmOverviewTags
 
             ' DoDragDrop blocks until the drop finishes. It passes the TreeNode itself, offered
             ' for copy only.
-            Dim dde As DragDropEffects = tvUHMITags.DoDragDrop(oItemToDrag, DragDropEffects.Copy)
+            tvUHMITags.DoDragDrop(oItemToDrag, DragDropEffects.Copy)
 
         End If
 

@@ -24,16 +24,16 @@ Partial Public Class frmOverviewTags
         Dim bShowParse As Boolean
 
         Dim rScreen As DataRow
-        Dim r As DataRow
+        Dim rColumn As DataRow
         Dim sFilter As String
         Dim rSections() As DataRow
         Dim rColumns() As DataRow
         Dim sResults As String = ""
 
-        Dim re As DataRow
-        Dim rv() As DataRow
+        Dim rSection As DataRow
+        Dim rRows() As DataRow
         Dim s As String
-        Dim ss As String
+        Dim sExpression As String
 
         Dim p As Parser
         Dim pr As ParseResultEnum
@@ -70,50 +70,50 @@ Partial Public Class frmOverviewTags
             'get columns
             rColumns = dsColumns.Tables("Columns").Select(sFilter, "SortOrder")
 
-            For Each re In rSections
-                Console.WriteLine(" Section " & re("Name"))
-                For Each r In rColumns
-                    Console.WriteLine("  Column " & r("Title"))
+            For Each rSection In rSections
+                Console.WriteLine(" Section " & rSection("Name"))
+                For Each rColumn In rColumns
+                    Console.WriteLine("  Column " & rColumn("Title"))
                     ' Columns with no type set are skipped. Types other than 1 to 5 fall through
                     ' to Case Else without a check.
-                    If Not IsDBNull(r("OverviewColumnTypeId")) Then
+                    If Not IsDBNull(rColumn("OverviewColumnTypeId")) Then
                         ' Prefix and suffix come from the section, not the column, so the same
                         ' column expression expands differently in each section.
-                        sPrefix = ADOSupport.GetCleanValue(re("Prefix"))
-                        sSuffix = ADOSupport.GetCleanValue(re("Suffix"))
-                        Select Case r("OverviewColumnTypeId")
-                            Case 1 'tag val
+                        sPrefix = ADOSupport.GetCleanValue(rSection("Prefix"))
+                        sSuffix = ADOSupport.GetCleanValue(rSection("Suffix"))
+                        Select Case rColumn("OverviewColumnTypeId")
+                            Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionFeedback)
                                 'get status expression in status record
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
                                 ' Status rows are matched by section and column and taken in Index
                                 ' order, so their errors are listed in that order.
-                                rv = dsStatuses.Tables("Statuses").Select(sFilter, "Index")
+                                rRows = dsStatuses.Tables("Statuses").Select(sFilter, "Index")
 
                                 'parse each expression for varaible name and add to list 
-                                For Each r3 In rv
+                                For Each rStatus In rRows
                                     'parse
-                                    ss = Trim(ADOSupport.GetCleanValue(r3("Expression")))
+                                    sExpression = Trim(ADOSupport.GetCleanValue(rStatus("Expression")))
                                     ' An empty expression is not an error; the row is simply
                                     ' skipped.
-                                    If ss <> "" Then
+                                    If sExpression <> "" Then
                                         'replace the constants with the prefix and suffix values
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
                                         ' A new parser is made for each expression, and GetIds is
                                         ' read only after Parse returns Success.
-                                        p = New Parser(ss)
+                                        p = New Parser(sExpression)
                                         pr = p.Parse
                                         If pr <> ParseResultEnum.Success Then
                                             ' Each problem becomes one line of the form
                                             ' "section,column:expression does NOT parse". Feedback
                                             ' and setpoint lines also carry a (feedback) or
                                             ' (setpoint) tag.
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                             ' A parse failure skips the id check for this
                                             ' expression only; the next status row is still
                                             ' checked.
@@ -126,10 +126,10 @@ Partial Public Class frmOverviewTags
                                                 'is id in the variables list?
                                                 'select from the varaibles dataset
                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                 'if not in variables data set
-                                                If rv.Length = 0 Then
-                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                If rRows.Length = 0 Then
+                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                     ' Continue For here moves on to the next id, so
                                                     ' every unknown id in an expression is reported on
                                                     ' its own line, not just the first.
@@ -140,31 +140,31 @@ Partial Public Class frmOverviewTags
                                     End If
                                 Next
 
-                            Case 2 'tag status feedback and setpoint
+                            Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.ValueFeedback)
                                 '   get status (feedback) tag data from sectionvcolumns table
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = oSVCDataSet.Tables("SVC").Select(sFilter)
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = oSVCDataSet.Tables("SVC").Select(sFilter)
 
-                                ' For Each takes the rv array once, when the loop starts.
-                                ' Reassigning rv to the variable lookup result inside the loop
+                                ' For Each takes the rRows array once, when the loop starts.
+                                ' Reassigning rRows to the variable lookup result inside the loop
                                 ' therefore does not change which feedback rows are walked. The
-                                ' same holds for every loop over rv in this method.
-                                For Each r4 In rv
-                                    ss = Trim(ADOSupport.GetCleanValue(r4("Expression")))
-                                    If ss <> "" Then
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
-                                        p = New Parser(ss)
+                                ' same holds for every loop over rRows in this method.
+                                For Each rVColumn In rRows
+                                    sExpression = Trim(ADOSupport.GetCleanValue(rVColumn("Expression")))
+                                    If sExpression <> "" Then
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
+                                        p = New Parser(sExpression)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
                                         pr = p.Parse
                                         ' A feedback parse failure is reported, but the setpoint
                                         ' of the same row is still checked below.
                                         If pr <> ParseResultEnum.Success Then
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (feedback) : " & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (feedback) : " & sExpression & " does NOT parse" & vbCrLf
                                         Else
                                             'get ids
                                             For Each s In p.GetIds
@@ -172,10 +172,10 @@ Partial Public Class frmOverviewTags
                                                     'is id in the variables list?
                                                     'select from the varaible dataset
                                                     sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                    rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                    rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                     'if not in variables data set
-                                                    If rv.Length = 0 Then
-                                                        sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (feedback) : " & s & " does NOT exist" & vbCrLf
+                                                    If rRows.Length = 0 Then
+                                                        sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (feedback) : " & s & " does NOT exist" & vbCrLf
                                                         Continue For
                                                     End If
                                                 End If
@@ -184,22 +184,22 @@ Partial Public Class frmOverviewTags
                                     End If
 
                                     'setpoint (okay to be empty)
-                                    ss = ADOSupport.GetCleanValue(r4("SetpointExpression"))
+                                    sExpression = ADOSupport.GetCleanValue(rVColumn("SetpointExpression"))
                                     ' A setpoint is optional, so an empty one is skipped without
                                     ' an error.
-                                    If ss <> "" Then
+                                    If sExpression <> "" Then
                                         'replace the constants with the prefix and suffix values
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
-                                        p = New Parser(ss)
+                                        p = New Parser(sExpression)
                                         pr = p.Parse
                                         If pr <> ParseResultEnum.Success Then
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (setpoint) :" & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (setpoint) :" & sExpression & " does NOT parse" & vbCrLf
                                             ' This Continue For leaves the current feedback row,
                                             ' since the setpoint is its last check, and moves to
                                             ' the next row.
@@ -211,10 +211,10 @@ Partial Public Class frmOverviewTags
                                                 'is id in the variables list?
                                                 'select from the varaibles dataset
                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                 'if not in variables data set
-                                                If rv.Length = 0 Then
-                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (setpoint) : " & s & " does NOT exist" & vbCrLf
+                                                If rRows.Length = 0 Then
+                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (setpoint) : " & s & " does NOT exist" & vbCrLf
                                                     Continue For
                                                 End If
                                             End If
@@ -223,27 +223,27 @@ Partial Public Class frmOverviewTags
                                 Next
                             ' Type 3 columns are checked twice: first the status expressions from
                             ' dsStatuses, then the registers of the matching drive info rows.
-                            Case 3 'tag instructions/messages
+                            Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionPushbutton)
                                 'if 3 status feedback
                                 '   get status tag data from statuses table
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = dsStatuses.Tables("Statuses").Select(sFilter, "Index")
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = dsStatuses.Tables("Statuses").Select(sFilter, "Index")
 
-                                For Each r3 In rv
-                                    ss = Trim(ADOSupport.GetCleanValue(r3("Expression")))
-                                    If ss <> "" Then
+                                For Each rStatus In rRows
+                                    sExpression = Trim(ADOSupport.GetCleanValue(rStatus("Expression")))
+                                    If sExpression <> "" Then
                                         'replace the constants with the prefix and suffix values
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
-                                        p = New Parser(ss)
+                                        p = New Parser(sExpression)
                                         pr = p.Parse
                                         If pr <> ParseResultEnum.Success Then
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                             Continue For
                                         End If
                                         'get ids
@@ -252,10 +252,10 @@ Partial Public Class frmOverviewTags
                                                 'is id in the variables list?
                                                 'select from the varaibles dataset
                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                 'if not in variables data set
-                                                If rv.Length = 0 Then
-                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                If rRows.Length = 0 Then
+                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                     Continue For
                                                 End If
                                             End If
@@ -264,82 +264,82 @@ Partial Public Class frmOverviewTags
                                 Next
 
                                 'get status tag data from drive info table
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
 
-                                For Each r2 In rv
+                                For Each rDriveInfo In rRows
                                     ' Drive info rows with no fault type are skipped.
-                                    If Not IsDBNull(r2("FaultType")) Then
+                                    If Not IsDBNull(rDriveInfo("FaultType")) Then
                                         'get number of registers for this function
                                         Dim nRegisters As Integer = 0
                                         ' Each fault type fixes how many registers it uses, and
                                         ' only that many are checked. For type 32 the count comes
                                         ' from GetMaxUserDefinedRegister for the screen named in
                                         ' the row.
-                                        Select Case r2("FaultType")
-                                            Case 1 'hmi_idle
-                                            Case 2 '2 = MVARs
+                                        Select Case rDriveInfo("FaultType")
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Event)
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Acs800)
                                                 nRegisters = 8
-                                            Case 3 '3 = Digital_Input
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Dcs800)
                                                 nRegisters = 7
-                                            Case 4 '4 = Analog_Input
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Acs800System)
                                                 nRegisters = 6
-                                            Case 5 '5 = Phase_Loss
-                                            Case 6 '6 = Real_Time_Clock
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Custom)
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.GPP)
                                                 nRegisters = 19
-                                            Case 7 '7 = Parameter_Info
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.GV3000)
                                                 nRegisters = 10
-                                            Case 8 '8 = Data_Logging
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SD3000ir)
                                                 nRegisters = 6
-                                            Case 9 '9 = Variables_and_Alarms
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SD3000ir3)
                                                 nRegisters = 6
-                                            Case 13 '13 = Temperature_Display
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SA3000)
                                                 nRegisters = 7
-                                            Case 14 '14 = Fixed_Three_Screen
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SA3000Parallel2)
                                                 nRegisters = 7
-                                            Case 15 '15 = Unused_3_4_8_15
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PF700S)
                                                 nRegisters = 6
-                                            Case 16 '16 = Unused_15_Bit_Status
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PF700SII)
                                                 nRegisters = 6
-                                            Case 17 '17 = Unused_16_Bit_Status
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PF700VC)
                                                 nRegisters = 6
-                                            Case 33 '33 = Current_Fault
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PowerFlexDigitalDrive)
                                                 nRegisters = 9
-                                            Case 18 '18 = Current_Status
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PF755)
                                                 nRegisters = 5
-                                            Case 12 '12 = Runtime_Speed_Reference
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Acs800SystemWithCtl)
                                                 nRegisters = 10
-                                            Case 19 '19 = Drive_NP_Inputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SA3000Parallel1)
                                                 nRegisters = 6
-                                            Case 20 '20 = Drive_NP_Outputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SA3000Parallel3)
                                                 nRegisters = 8
-                                            Case 21 '21 = Drive_CP_Inputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SB3000Parallel1)
                                                 nRegisters = 6
-                                            Case 22 '22 = Drive_CP_Outputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SB3000Parallel2)
                                                 nRegisters = 7
-                                            Case 23 '23 = Drive_HDIO_Inputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SB3000Parallel3)
                                                 nRegisters = 8
-                                            Case 24 '24 = Drive_HDIO_Outputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SD3000)
                                                 nRegisters = 6
-                                            Case 25 '25 = Drive_LDIO_Inputs
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SD3000PlusRegen)
                                                 nRegisters = 6
-                                            Case 26 '26 = File_Info_Number_Array
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.FP3000)
                                                 nRegisters = 8
-                                            Case 27 '27 = File_Info_Text
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.SigmaCustom)
                                                 nRegisters = 8
-                                            Case 28 '28 = Timer_Status
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.Acs800Supply)
                                                 nRegisters = 3
-                                            Case 29 '29 = Counter_Status
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.LV7000Drive)
                                                 nRegisters = 3
-                                            Case 30 '30 = UserApplicationSection_DINT
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.LV7000Source)
                                                 nRegisters = 6
-                                            Case 31 '31 = UserApplicationSection_REAL
+                                            Case CInt(DriveType.DriveTypeEnum.DTE_PowerFlex700ADC)
                                                 nRegisters = 6 'obe
-                                            Case 32 '32 = User_Defined
-                                                nRegisters = GetMaxUserDefinedRegister(ADOSupport.GetCleanValue(r2("UserDefinedDriveDiagnosticsScreenName")))
-                                            Case 33 '33 = Unused_256_Bit_Status
+                                            Case CInt(DriveType.DriveTypeEnum.DTE_UserDefined) '32 = User_Defined
+                                                nRegisters = GetMaxUserDefinedRegister(ADOSupport.GetCleanValue(rDriveInfo("UserDefinedDriveDiagnosticsScreenName")))
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PowerFlexDigitalDrive)
                                                 nRegisters = 11
-                                            Case 34 '34 = HMI_Version
+                                            Case CInt(FendaTo.UHMIControls.e_OverviewStatusTypes.PBNoScreenChange)
                                                 nRegisters = 1
                                             Case Else
                                         End Select
@@ -350,7 +350,7 @@ Partial Public Class frmOverviewTags
                                         ' type not listed, leave the count at 0, so no register is
                                         ' checked.
                                         For i = 1 To nRegisters
-                                            If r2("FaultType") = 27 Then 'file info
+                                            If rDriveInfo("FaultType") = 27 Then 'file info
                                                 Select Case i
                                                     ' Registers 1 and 2 of a file info row are not
                                                     ' checked at all.
@@ -362,26 +362,26 @@ Partial Public Class frmOverviewTags
                                                     ' every other register. The message therefore shows
                                                     ' an empty value before its text.
                                                     Case 3  'custom file name
-                                                        ss = Trim(ADOSupport.GetCleanValue(r2("Register" & i)))
-                                                        If ss = "" Then
-                                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " must include the custom file name (excluding path)." & vbCrLf
+                                                        sExpression = Trim(ADOSupport.GetCleanValue(rDriveInfo("Register" & i)))
+                                                        If sExpression = "" Then
+                                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " must include the custom file name (excluding path)." & vbCrLf
                                                         End If
                                                     Case Else
 
-                                                        ss = Trim(ADOSupport.GetCleanValue(r2("Register" & i)))
-                                                        If ss <> "" Then
+                                                        sExpression = Trim(ADOSupport.GetCleanValue(rDriveInfo("Register" & i)))
+                                                        If sExpression <> "" Then
                                                             'replace the constants with the prefix and suffix values
-                                                            ss = Replace(ss, "%s", sSuffix)
-                                                            ss = Replace(ss, "%S", sSuffix)
-                                                            ss = Replace(ss, "%p", sPrefix)
-                                                            ss = Replace(ss, "%P", sPrefix)
+                                                            sExpression = Replace(sExpression, "%s", sSuffix)
+                                                            sExpression = Replace(sExpression, "%S", sSuffix)
+                                                            sExpression = Replace(sExpression, "%p", sPrefix)
+                                                            sExpression = Replace(sExpression, "%P", sPrefix)
                                                             If bShowParse Then
-                                                                Console.WriteLine(ss)
+                                                                Console.WriteLine(sExpression)
                                                             End If
-                                                            p = New Parser(ss)
+                                                            p = New Parser(sExpression)
                                                             pr = p.Parse
                                                             If pr <> ParseResultEnum.Success Then
-                                                                sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                                                sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                                                 ' Continue For here moves to the next register of
                                                                 ' the same row.
                                                                 Continue For
@@ -392,10 +392,10 @@ Partial Public Class frmOverviewTags
                                                                     'is id in the variables list?
                                                                     'select from the varaibles dataset
                                                                     sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                                    rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                                    rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                                     'if not in variables data set
-                                                                    If rv.Length = 0 Then
-                                                                        sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                                    If rRows.Length = 0 Then
+                                                                        sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                                         Continue For
                                                                     End If
                                                                 End If
@@ -406,21 +406,21 @@ Partial Public Class frmOverviewTags
                                                 ' Register 8 of a type 7 row is left out of the
                                                 ' check. For all other non file info types, every
                                                 ' register up to the count is parsed.
-                                                If Not (r2("FaultType") = 7 AndAlso i = 8) Then
-                                                    ss = Trim(ADOSupport.GetCleanValue(r2("Register" & i)))
-                                                    If ss <> "" Then
+                                                If Not (rDriveInfo("FaultType") = 7 AndAlso i = 8) Then
+                                                    sExpression = Trim(ADOSupport.GetCleanValue(rDriveInfo("Register" & i)))
+                                                    If sExpression <> "" Then
                                                         'replace the constants with the prefix and suffix values
-                                                        ss = Replace(ss, "%s", sSuffix)
-                                                        ss = Replace(ss, "%S", sSuffix)
-                                                        ss = Replace(ss, "%p", sPrefix)
-                                                        ss = Replace(ss, "%P", sPrefix)
+                                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                                         If bShowParse Then
-                                                            Console.WriteLine(ss)
+                                                            Console.WriteLine(sExpression)
                                                         End If
-                                                        p = New Parser(ss)
+                                                        p = New Parser(sExpression)
                                                         pr = p.Parse
                                                         If pr <> ParseResultEnum.Success Then
-                                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                                             Continue For
                                                         End If
                                                         'get ids
@@ -429,10 +429,10 @@ Partial Public Class frmOverviewTags
                                                                 'is id in the variables list?
                                                                 'select from the varaibles dataset
                                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                                 'if not in variables data set
-                                                                If rv.Length = 0 Then
-                                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                                If rRows.Length = 0 Then
+                                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                                     Continue For
                                                                 End If
                                                             End If
@@ -445,30 +445,30 @@ Partial Public Class frmOverviewTags
                                 Next
                             ' Type 4 columns are checked through their feedback and setpoint rows,
                             ' then through drive info rows of fault type 10 only.
-                            Case 4 'tag tag
+                            Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.Setpoint)
                                 'if 4 get tag value and tag status feedback/setpoint
 
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
 
                                 'get status (feedback) tag data from sectionvcolumns table
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = oSVCDataSet.Tables("SVC").Select(sFilter)
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = oSVCDataSet.Tables("SVC").Select(sFilter)
 
-                                For Each r4 In rv
-                                    ss = Trim(ADOSupport.GetCleanValue(r4("Expression")))
-                                    If ss <> "" Then
+                                For Each rVColumn In rRows
+                                    sExpression = Trim(ADOSupport.GetCleanValue(rVColumn("Expression")))
+                                    If sExpression <> "" Then
                                         'replace the constants with the prefix and suffix values
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
-                                        p = New Parser(ss)
+                                        p = New Parser(sExpression)
                                         pr = p.Parse
                                         If pr <> ParseResultEnum.Success Then
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (feedback) : " & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (feedback) : " & sExpression & " does NOT parse" & vbCrLf
                                         Else
                                             'get ids
                                             For Each s In p.GetIds
@@ -476,10 +476,10 @@ Partial Public Class frmOverviewTags
                                                     'is id in the variables list?
                                                     'select from the varaible dataset
                                                     sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                    rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                    rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                     'if not in variables data set
-                                                    If rv.Length = 0 Then
-                                                        sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (feedback) : " & s & " does NOT exist" & vbCrLf
+                                                    If rRows.Length = 0 Then
+                                                        sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (feedback) : " & s & " does NOT exist" & vbCrLf
                                                         Continue For
                                                     End If
                                                 End If
@@ -487,20 +487,20 @@ Partial Public Class frmOverviewTags
                                         End If
                                     End If
                                     'setpoint (okay to be empty)
-                                    ss = Trim(ADOSupport.GetCleanValue(r4("SetpointExpression")))
-                                    If ss <> "" Then
+                                    sExpression = Trim(ADOSupport.GetCleanValue(rVColumn("SetpointExpression")))
+                                    If sExpression <> "" Then
                                         'replace the constants with the prefix and suffix values
-                                        ss = Replace(ss, "%s", sSuffix)
-                                        ss = Replace(ss, "%S", sSuffix)
-                                        ss = Replace(ss, "%p", sPrefix)
-                                        ss = Replace(ss, "%P", sPrefix)
+                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                         If bShowParse Then
-                                            Console.WriteLine(ss)
+                                            Console.WriteLine(sExpression)
                                         End If
-                                        p = New Parser(ss)
+                                        p = New Parser(sExpression)
                                         pr = p.Parse
                                         If pr <> ParseResultEnum.Success Then
-                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (setpoint) :" & ss & " does NOT parse" & vbCrLf
+                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (setpoint) :" & sExpression & " does NOT parse" & vbCrLf
                                             Continue For
                                         End If
                                         'get ids
@@ -509,10 +509,10 @@ Partial Public Class frmOverviewTags
                                                 'is id in the variables list?
                                                 'select from the varaibles dataset
                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                 'if not in variables data set
-                                                If rv.Length = 0 Then
-                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & " (setpoint) : " & s & " does NOT exist" & vbCrLf
+                                                If rRows.Length = 0 Then
+                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & " (setpoint) : " & s & " does NOT exist" & vbCrLf
                                                     Continue For
                                                 End If
                                             End If
@@ -520,33 +520,33 @@ Partial Public Class frmOverviewTags
                                     End If
                                 Next
 
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
 
-                                For Each r2 In rv
-                                    If Not IsDBNull(r2("FaultType")) Then
-                                        Select Case r2("FaultType")
-                                            Case 10 'return screen (number_array)
+                                For Each rDriveInfo In rRows
+                                    If Not IsDBNull(rDriveInfo("FaultType")) Then
+                                        Select Case rDriveInfo("FaultType")
+                                            Case 10
                                                 ' Only these registers of a type 10 row hold
                                                 ' expressions; registers 3 to 6 and any above 10 are
                                                 ' not checked. The array is zero based, so j runs
                                                 ' from 0 to 5.
                                                 Dim expVal = {1, 2, 7, 8, 9, 10}
                                                 For j = LBound(expVal) To UBound(expVal)
-                                                    ss = Trim(ADOSupport.GetCleanValue(r2("Register" & expVal(j))))
-                                                    If ss <> "" Then
+                                                    sExpression = Trim(ADOSupport.GetCleanValue(rDriveInfo("Register" & expVal(j))))
+                                                    If sExpression <> "" Then
                                                         'replace the constants with the prefix and suffix values
-                                                        ss = Replace(ss, "%s", sSuffix)
-                                                        ss = Replace(ss, "%S", sSuffix)
-                                                        ss = Replace(ss, "%p", sPrefix)
-                                                        ss = Replace(ss, "%P", sPrefix)
+                                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                                         If bShowParse Then
-                                                            Console.WriteLine(ss)
+                                                            Console.WriteLine(sExpression)
                                                         End If
-                                                        p = New Parser(ss)
+                                                        p = New Parser(sExpression)
                                                         pr = p.Parse
                                                         If pr <> ParseResultEnum.Success Then
-                                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                                             ' Continue For here moves to the next listed
                                                             ' register of the same row.
                                                             Continue For
@@ -557,10 +557,10 @@ Partial Public Class frmOverviewTags
                                                                 'is id in the variables list?
                                                                 'select from the varaibles dataset
                                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                                 'if not in variables data set
-                                                                If rv.Length = 0 Then
-                                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                                If rRows.Length = 0 Then
+                                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                                     Continue For
                                                                 End If
                                                             End If
@@ -573,32 +573,32 @@ Partial Public Class frmOverviewTags
                                 Next
                             ' Type 5 columns only have drive info rows, and only fault type 11 is
                             ' checked.
-                            Case 5 'drive info (clicking on tag field brings up drive info select UDT type).
-                                sFilter = "[sectionid]=" & re("Id") & " and [columnid]=" & r("Id")
-                                rv = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
-                                For Each r2 In rv
-                                    If Not IsDBNull(r2("FaultType")) Then
-                                        Select Case r2("FaultType")
-                                            Case 11 'general
+                            Case CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.SectionControl)
+                                sFilter = "[sectionid]=" & rSection("Id") & " and [columnid]=" & rColumn("Id")
+                                rRows = oDriveInfoDataSet.Tables("DriveInfo").Select(sFilter)
+                                For Each rDriveInfo In rRows
+                                    If Not IsDBNull(rDriveInfo("FaultType")) Then
+                                        Select Case rDriveInfo("FaultType")
+                                            Case 11
                                                 ' For a type 11 row, registers 2, 3 and 7 to 15 are
                                                 ' checked, and 1 and 4 to 6 are not. j runs from 0
                                                 ' to 10.
                                                 Dim expVal = {2, 3, 7, 8, 9, 10, 11, 12, 13, 14, 15}
                                                 For j = LBound(expVal) To UBound(expVal)
-                                                    ss = Trim(ADOSupport.GetCleanValue(r2("Register" & expVal(j))))
-                                                    If ss <> "" Then
+                                                    sExpression = Trim(ADOSupport.GetCleanValue(rDriveInfo("Register" & expVal(j))))
+                                                    If sExpression <> "" Then
                                                         'replace the constants with the prefix and suffix values
-                                                        ss = Replace(ss, "%s", sSuffix)
-                                                        ss = Replace(ss, "%S", sSuffix)
-                                                        ss = Replace(ss, "%p", sPrefix)
-                                                        ss = Replace(ss, "%P", sPrefix)
+                                                        sExpression = Replace(sExpression, "%s", sSuffix)
+                                                        sExpression = Replace(sExpression, "%S", sSuffix)
+                                                        sExpression = Replace(sExpression, "%p", sPrefix)
+                                                        sExpression = Replace(sExpression, "%P", sPrefix)
                                                         If bShowParse Then
-                                                            Console.WriteLine(ss)
+                                                            Console.WriteLine(sExpression)
                                                         End If
-                                                        p = New Parser(ss)
+                                                        p = New Parser(sExpression)
                                                         pr = p.Parse
                                                         If pr <> ParseResultEnum.Success Then
-                                                            sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ":" & ss & " does NOT parse" & vbCrLf
+                                                            sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ":" & sExpression & " does NOT parse" & vbCrLf
                                                             Continue For
                                                         End If
                                                         'get ids
@@ -607,10 +607,10 @@ Partial Public Class frmOverviewTags
                                                                 'is id in the variables list?
                                                                 'select from the varaibles dataset
                                                                 sFilter = "Name='" + s + "' Or Alias='" + s + "'"
-                                                                rv = oVarDataSet.Tables("Variables").Select(sFilter)
+                                                                rRows = oVarDataSet.Tables("Variables").Select(sFilter)
                                                                 'if not in variables data set
-                                                                If rv.Length = 0 Then
-                                                                    sResults &= ADOSupport.GetCleanValue(re("Name")) & "," & ADOSupport.GetCleanValue(r("Title")) & ": " & s & " does NOT exist" & vbCrLf
+                                                                If rRows.Length = 0 Then
+                                                                    sResults &= ADOSupport.GetCleanValue(rSection("Name")) & "," & ADOSupport.GetCleanValue(rColumn("Title")) & ": " & s & " does NOT exist" & vbCrLf
                                                                     Continue For
                                                                 End If
                                                             End If

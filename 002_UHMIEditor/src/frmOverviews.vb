@@ -238,17 +238,17 @@ Public Class frmOverviews
         dgvSections.Columns.Add(dgvcol)
 
         If m_bIncludesRollCalibration Then
-            Dim dccbc As New DataGridViewCheckBoxColumn()
-            dccbc.SortMode = DataGridViewColumnSortMode.Automatic
+            Dim dgvChkCol As New DataGridViewCheckBoxColumn()
+            dgvChkCol.SortMode = DataGridViewColumnSortMode.Automatic
             ' Values are stored as 0/1 and DBNull shows as indeterminate, so a null
             ' RollCalibration loads without a DataError.
-            dccbc.FalseValue = 0
-            dccbc.TrueValue = 1
-            dccbc.IndeterminateValue = Convert.DBNull
-            dccbc.HeaderText = "Roll Calibration"
-            dccbc.Name = "RollCalibration"
-            dccbc.DataPropertyName = "RollCalibration"
-            dgvSections.Columns.Add(dccbc)
+            dgvChkCol.FalseValue = 0
+            dgvChkCol.TrueValue = 1
+            dgvChkCol.IndeterminateValue = Convert.DBNull
+            dgvChkCol.HeaderText = "Roll Calibration"
+            dgvChkCol.Name = "RollCalibration"
+            dgvChkCol.DataPropertyName = "RollCalibration"
+            dgvSections.Columns.Add(dgvChkCol)
         End If
 
         For n As Integer = 0 To dgvSections.Columns.Count - 1
@@ -356,58 +356,58 @@ Public Class frmOverviews
         dgvcol.DataPropertyName = "FormatString"
         dgvColumns.Columns.Add(dgvcol)
 
-        Dim dcdgvr As DataColumn
+        Dim dcColumn As DataColumn
 
         ' The column-type list is built in memory and is not read from the database.
-        Dim dcdgvrOV = New DataSet()
+        Dim dsColumnTypes = New DataSet()
 
-        Dim dtOV As New DataTable("OverviewColumnTypes")
-        dcdgvr = New DataColumn()
-        dcdgvr.DataType = System.Type.GetType("System.String")
-        dcdgvr.ColumnName = "Name"
-        dtOV.Columns.Add(dcdgvr)
+        Dim dtColumnTypes As New DataTable("OverviewColumnTypes")
+        dcColumn = New DataColumn()
+        dcColumn.DataType = System.Type.GetType("System.String")
+        dcColumn.ColumnName = "Name"
+        dtColumnTypes.Columns.Add(dcColumn)
 
-        dcdgvr = New DataColumn()
-        dcdgvr.DataType = System.Type.GetType("System.Int32")
-        dcdgvr.ColumnName = "Id"
-        dtOV.Columns.Add(dcdgvr)
-        dcdgvrOV.Tables.Add(dtOV)
+        dcColumn = New DataColumn()
+        dcColumn.DataType = System.Type.GetType("System.Int32")
+        dcColumn.ColumnName = "Id"
+        dtColumnTypes.Columns.Add(dcColumn)
+        dsColumnTypes.Tables.Add(dtColumnTypes)
 
         ' These Id values are what OverviewColumnTypeId stores. Renumbering them changes the
         ' meaning of rows already saved, and a stored value missing from this list raises
         ' DataError.
-        Dim drOV As DataRow
-        drOV = dcdgvrOV.Tables("OverviewColumnTypes").NewRow
-        drOV("Name") = "Caption Feedback"
-        drOV("Id") = 1
-        dcdgvrOV.Tables("OverviewColumnTypes").Rows.Add(drOV)
+        Dim drColumnType As DataRow
+        drColumnType = dsColumnTypes.Tables("OverviewColumnTypes").NewRow
+        drColumnType("Name") = "Caption Feedback"
+        drColumnType("Id") = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionFeedback)
+        dsColumnTypes.Tables("OverviewColumnTypes").Rows.Add(drColumnType)
 
-        drOV = dcdgvrOV.Tables("OverviewColumnTypes").NewRow
-        drOV("Name") = "Value Feedback"
-        drOV("Id") = 2
-        dcdgvrOV.Tables("OverviewColumnTypes").Rows.Add(drOV)
-
-
-        drOV = dcdgvrOV.Tables("OverviewColumnTypes").NewRow
-        drOV("Name") = "Caption PB Feedback"
-        drOV("Id") = 3
-        dcdgvrOV.Tables("OverviewColumnTypes").Rows.Add(drOV)
+        drColumnType = dsColumnTypes.Tables("OverviewColumnTypes").NewRow
+        drColumnType("Name") = "Value Feedback"
+        drColumnType("Id") = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.ValueFeedback)
+        dsColumnTypes.Tables("OverviewColumnTypes").Rows.Add(drColumnType)
 
 
-        drOV = dcdgvrOV.Tables("OverviewColumnTypes").NewRow
-        drOV("Name") = "Setpoint"
-        drOV("Id") = 4
-        dcdgvrOV.Tables("OverviewColumnTypes").Rows.Add(drOV)
+        drColumnType = dsColumnTypes.Tables("OverviewColumnTypes").NewRow
+        drColumnType("Name") = "Caption PB Feedback"
+        drColumnType("Id") = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.CaptionPushbutton)
+        dsColumnTypes.Tables("OverviewColumnTypes").Rows.Add(drColumnType)
 
-        drOV = dcdgvrOV.Tables("OverviewColumnTypes").NewRow
-        drOV("Name") = "Sectional Control"
-        drOV("Id") = 5
-        dcdgvrOV.Tables("OverviewColumnTypes").Rows.Add(drOV)
+
+        drColumnType = dsColumnTypes.Tables("OverviewColumnTypes").NewRow
+        drColumnType("Name") = "Setpoint"
+        drColumnType("Id") = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.Setpoint)
+        dsColumnTypes.Tables("OverviewColumnTypes").Rows.Add(drColumnType)
+
+        drColumnType = dsColumnTypes.Tables("OverviewColumnTypes").NewRow
+        drColumnType("Name") = "Sectional Control"
+        drColumnType("Id") = CInt(FendaTo.UHMIControls.e_OverviewColumnTypes.SectionControl)
+        dsColumnTypes.Tables("OverviewColumnTypes").Rows.Add(drColumnType)
 
         Dim dgvccolOverviewColumnTypeId = New DataGridViewComboBoxColumn()
         dgvccolOverviewColumnTypeId.SortMode = DataGridViewColumnSortMode.Automatic
         dgvccolOverviewColumnTypeId.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton
-        dgvccolOverviewColumnTypeId.DataSource = dcdgvrOV.Tables("OverviewColumnTypes")
+        dgvccolOverviewColumnTypeId.DataSource = dsColumnTypes.Tables("OverviewColumnTypes")
         dgvccolOverviewColumnTypeId.DisplayMember = "Name"
         dgvccolOverviewColumnTypeId.ValueMember = "Id"
         ' Shows DBNull as a blank cell, for example on the new-row line before a type is chosen.
@@ -439,15 +439,15 @@ Public Class frmOverviews
 
         dgvColumns.Columns.Add(dgvcolback)
 
-        Dim Dccbc As New DataGridViewCheckBoxColumn()
-        Dccbc.SortMode = DataGridViewColumnSortMode.Automatic
-        Dccbc.FalseValue = 0
-        Dccbc.TrueValue = 1
-        Dccbc.IndeterminateValue = Convert.DBNull
-        Dccbc.HeaderText = "Use Bargraph"
-        Dccbc.Name = "BargraphEnabled"
-        Dccbc.DataPropertyName = "BargraphEnabled"
-        dgvColumns.Columns.Add(Dccbc)
+        Dim dgvChkCol As New DataGridViewCheckBoxColumn()
+        dgvChkCol.SortMode = DataGridViewColumnSortMode.Automatic
+        dgvChkCol.FalseValue = 0
+        dgvChkCol.TrueValue = 1
+        dgvChkCol.IndeterminateValue = Convert.DBNull
+        dgvChkCol.HeaderText = "Use Bargraph"
+        dgvChkCol.Name = "BargraphEnabled"
+        dgvChkCol.DataPropertyName = "BargraphEnabled"
+        dgvColumns.Columns.Add(dgvChkCol)
 
         dgvcol = New DataGridViewTextBoxColumn()
         dgvcol.ValueType = GetType(Double)
@@ -464,27 +464,27 @@ Public Class frmOverviews
         dgvColumns.Columns.Add(dgvcol)
 
         If m_bIncludesRollCalibration Then
-            Dccbc = New DataGridViewCheckBoxColumn()
-            Dccbc.SortMode = DataGridViewColumnSortMode.Automatic
-            Dccbc.FalseValue = 0
-            Dccbc.TrueValue = 1
-            Dccbc.IndeterminateValue = Convert.DBNull
-            Dccbc.HeaderText = "Roll Calibration"
-            Dccbc.Name = "RollCalibration"
-            Dccbc.DataPropertyName = "RollCalibration"
-            dgvColumns.Columns.Add(Dccbc)
+            dgvChkCol = New DataGridViewCheckBoxColumn()
+            dgvChkCol.SortMode = DataGridViewColumnSortMode.Automatic
+            dgvChkCol.FalseValue = 0
+            dgvChkCol.TrueValue = 1
+            dgvChkCol.IndeterminateValue = Convert.DBNull
+            dgvChkCol.HeaderText = "Roll Calibration"
+            dgvChkCol.Name = "RollCalibration"
+            dgvChkCol.DataPropertyName = "RollCalibration"
+            dgvColumns.Columns.Add(dgvChkCol)
         End If
 
         If m_bIncludesSPAD Then
-            Dccbc = New DataGridViewCheckBoxColumn()
-            Dccbc.SortMode = DataGridViewColumnSortMode.Automatic
-            Dccbc.FalseValue = 0
-            Dccbc.TrueValue = 1
-            Dccbc.IndeterminateValue = Convert.DBNull
-            Dccbc.HeaderText = "SPAD"
-            Dccbc.Name = "SPAD"
-            Dccbc.DataPropertyName = "SPAD"
-            dgvColumns.Columns.Add(Dccbc)
+            dgvChkCol = New DataGridViewCheckBoxColumn()
+            dgvChkCol.SortMode = DataGridViewColumnSortMode.Automatic
+            dgvChkCol.FalseValue = 0
+            dgvChkCol.TrueValue = 1
+            dgvChkCol.IndeterminateValue = Convert.DBNull
+            dgvChkCol.HeaderText = "SPAD"
+            dgvChkCol.Name = "SPAD"
+            dgvChkCol.DataPropertyName = "SPAD"
+            dgvColumns.Columns.Add(dgvChkCol)
         End If
 
         For n As Integer = 0 To dgvColumns.Columns.Count - 1
@@ -613,7 +613,7 @@ Public Class frmOverviews
         Next
     End Sub
 
-    Private Sub GetScreensFromColumn()
+    Private Sub GetOverviewColumnFlags()
 
         Try
             ' TOP 1 is enough because only the reader's schema is used, and that is the same for
@@ -632,7 +632,7 @@ Public Class frmOverviews
     End Sub
 
     ''' <summary>
-    ''' GetScreensFromColumn must run before any Setup or Load step, because the flags it sets
+    ''' GetOverviewColumnFlags must run before any Setup or Load step, because the flags it sets
     ''' decide which grid columns and INSERT variants are built. Each Setup runs before its Load so
     ''' the columns exist before the grid is bound with AutoGenerateColumns off.
     ''' </summary>
@@ -643,7 +643,7 @@ Public Class frmOverviews
         ' call.
         oSqlDataAdapterScreens = New System.Data.SqlClient.SqlDataAdapter(sScreenQuery, gsConnectionString)
 
-        GetScreensFromColumn()
+        GetOverviewColumnFlags()
 
         SetupScreensGrid()
         LoadScreens()

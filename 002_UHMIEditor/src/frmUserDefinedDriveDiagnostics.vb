@@ -21,7 +21,7 @@ Public Class frmUserDefinedDriveDiagnostics
  ''' </summary>
  Private bScreensUpdatePending As Boolean = False
  Private bWordsUpdatePending As Boolean = False
- Private bColumnsUpdatePending As Boolean = False
+ Private bWordLayoutUpdatePending As Boolean = False
  Private nCounter As Integer = 0
  Private bInit1 As Boolean = False
  Private bInit2 As Boolean = False
@@ -254,7 +254,7 @@ Public Class frmUserDefinedDriveDiagnostics
   ''' Column widths and splitter ratios are saved per user when the form's handle goes away, and
   ''' they are read back in the Setup methods and Paint handlers.
   ''' </summary>
-  Private Sub frmOverviews_HandleDestroyed(sender As Object, e As EventArgs) Handles MyBase.HandleDestroyed
+  Private Sub frmUserDefinedDriveDiagnostics_HandleDestroyed(sender As Object, e As EventArgs) Handles MyBase.HandleDestroyed
     For nIndex As Integer = 0 To dgvScreens.Columns.Count - 1
       FendaToCommon.RegistryFunctions.SetUserRegistryValue("UHMI\Editor\UserDefinedDriveDiagnostics", "dgvScreens" & CStr(nIndex), dgvScreens.Columns(nIndex).Width)
     Next
@@ -349,7 +349,7 @@ Public Class frmUserDefinedDriveDiagnostics
     End If
   End Sub
 
-  Private Sub dgvColumns_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvWordLayout.CellEnter
+  Private Sub dgvWordLayout_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvWordLayout.CellEnter
     Dim sColumnName As String = dgvWordLayout.Columns(e.ColumnIndex).Name
     Select Case sColumnName
       Case "SetColor", "ClearColor"
@@ -405,7 +405,7 @@ Public Class frmUserDefinedDriveDiagnostics
     If dsWords.HasChanges Then bWordsUpdatePending = True
   End Sub
 
-  Private Sub dgvSections_RowValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvWords.RowValidated
+  Private Sub dgvWords_RowValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvWords.RowValidated
     If bWordsUpdatePending Then
       oSqlDataAdapterWords.Update(dsWords, "Words")
       dsWords.AcceptChanges()
@@ -413,21 +413,21 @@ Public Class frmUserDefinedDriveDiagnostics
     End If
   End Sub
 
-  Private Sub oBSColumns_ListChanged(sender As Object, e As System.ComponentModel.ListChangedEventArgs) Handles oBSWordLayout.ListChanged
-    If dsWordLayout.HasChanges Then bColumnsUpdatePending = True
+  Private Sub oBSWordLayout_ListChanged(sender As Object, e As System.ComponentModel.ListChangedEventArgs) Handles oBSWordLayout.ListChanged
+    If dsWordLayout.HasChanges Then bWordLayoutUpdatePending = True
   End Sub
 
   ''' <summary>
   ''' Handling DataError, even with an empty body, stops the grid from showing its default error
   ''' dialog for bad cell values.
   ''' </summary>
-  Private Sub dgvColumns_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvWordLayout.DataError
+  Private Sub dgvWordLayout_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvWordLayout.DataError
   End Sub
 
   Private Sub dgvScreens_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvScreens.DataError
   End Sub
 
-  Private Sub dgvSections_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvWords.DataError
+  Private Sub dgvWords_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvWords.DataError
   End Sub
 
   ''' <summary>
@@ -463,10 +463,10 @@ Public Class frmUserDefinedDriveDiagnostics
     Dim nFirstDisplayedScrollingIndex As Integer = dgvWordLayout.FirstDisplayedScrollingRowIndex
     Console.WriteLine("dgvWordLayout_RowValidated," & nCounter)
     nCounter += 1
-    If bColumnsUpdatePending Then
+    If bWordLayoutUpdatePending Then
       oSqlDataAdapterWordLayout.Update(dsWordLayout, "WordLayout")
       dsWordLayout.AcceptChanges()
-      bColumnsUpdatePending = False
+      bWordLayoutUpdatePending = False
       If dgvWordLayout.FirstDisplayedScrollingRowIndex <> nFirstDisplayedScrollingIndex Then
         dgvWordLayout.FirstDisplayedScrollingRowIndex = nFirstDisplayedScrollingIndex
       End If
@@ -521,11 +521,11 @@ Public Class frmUserDefinedDriveDiagnostics
     For Each oRow As DataRow In dsWords.Tables("Words").Rows
       If oRow.Item("UserDefinedDriveDiagnosticsScreenID") = nScreenId Then
         Dim nWordId As Integer = CInt(oRow.Item("Id"))
-        For Each oColumnRow As DataRow In dsWordLayout.Tables("WordLayout").Rows
+        For Each oLayoutRow As DataRow In dsWordLayout.Tables("WordLayout").Rows
           ' A row already marked Deleted throws when its Item is read, so those rows are skipped
           ' before the id is compared.
-          If oColumnRow.RowState <> DataRowState.Deleted AndAlso oColumnRow.Item("UserDefinedDriveDiagnosticsScreenWordID") = nWordId Then
-            oColumnRow.Delete()
+          If oLayoutRow.RowState <> DataRowState.Deleted AndAlso oLayoutRow.Item("UserDefinedDriveDiagnosticsScreenWordID") = nWordId Then
+            oLayoutRow.Delete()
           End If
         Next
         oRow.Delete()
@@ -533,7 +533,7 @@ Public Class frmUserDefinedDriveDiagnostics
     Next
     oSqlDataAdapterWordLayout.Update(dsWordLayout, "WordLayout")
     dsWordLayout.AcceptChanges()
-    bColumnsUpdatePending = False
+    bWordLayoutUpdatePending = False
     oSqlDataAdapterWords.Update(dsWords, "Words")
     dsWords.AcceptChanges()
     bWordsUpdatePending = False
@@ -541,16 +541,16 @@ Public Class frmUserDefinedDriveDiagnostics
 
   Private Sub dgvWords_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles dgvWords.UserDeletingRow
     Dim nWordID As Integer = CInt(e.Row.Cells("Id").Value)
-    For Each oColumnRow As DataRow In dsWordLayout.Tables("WordLayout").Rows
+    For Each oLayoutRow As DataRow In dsWordLayout.Tables("WordLayout").Rows
       ' Every layout row of the deleted word is removed and saved at once, before the grid removes
       ' the word row.
-      If oColumnRow.Item("UserDefinedDriveDiagnosticsScreenWordID") = nWordID Then
-        oColumnRow.Delete()
+      If oLayoutRow.Item("UserDefinedDriveDiagnosticsScreenWordID") = nWordID Then
+        oLayoutRow.Delete()
       End If
     Next
     oSqlDataAdapterWordLayout.Update(dsWordLayout, "WordLayout")
     dsWordLayout.AcceptChanges()
-    bColumnsUpdatePending = False
+    bWordLayoutUpdatePending = False
   End Sub
 
   Private Sub dgvWordLayout_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles dgvWordLayout.UserDeletingRow
