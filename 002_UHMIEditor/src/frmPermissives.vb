@@ -510,7 +510,7 @@ Public Class frmPermissives
         sSQL = "[screenid]=" & CStr(nScreenId) & " and [parentid]=" & CStr(nParentId)
 
         ' The filter and the sort order both run on the dataset already loaded in
-        ' frmSelectServer_Load, so nothing is read from the server here.
+        ' frmPermissives_Load, so nothing is read from the server here.
         oDataRows = dsPermissives.Tables("Permissives").Select(sSQL, "SortOrder")
         If oDataRows.Length = 0 Then
             Exit Sub
@@ -549,8 +549,8 @@ Public Class frmPermissives
         Dim oMenuCommandAddChild As MenuCommand = Nothing
         Dim oMenuCommandAddSibling As MenuCommand = Nothing
         Dim oMenuCommandDelete As MenuCommand = Nothing
-        Dim oMOveUpCommand As MenuCommand = Nothing
-        Dim oMOveDownCommand As MenuCommand = Nothing
+        Dim oMoveUpCommand As MenuCommand = Nothing
+        Dim oMoveDownCommand As MenuCommand = Nothing
 
         oMenuCommandAddChild = New MenuCommand("Add Child")
         AddHandler oMenuCommandAddChild.Click, AddressOf oTreeNodePermissive.AddChild
@@ -558,17 +558,17 @@ Public Class frmPermissives
         oMenuCommandAddSibling = New MenuCommand("Add Sibling")
         AddHandler oMenuCommandAddSibling.Click, AddressOf oTreeNodePermissive.AddSibling
 
-        oMOveUpCommand = New MenuCommand("Move Up")
-        AddHandler oMOveUpCommand.Click, AddressOf oTreeNodePermissive.MoveUp
+        oMoveUpCommand = New MenuCommand("Move Up")
+        AddHandler oMoveUpCommand.Click, AddressOf oTreeNodePermissive.MoveUp
 
-        oMOveDownCommand = New MenuCommand("Move Down")
-        AddHandler oMOveDownCommand.Click, AddressOf oTreeNodePermissive.MoveDown
+        oMoveDownCommand = New MenuCommand("Move Down")
+        AddHandler oMoveDownCommand.Click, AddressOf oTreeNodePermissive.MoveDown
 
         oMenuCommandDelete = New MenuCommand("Delete")
         AddHandler oMenuCommandDelete.Click, AddressOf oTreeNodePermissive.Delete
 
         m_oPopupMenu.MenuCommands.AddRange(New MenuCommand() _
-                    {oMenuCommandAddChild, oMenuCommandAddSibling, oMOveUpCommand, oMOveDownCommand, oMenuCommandDelete})
+                    {oMenuCommandAddChild, oMenuCommandAddSibling, oMoveUpCommand, oMoveDownCommand, oMenuCommandDelete})
 
     End Sub
     ''' <summary>
@@ -795,7 +795,7 @@ Public Class frmPermissives
         dgvStates.Columns.Add(oDataGridViewTextBoxColumn)
 
         'Etc
-        For nElement As Integer = 0 To CInt(dgvStates.Columns.Count) - 1
+        For nElement As Integer = 0 To dgvStates.Columns.Count - 1
             ' Widths are stored under registry keys built from each column's position, matching
             ' frmPermissives_HandleDestroyed. Adding or reordering columns shifts which width goes
             ' with which column.
@@ -839,7 +839,7 @@ Public Class frmPermissives
     ''' Saves the grid column widths by position and the Edit checkbox state for the next session.
     ''' </summary>
     Private Sub frmPermissives_HandleDestroyed(sender As Object, e As EventArgs) Handles Me.HandleDestroyed
-        For nElement As Integer = 0 To CInt(dgvStates.Columns.Count) - 1
+        For nElement As Integer = 0 To dgvStates.Columns.Count - 1
             RegistryFunctions.SetUserRegistryValue("UHMI\Editor\Permissives", "dgvStates" & CStr(nElement), dgvStates.Columns(nElement).Width)
         Next
         RegistryFunctions.SetUserRegistryValue("UHMI\Editor\Permissives", "chkEditSortOrder",
@@ -928,7 +928,7 @@ Public Class frmPermissives
     ''' SetupStatesGrid must switch AutoGenerateColumns off before LoadStates sets the grid's
     ''' DataSource.
     ''' </summary>
-    Private Sub frmSelectServer_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmPermissives_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Dim oTreeNode As TreeNode
         Dim nIndex As Integer
 
@@ -1086,7 +1086,7 @@ Public Class frmPermissives
         e.Row.Cells("BackgroundColor").Value = "Control"
         e.Row.Cells("Index").Value = GetNextIndex()
         If Not (oTreeNodePermissiveCurrent Is Nothing) Then
-            e.Row.Cells("PermissiveId").Value = CType(oTreeNodePermissiveCurrent.nId, Integer)
+            e.Row.Cells("PermissiveId").Value = oTreeNodePermissiveCurrent.nId
         End If
     End Sub
     ''' <summary>
@@ -1282,7 +1282,7 @@ Public Class frmPermissives
         Dim oDataGridViewRow As DataGridViewRow
         Dim nIndex As Integer
         Dim nCurrentRowId As Integer
-        Dim nTopRowId As Integer
+        Dim nBelowRowId As Integer
         Dim sSQL As String
         Dim oDataRows() As DataRow
         Dim oDataRow As DataRow
@@ -1309,18 +1309,18 @@ Public Class frmPermissives
             End If
         Next
         nCurrentRowId = -1
-        nTopRowId = -1
+        nBelowRowId = -1
         For nElement = 0 To dgvStates.Rows.Count - 1
             If dgvStates.Rows(nElement).Cells("Index").Value = nIndex + 1 Then
                 If (Not (dgvStates.Rows(nElement).Cells("Id").Value Is Nothing)) Then
-                    nTopRowId = CInt(dgvStates.Rows(nElement).Cells("Id").Value)
+                    nBelowRowId = CInt(dgvStates.Rows(nElement).Cells("Id").Value)
                 End If
             ElseIf dgvStates.Rows(nElement).Cells("Index").Value = nIndex Then
                 If (Not (dgvStates.Rows(nElement).Cells("Id").Value Is Nothing)) Then
                     nCurrentRowId = CInt(dgvStates.Rows(nElement).Cells("Id").Value)
                 End If
             End If
-            If nCurrentRowId <> -1 And nTopRowId <> -1 Then
+            If nCurrentRowId <> -1 And nBelowRowId <> -1 Then
                 Exit For
             End If
         Next
@@ -1333,7 +1333,7 @@ Public Class frmPermissives
         For Each oDataRow In oDataRows
             If oDataRow("Id") = nCurrentRowId Then
                 oDataRow("Index") = nIndex + 1
-            ElseIf oDataRow("Id") = nTopRowId Then
+            ElseIf oDataRow("Id") = nBelowRowId Then
                 oDataRow("Index") = nIndex
             End If
         Next
@@ -1356,19 +1356,19 @@ Public Class frmPermissives
         Dim oTreeNode As TreeNode
         Dim oTreeNodePermissive As TreeNodePermissive
         Dim sSQL As String
-        Dim nDelta As Integer
+        Dim nPosition As Integer
 
-        nDelta = 0
+        nPosition = 0
         ' sDebug only collects indentation and is not written anywhere.
         sDebug &= "  "
         For Each oTreeNode In oNodes
             oTreeNodePermissive = CType(oTreeNode, TreeNodePermissive)
-            sSQL = "Update Permissives Set SortOrder = " & CStr(nDelta) & " Where Id = " & CStr(oTreeNodePermissive.nId)
+            sSQL = "Update Permissives Set SortOrder = " & CStr(nPosition) & " Where Id = " & CStr(oTreeNodePermissive.nId)
             ADOSupport.ExecuteSQL(sSQL, gsConnectionString)
             If Not (oTreeNode.Nodes Is Nothing) Then
                 FixSortOrderNodes(oTreeNode.Nodes, sDebug)
             End If
-            nDelta += 1
+            nPosition += 1
         Next
     End Sub
     Private Sub ClearOutput()
@@ -1385,15 +1385,15 @@ Public Class frmPermissives
         Dim oTreeNode As TreeNode
         Dim oTreeNodePermissive As TreeNodePermissive
         Dim sSQL As String
-        Dim nDelta As Integer
+        Dim nPosition As Integer
         Try
-            nDelta = 0
+            nPosition = 0
             For Each oTreeNode In tvServers.Nodes
                 oTreeNodePermissive = CType(oTreeNode, TreeNodePermissive)
-                sSQL = "Update PermissiveScreens Set SortOrder = " & CStr(nDelta) & " Where Id = " & CStr(oTreeNodePermissive.nId)
+                sSQL = "Update PermissiveScreens Set SortOrder = " & CStr(nPosition) & " Where Id = " & CStr(oTreeNodePermissive.nId)
                 ADOSupport.ExecuteSQL(sSQL, gsConnectionString)
                 Call FixSortOrderNodes(oTreeNode.Nodes, "")
-                nDelta += 1
+                nPosition += 1
             Next
         Catch exp As Exception
             MsgBox(exp.ToString)
@@ -1447,7 +1447,7 @@ Public Class frmPermissives
         Dim oTreeNodeProj As TreeNode = Nothing
         Dim oTreeNode As TreeNode
 
-        If oTopNode.Tag = 0 Then
+        If oTopNode.Tag = CInt(Consts.VariableType.Tag) Then
             If InStr(LCase(oTopNode.Text), LCase(sSearchText)) > 0 Then
                 'If we find it at the top, ignore children
                 oTreeNodeProj = New TreeNode
@@ -1494,7 +1494,7 @@ Public Class frmPermissives
         Dim sText As String
         Dim aText As Object
 
-        If e.Node.Tag <> 0 Then
+        If e.Node.Tag <> CInt(Consts.VariableType.Tag) Then
             Exit Sub
         End If
         sText = e.Node.Text
@@ -1583,7 +1583,7 @@ Public Class frmPermissives
             oTreeNode = New TreeNode
             oTreeNode.Text = ADOSupport.GetCleanValue(oDataRow("Name"))
             oTreeNode.Tag = oDataRow("Type")
-            If oTreeNode.Tag = 0 Then
+            If oTreeNode.Tag = CInt(Consts.VariableType.Tag) Then
                 sDescription = ADOSupport.GetCleanValue(oDataRow("Description"))
                 ' The " - " separator is what tvUHMITags_AfterSelect splits on.
                 If sDescription <> "" Then
@@ -1592,7 +1592,7 @@ Public Class frmPermissives
             End If
 
             oTreeNodeCollection.Add(oTreeNode)
-            If oDataRow("Type") = 1 Then    'If Folder
+            If oDataRow("Type") = CInt(VariableUHMITagTypesEnum.uttMenu) Then    'If Folder
                 Call BuildTagList(oTreeNode.Nodes, CInt(oDataRow("Id")))
             End If
         Next

@@ -124,7 +124,7 @@ Public Class frmResolveVariables
     End Sub
 
     Private Sub btnWriteAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnWriteAll.Click
-        Dim bDidShowMessage As Boolean = False
+        Dim bHasNoWrites As Boolean = False
         Dim sNoWrites As String = ""
         Dim oRow As DataGridViewRow
 
@@ -136,13 +136,13 @@ Public Class frmResolveVariables
                     sNoWrites = sNoWrites & ","
                 End If
                 sNoWrites = sNoWrites & oRow.Cells("Name").Value
-                bDidShowMessage = True
+                bHasNoWrites = True
             Else
                 oRow.Cells("WriteToFile").Value = True
             End If
         Next
 
-        If bDidShowMessage Then
+        If bHasNoWrites Then
             MsgBox("The following tags have a null datatype and therefore cannot be written to the L5K file." & vbCrLf & sNoWrites)
         End If
 

@@ -75,10 +75,10 @@ Partial Public Class frmVariablesNew
                 chkDisplay.Checked = (nFlags And 2 ^ nVisibleBitNumber) > 0
                 chkSQLEvent.Checked = (nFlags And 2 ^ nSQLEventBitNumber) > 0
             End If
-            Dim nATMFlags As Integer = GetCleanIntegerValue(oTreeNodeVariableCurrent.oDataRow("Flags"))
-            chkSwapBytes.Checked = (nATMFlags And 2 ^ nSwapBytesBitNumber) > 0
-            chkSwapWords.Checked = (nATMFlags And 2 ^ nSwapWordsBitNumber) > 0
-            chkSwapLongWords.Checked = (nATMFlags And 2 ^ nSwapLongWordsBitNumber) > 0
+            Dim nVariableFlags As Integer = GetCleanIntegerValue(oTreeNodeVariableCurrent.oDataRow("Flags"))
+            chkSwapBytes.Checked = (nVariableFlags And 2 ^ nSwapBytesBitNumber) > 0
+            chkSwapWords.Checked = (nVariableFlags And 2 ^ nSwapWordsBitNumber) > 0
+            chkSwapLongWords.Checked = (nVariableFlags And 2 ^ nSwapLongWordsBitNumber) > 0
             txtAlias.Text = GetCleanValue(oTreeNodeVariableCurrent.oDataRow("Alias"))
             txtByteOffset.Text = GetCleanIntegerValue(oTreeNodeVariableCurrent.oDataRow("ByteOffset"))
             txtBitOffset.Text = GetCleanIntegerValue(oTreeNodeVariableCurrent.oDataRow("BitOffset"))
@@ -146,7 +146,7 @@ Partial Public Class frmVariablesNew
         e.Row.Cells("Parent").Value = m_nParent
         ' Type 0 and the current parent match the grid filter, so the new row stays visible after
         ' it is added.
-        e.Row.Cells("Type").Value = 0
+        e.Row.Cells("Type").Value = CInt(VariableRecordType.Variable)
         e.Row.Cells("ServerId").Value = gnServerId
 
         ' Get the default data type Id to use
@@ -290,60 +290,60 @@ Partial Public Class frmVariablesNew
         ' One popup menu is reused, so old commands are cleared before new ones are added.
         m_oPopupMenu.MenuCommands.Clear()
 
-        Dim oMC1 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        Dim oMC2 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        Dim oMC3 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        Dim oMC4 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuAddVariable As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuAddGroup As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuDelete As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuMoveUp As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
         Dim oMC5 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        Dim oMC6 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        Dim oMC7 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuMoveDown As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        Dim oMenuRename As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
         Select Case oTreeNodeVariable.eType
             Case VariableRecordType.Variable
-                oMC3 = New Crownwood.DotNetMagic.Menus.MenuCommand("Delete")
-                AddHandler oMC3.Click, AddressOf oTreeNodeVariable.Delete
+                oMenuDelete = New Crownwood.DotNetMagic.Menus.MenuCommand("Delete")
+                AddHandler oMenuDelete.Click, AddressOf oTreeNodeVariable.Delete
                 If oMC5 IsNot Nothing Then
                     m_oPopupMenu.MenuCommands.Add(oMC5)
                 End If
-                m_oPopupMenu.MenuCommands.AddRange(New Crownwood.DotNetMagic.Menus.MenuCommand() {oMC3})
+                m_oPopupMenu.MenuCommands.AddRange(New Crownwood.DotNetMagic.Menus.MenuCommand() {oMenuDelete})
             Case VariableRecordType.VariableGroup
-                oMC1 = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable")
-                AddHandler oMC1.Click, AddressOf oTreeNodeVariable.AddVariable
-                oMC2 = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable Group")
-                AddHandler oMC2.Click, AddressOf oTreeNodeVariable.AddVariableGroup
+                oMenuAddVariable = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable")
+                AddHandler oMenuAddVariable.Click, AddressOf oTreeNodeVariable.AddVariable
+                oMenuAddGroup = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable Group")
+                AddHandler oMenuAddGroup.Click, AddressOf oTreeNodeVariable.AddVariableGroup
                 ' Move Up and Move Down are offered only when the neighbouring sibling is also a
                 ' group, so groups change places only with groups.
                 Dim oPrev As TreeNodeVariable = oTreeNodeVariable.PrevNode
                 If oPrev IsNot Nothing Then
                     If oPrev.eType = VariableRecordType.VariableGroup Then
-                        oMC4 = New Crownwood.DotNetMagic.Menus.MenuCommand("Move Up")
-                        AddHandler oMC4.Click, AddressOf oTreeNodeVariable.MoveUp
+                        oMenuMoveUp = New Crownwood.DotNetMagic.Menus.MenuCommand("Move Up")
+                        AddHandler oMenuMoveUp.Click, AddressOf oTreeNodeVariable.MoveUp
                     End If
                 End If
 
                 Dim oNext As TreeNodeVariable = oTreeNodeVariable.NextNode
                 If oNext IsNot Nothing Then
                     If oNext.eType = VariableRecordType.VariableGroup Then
-                        oMC6 = New Crownwood.DotNetMagic.Menus.MenuCommand("Move Down")
-                        AddHandler oMC6.Click, AddressOf oTreeNodeVariable.MoveDown
+                        oMenuMoveDown = New Crownwood.DotNetMagic.Menus.MenuCommand("Move Down")
+                        AddHandler oMenuMoveDown.Click, AddressOf oTreeNodeVariable.MoveDown
 
                     End If
                 End If
 
-                oMC3 = New Crownwood.DotNetMagic.Menus.MenuCommand("Delete")
-                AddHandler oMC3.Click, AddressOf oTreeNodeVariable.Delete
-                oMC7 = New Crownwood.DotNetMagic.Menus.MenuCommand("Rename")
-                AddHandler oMC7.Click, AddressOf oTreeNodeVariable.Rename
+                oMenuDelete = New Crownwood.DotNetMagic.Menus.MenuCommand("Delete")
+                AddHandler oMenuDelete.Click, AddressOf oTreeNodeVariable.Delete
+                oMenuRename = New Crownwood.DotNetMagic.Menus.MenuCommand("Rename")
+                AddHandler oMenuRename.Click, AddressOf oTreeNodeVariable.Rename
 
-                m_oPopupMenu.MenuCommands.Add(oMC1)
-                m_oPopupMenu.MenuCommands.Add(oMC2)
-                If oMC4 IsNot Nothing Then
-                    m_oPopupMenu.MenuCommands.Add(oMC4)
+                m_oPopupMenu.MenuCommands.Add(oMenuAddVariable)
+                m_oPopupMenu.MenuCommands.Add(oMenuAddGroup)
+                If oMenuMoveUp IsNot Nothing Then
+                    m_oPopupMenu.MenuCommands.Add(oMenuMoveUp)
                 End If
 
-                If oMC6 IsNot Nothing Then
-                    m_oPopupMenu.MenuCommands.Add(oMC6)
+                If oMenuMoveDown IsNot Nothing Then
+                    m_oPopupMenu.MenuCommands.Add(oMenuMoveDown)
                 End If
 
                 If oMC5 IsNot Nothing Then
@@ -351,15 +351,15 @@ Partial Public Class frmVariablesNew
                 End If
 
 
-                m_oPopupMenu.MenuCommands.Add(oMC3)
-                m_oPopupMenu.MenuCommands.Add(oMC7)
+                m_oPopupMenu.MenuCommands.Add(oMenuDelete)
+                m_oPopupMenu.MenuCommands.Add(oMenuRename)
             Case VariableRecordType.VariableRoot
-                oMC1 = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable")
-                AddHandler oMC1.Click, AddressOf oTreeNodeVariable.AddVariable
-                oMC2 = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable Group")
-                AddHandler oMC2.Click, AddressOf oTreeNodeVariable.AddVariableGroup
+                oMenuAddVariable = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable")
+                AddHandler oMenuAddVariable.Click, AddressOf oTreeNodeVariable.AddVariable
+                oMenuAddGroup = New Crownwood.DotNetMagic.Menus.MenuCommand("Add Variable Group")
+                AddHandler oMenuAddGroup.Click, AddressOf oTreeNodeVariable.AddVariableGroup
 
-                m_oPopupMenu.MenuCommands.AddRange(New Crownwood.DotNetMagic.Menus.MenuCommand() {oMC1, oMC2})
+                m_oPopupMenu.MenuCommands.AddRange(New Crownwood.DotNetMagic.Menus.MenuCommand() {oMenuAddVariable, oMenuAddGroup})
         End Select
 
     End Sub

@@ -392,7 +392,7 @@ Partial Public Class frmVariablesNew
             FillEventClassCheckbox()
         End If
 
-        IncludesColumn("EventFlags")
+        ProbeEventColumns()
 
         ' See if a server has been selected.
         If UHMIEditorGlobal.gnServerId = -1 Then
@@ -421,7 +421,7 @@ Partial Public Class frmVariablesNew
 
     End Sub
 
-    Private Sub dgvMain_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvUHMITags.DataError
+    Private Sub dgvUHMITags_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvUHMITags.DataError
 
         ' We can get a FormatException if the MessageId is not in range for the database.
         ' So, we are going to ignore that and MsgBox everything else.

@@ -28,7 +28,7 @@ Partial Public Class frmVariablesNew
     ''' <summary>
     ''' If the query or the schema read fails, both flags keep their previous values.
     ''' </summary>
-    Private Sub IncludesColumn(sColumnName As String)
+    Private Sub ProbeEventColumns()
         Try
             Using oReader As SqlDataReader = ADOSupport.ExecuteSQLWithReturn("Select Top 1 * From Variables", gsConnectionString, 30)
                 Dim oDT As DataTable = oReader.GetSchemaTable()
@@ -385,7 +385,7 @@ Partial Public Class frmVariablesNew
         Dim nUsedBytes As Integer
         Dim nMessageId As Integer
 
-        Dim nErrors As Boolean = False
+        Dim bErrors As Boolean = False
         For Each VariablesRow As DataRow In dsUHMITags.Tables("Variables").Rows
             If Not IsDBNull(VariablesRow("MessageId")) AndAlso
                Not IsDBNull(VariablesRow("ByteOffset")) AndAlso
@@ -406,14 +406,14 @@ Partial Public Class frmVariablesNew
                                 ' any other value against the input buffer.
                                 If (nByteOffset * 8 + nBitOffset + nCtr) >= oMessageInfoList(nMessageId).OutputBitInUse.GetLength(0) Then
                                     LogError(VariablesRow("Name") & " has an offset of " & nByteOffset & " which is larger than the output buffer size")
-                                    nErrors = True
+                                    bErrors = True
                                 Else
                                     oMessageInfoList(nMessageId).OutputBitInUse(nByteOffset * 8 + nBitOffset + nCtr) = True
                                 End If
                             Else
                                 If (nByteOffset * 8 + nBitOffset + nCtr) >= oMessageInfoList(nMessageId).InputBitInUse.GetLength(0) Then
                                     LogError(VariablesRow("Name") & " has an offset of " & nByteOffset & " which is larger than the input buffer size")
-                                    nErrors = True
+                                    bErrors = True
                                 Else
                                     oMessageInfoList(nMessageId).InputBitInUse(nByteOffset * 8 + nBitOffset + nCtr) = True
                                 End If
@@ -425,7 +425,7 @@ Partial Public Class frmVariablesNew
             End If
         Next
 
-        If nErrors Then
+        If bErrors Then
             MsgBox("There was at least one variable that had an invalid byte offset.  Please check the log file '" & sErrorLogFile & "' for more information.")
         End If
 

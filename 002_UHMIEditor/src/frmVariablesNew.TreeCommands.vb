@@ -374,33 +374,33 @@ Partial Public Class frmVariablesNew
                     oDataRow.Item("InputOutput") = nInputOutput
 
                     ' An id of 0 means none, and it is stored as DBNull.
-                    Dim nValue As Object
+                    Dim oValue As Object
                     If nTrendId = 0 Then
-                        nValue = Convert.DBNull
+                        oValue = Convert.DBNull
                     Else
-                        nValue = nTrendId
+                        oValue = nTrendId
                     End If
-                    oDataRow.Item("TrendId") = nValue
+                    oDataRow.Item("TrendId") = oValue
                     If nMessageId = 0 Then
-                        nValue = Convert.DBNull
+                        oValue = Convert.DBNull
                     Else
-                        nValue = nMessageId
+                        oValue = nMessageId
                     End If
-                    oDataRow.Item("MessageId") = nValue
+                    oDataRow.Item("MessageId") = oValue
 
                     If nEventCategoryId = 0 Then
-                        nValue = Convert.DBNull
+                        oValue = Convert.DBNull
                     Else
-                        nValue = nEventCategoryId
+                        oValue = nEventCategoryId
                     End If
-                    oDataRow.Item("EventCategoryId") = nValue
+                    oDataRow.Item("EventCategoryId") = oValue
 
                     If nDataTypeId = 0 Then
-                        nValue = Convert.DBNull
+                        oValue = Convert.DBNull
                     Else
-                        nValue = nDataTypeId
+                        oValue = nDataTypeId
                     End If
-                    oDataRow.Item("DataTypeId") = nValue
+                    oDataRow.Item("DataTypeId") = oValue
 
                     ' With no stored flags the value is built from scratch. Otherwise only the
                     ' output and swap bits are set or cleared, so any other bits in Flags survive.

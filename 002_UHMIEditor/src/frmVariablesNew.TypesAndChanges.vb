@@ -244,12 +244,6 @@ Partial Public Class frmVariablesNew
                     End If
                 Next
             End If
-            Dim bInputOutput As Boolean = False 'default to input
-            If Not IsDBNull(oDataRow("InputOutput")) Then
-                If oDataRow("InputOutput") = 1 Then
-                    bInputOutput = True 'oOutput
-                End If
-            End If
             dataGridAddNode.oDataRow = oDataRow
             ' In search mode the new node goes under the matching node of the full list, and a
             ' copy joins the search view only if its name contains the search text; the
@@ -668,9 +662,8 @@ Partial Public Class frmVariablesNew
     Private Sub txtSearch_KeyDown(sender As Object, e As KeyEventArgs) Handles txtSearch.KeyDown
         'Start the delayed search process over again
         If e.KeyData = Keys.Enter Then
-            '** PR#3924 
-            '*   User hit enter in search box then entered an unrecoverable state.
-            '*   Changes made to handle the new .Net crash.
+            ' Enter runs the search at once instead of waiting for the timer, and is marked
+            ' handled so the text box does not process it.
             tmrSearch_Tick(Nothing, Nothing)
             e.Handled = True
         Else
@@ -719,8 +712,6 @@ Partial Public Class frmVariablesNew
         tvUHMITags.ExpandAll()
         If tvUHMITags.Nodes.Count > 0 Then
             oFindTagsDeepCopy = tvUHMITags.Nodes(0)
-            '** PR#4605 - Error clicking the Edit button> Next in Variables screen.
-            '*   Force the selection of the root node
             oTreeViewEventArgs = New TreeViewEventArgs(oFindTagsDeepCopy)
             ' The handler is called directly so the root of the results is selected and the panels
             ' follow it; sender is Nothing here.
