@@ -57,8 +57,8 @@ Public Class DataGridViewColorStringCell
             ' Draw the cell background, if specified.
             If Not value Is Nothing AndAlso value.GetType() Is GetType(String) Then
                 sValue = CType(value, String)
-                Dim CI As Color = DeSerializeColor(sValue)
-                Dim myBrush As New SolidBrush(CI)
+                Dim oColor As Color = DeSerializeColor(sValue)
+                Dim myBrush As New SolidBrush(oColor)
 
                 ' Draw the indicator into the 
                 '  upper-left corner of the cell

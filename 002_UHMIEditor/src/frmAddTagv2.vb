@@ -34,8 +34,8 @@ Public Class frmAddTagv2
 			Dim node As TreeNode = New TreeNodeE(ADOSupport.GetCleanValue(row("Name")), CInt(row("Type")))
 			oTreeNodeCollection.Add(node)
 			' Type 1 rows own children: the rows whose [parent] equals this row's Id.
-			If row("Type") = 1 Then
-				BuildTagList(DirectCast(node, TreeNodeE).Nodes, CInt(row("Id")))
+			If row("Type") = CInt(Consts.VariableType.Table) Then
+				BuildTagList(node.Nodes, CInt(row("Id")))
 			End If
 		Next
 	End Sub
@@ -55,7 +55,7 @@ Public Class frmAddTagv2
 		SetUserRegistryValue("UHMI\Editor\AddTag", "Top", Top)
 	End Sub
 
-	Private Sub frmAddTag_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+	Private Sub frmAddTagv2_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 		Left = CInt(GetUserRegistryValue("UHMI\Editor\AddTag", "Left", Left, False))
 		Top = CInt(GetUserRegistryValue("UHMI\Editor\AddTag", "Top", Top, False))
 		FixLeftTop(Me)
@@ -70,7 +70,7 @@ Public Class frmAddTagv2
 		lstOperators.Items.Add(New ListBoxItem("/", " / "))
 
 		'populate tags treeview
-		Dim node As New TreeNodeE("Variables", 1)
+		Dim node As New TreeNodeE("Variables", CInt(Consts.VariableType.Table))
 		nTagsIndex = tvTags.Nodes.Add(node)
 		BuildTagList(tvTags.Nodes(nTagsIndex).Nodes, 0)
 

@@ -433,7 +433,7 @@ Public Class frmBulkUpdatesNew
 
         dsUHMITags.Clear()
 
-        Dim otpParam As SqlParameter
+        Dim oSqlParameter As SqlParameter
         Dim oSqlCommandBuilder As New SqlClient.SqlCommandBuilder(oSqlDataAdapter)
         Dim sSQL As String
         ' This code inspired by
@@ -555,8 +555,8 @@ Public Class frmBulkUpdatesNew
         ' SCOPE_IDENTITY() is returned through this output parameter and written back into the
         ' row's Id. Later edits or deletes of a newly added grid row then target the record that
         ' was just inserted.
-        otpParam = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
-        otpParam.Direction = ParameterDirection.Output
+        oSqlParameter = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
+        oSqlParameter.Direction = ParameterDirection.Output
 
         oSqlDataAdapter.Fill(dsUHMITags, "Variables")
 
@@ -764,7 +764,7 @@ Public Class frmBulkUpdatesNew
     ''' </summary>
     Private Sub dgvUHMITags_DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvUHMITags.DefaultValuesNeeded
         e.Row.Cells("ServerId").Value = gnServerId
-        e.Row.Cells("Type").Value = 0 'When adding a new tag, it is defaulted to a variable
+        e.Row.Cells("Type").Value = CInt(Consts.VariableType.Tag) 'When adding a new tag, it is defaulted to a variable
         e.Row.Cells("Parent").Value = 0 'When adding a new tag, Default is set to the 0 tag.
         e.Row.Cells("ScaleFactor").Value = 1
         e.Row.Cells("ScaleOffset").Value = 0
@@ -778,7 +778,7 @@ Public Class frmBulkUpdatesNew
     ''' and all other bits are kept. When Update throws, the error is swallowed and bUpdatePending
     ''' stays True, so the save is retried at the next row validation.
     ''' </summary>
-    Private Sub dgvDataGrid_RowValidated(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvUHMITags.RowValidated
+    Private Sub dgvUHMITags_RowValidated(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvUHMITags.RowValidated
         'This event gets hit repeatedly as you move from row to row.  Perhaps it would be better to test
         'for the RowState of the DataRow and just update on those.  Just change the DB when a record has
         'been deleted inserted or updated.
@@ -841,7 +841,7 @@ Public Class frmBulkUpdatesNew
     ''' outside MessageId are reported. A MessageId with no matching row in the Messages list is
     ''' ignored.
     ''' </summary>
-    Private Sub dgvMain_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvUHMITags.DataError
+    Private Sub dgvUHMITags_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles dgvUHMITags.DataError
         Dim dgv As DataGridView = DirectCast(sender, DataGridView)
         Dim colName As String = dgv.Columns(e.ColumnIndex).Name
 
@@ -1125,12 +1125,12 @@ Public Class frmBulkUpdatesNew
         Dim sDataRowFields() As String = {"Name", "Description", "EventText", "EventClassMask", "ByteOffset", "BitOffset", "Alias",
                                           "Flags", "UserItem1", "UserItem2", "Units", "ScaleFactor", "ScaleOffset"}
 
-        For nRow As Integer = LBound(sFindFields) To UBound(sFindFields)
+        For nField As Integer = LBound(sFindFields) To UBound(sFindFields)
             sLcase = LCase(sReturn)
-            nPos = InStr(sLcase, sFindFields(nRow))
+            nPos = InStr(sLcase, sFindFields(nField))
             If nPos > 0 Then
-                Dim sSegment As String = Mid(sReturn, nPos, Len(sFindFields(nRow)))
-                sReturn = Replace(sReturn, sSegment, FendaToCommon.ADOSupport.GetCleanValue(oDataRow(sDataRowFields(nRow))))
+                Dim sSegment As String = Mid(sReturn, nPos, Len(sFindFields(nField)))
+                sReturn = Replace(sReturn, sSegment, FendaToCommon.ADOSupport.GetCleanValue(oDataRow(sDataRowFields(nField))))
             End If
         Next
 
@@ -1338,12 +1338,12 @@ Public Class frmBulkUpdatesNew
 
 
     Private Sub btnRestore_Click(sender As Object, e As EventArgs) Handles btnRestore.Click
-        Dim sConnectionString As String = ExtractFromConnectionString(gsConnectionString, "Data Source")
-        If sConnectionString = "" Then MsgBox("You must be connected to a database in order to restore.  Use File, Select Database to connect.") : Exit Sub
+        Dim sDataSource As String = ExtractFromConnectionString(gsConnectionString, "Data Source")
+        If sDataSource = "" Then MsgBox("You must be connected to a database in order to restore.  Use File, Select Database to connect.") : Exit Sub
         ' Only a Data Source with an instance name is checked. A server part other than "."
         ' triggers the reminder that the restore file must be reachable from SQL Server itself.
-        If InStr(sConnectionString, "\") > 0 Then
-            Dim oArray = Split(sConnectionString, "\")
+        If InStr(sDataSource, "\") > 0 Then
+            Dim oArray = Split(sDataSource, "\")
             If oArray(0) <> "." Then MsgBox("Remember that the file you select to restore must be accessible to the SQL Server.  If you are not running the editor locally on the same machine as SQL Server this may be a problem.  If you continue to have problems remotely, try to run the editor on the same machine as SQL Server.")
         End If
         goNonMdiMain.OnRestore(Nothing, Nothing)

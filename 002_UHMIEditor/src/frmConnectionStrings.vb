@@ -105,11 +105,11 @@ Public Class frmConnectionStrings
             SetUserRegistryValue("UHMI\Editor\ConnectionStrings", "ConnectionStrings" & nLoop1.ToString, oDataGridView.Columns(nLoop1).Width)
         Next
     End Sub
-    Private Sub frmTrends_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmConnectionStrings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         SetupGrid()
         LoadData()
     End Sub
-    Private Sub dgvTrends_DefaultValuesNeeded(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.DefaultValuesNeeded
+    Private Sub oDataGridView_DefaultValuesNeeded(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.DefaultValuesNeeded
         ' ServerId is read-only in the grid, but the insert needs it, so new rows take the server
         ' this form was loaded for.
         e.Row.Cells("ServerId").Value = gnServerId
@@ -120,7 +120,7 @@ Public Class frmConnectionStrings
             bUpdatePending = True
         End If
     End Sub
-    Private Sub dgvTrends_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles oDataGridView.RowValidated
+    Private Sub oDataGridView_RowValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles oDataGridView.RowValidated
         ' Changes are written once the user leaves the row, so one database update covers all cell
         ' edits made in that row.
         If bUpdatePending = True Then
@@ -129,13 +129,13 @@ Public Class frmConnectionStrings
             bUpdatePending = False
         End If
     End Sub
-    Private Sub frmTrends_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub frmConnectionStrings_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' The grid keeps its left offset as a margin on both sides, e.g. a form 893 wide with Left
         ' 15 gives a width of 863.
         oDataGridView.Width = Me.Width - 2 * oDataGridView.Left
         oDataGridView.Height = Me.Height - oDataGridView.Top - 10
     End Sub
-    Private Sub dgvTrends_UserDeletedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.UserDeletedRow
+    Private Sub oDataGridView_UserDeletedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles oDataGridView.UserDeletedRow
         ' Deletes are written at once instead of waiting for a later row change.
         oSqlDataAdapter.Update(oDataSet, "ConnectionStrings")
         oDataSet.AcceptChanges()

@@ -14,85 +14,85 @@ Public Class frmControllers
         ' adds a column for every field Select * returns.
         dgvControllers.AutoGenerateColumns = False
 
-        Dim tbcId As New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.ReadOnly = True
-        tbcId.Name = "Id"
-        tbcId.HeaderText = "Id"
-        tbcId.DataPropertyName = "Id"
-        dgvControllers.Columns.Add(tbcId)
+        Dim oColumn As New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.ReadOnly = True
+        oColumn.Name = "Id"
+        oColumn.HeaderText = "Id"
+        oColumn.DataPropertyName = "Id"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.ReadOnly = True
-        tbcId.Name = "ServerId"
-        tbcId.HeaderText = "ServerId"
-        tbcId.DataPropertyName = "ServerId"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.ReadOnly = True
+        oColumn.Name = "ServerId"
+        oColumn.HeaderText = "ServerId"
+        oColumn.DataPropertyName = "ServerId"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "Name"
-        tbcId.HeaderText = "Name"
-        tbcId.DataPropertyName = "Name"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "Name"
+        oColumn.HeaderText = "Name"
+        oColumn.DataPropertyName = "Name"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PortName"
-        tbcId.HeaderText = "Port Name"
-        tbcId.DataPropertyName = "PortName"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PortName"
+        oColumn.HeaderText = "Port Name"
+        oColumn.DataPropertyName = "PortName"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PortDescription"
-        tbcId.HeaderText = "Port Description"
-        tbcId.DataPropertyName = "PortDescription"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PortDescription"
+        oColumn.HeaderText = "Port Description"
+        oColumn.DataPropertyName = "PortDescription"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "IPAddress"
-        tbcId.HeaderText = "UHMI IP Address"
-        tbcId.DataPropertyName = "IPAddress"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "IPAddress"
+        oColumn.HeaderText = "UHMI IP Address"
+        oColumn.DataPropertyName = "IPAddress"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCControllerName"
-        tbcId.HeaderText = "PLC Controller Name"
-        tbcId.DataPropertyName = "PLCControllerName"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCControllerName"
+        oColumn.HeaderText = "PLC Controller Name"
+        oColumn.DataPropertyName = "PLCControllerName"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCModuleName"
-        tbcId.HeaderText = "PLC Module Name"
-        tbcId.DataPropertyName = "PLCModuleName"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCModuleName"
+        oColumn.HeaderText = "PLC Module Name"
+        oColumn.DataPropertyName = "PLCModuleName"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCModuleDescription"
-        tbcId.HeaderText = "PLC Module Description"
-        tbcId.DataPropertyName = "PLCModuleDescription"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCModuleDescription"
+        oColumn.HeaderText = "PLC Module Description"
+        oColumn.DataPropertyName = "PLCModuleDescription"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCModuleIPAddress"
-        tbcId.HeaderText = "PLC Module IP Address"
-        tbcId.DataPropertyName = "PLCModuleIPAddress"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCModuleIPAddress"
+        oColumn.HeaderText = "PLC Module IP Address"
+        oColumn.DataPropertyName = "PLCModuleIPAddress"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCModuleSlot"
-        tbcId.HeaderText = "PLC Module Slot"
-        tbcId.DataPropertyName = "PLCModuleSlot"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCModuleSlot"
+        oColumn.HeaderText = "PLC Module Slot"
+        oColumn.DataPropertyName = "PLCModuleSlot"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCMoveProgram"
-        tbcId.HeaderText = "PLC Move Program"
-        tbcId.DataPropertyName = "PLCMoveProgram"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCMoveProgram"
+        oColumn.HeaderText = "PLC Move Program"
+        oColumn.DataPropertyName = "PLCMoveProgram"
+        dgvControllers.Columns.Add(oColumn)
 
-        tbcId = New System.Windows.Forms.DataGridViewTextBoxColumn
-        tbcId.Name = "PLCMoveRoutine"
-        tbcId.HeaderText = "PLC Move Routine"
-        tbcId.DataPropertyName = "PLCMoveRoutine"
-        dgvControllers.Columns.Add(tbcId)
+        oColumn = New System.Windows.Forms.DataGridViewTextBoxColumn
+        oColumn.Name = "PLCMoveRoutine"
+        oColumn.HeaderText = "PLC Move Routine"
+        oColumn.DataPropertyName = "PLCMoveRoutine"
+        dgvControllers.Columns.Add(oColumn)
 
         For i As Integer = 0 To dgvControllers.Columns.Count - 1
             ' Widths are stored by column index, so reordering the columns above applies saved
@@ -133,19 +133,19 @@ Public Class frmControllers
         oBSControllers.DataMember = "Controllers"
         dgvControllers.DataSource = oBSControllers
     End Sub
-    Private Sub frmOverviews_HandleDestroyed(sender As Object, e As System.EventArgs) Handles Me.HandleDestroyed
+    Private Sub frmControllers_HandleDestroyed(sender As Object, e As System.EventArgs) Handles Me.HandleDestroyed
         For i As Integer = 0 To dgvControllers.Columns.Count - 1
             ' This uses the same index-based keys that SetupGrid reads back.
             SetUserRegistryValue("UHMI\Editor\Controllers", "dgvControllers" & i, dgvControllers.Columns(i).Width)
         Next
     End Sub
-    Private Sub frmOverviews_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmControllers_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The columns must exist before binding so that each DataPropertyName attaches to its
         ' field.
         SetupGrid()
         LoadControllers()
     End Sub
-    Private Sub dgvScreens_DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvControllers.DefaultValuesNeeded
+    Private Sub dgvControllers_DefaultValuesNeeded(sender As Object, e As System.Windows.Forms.DataGridViewRowEventArgs) Handles dgvControllers.DefaultValuesNeeded
         ' ServerId is set so a new row matches the form's server filter. Each cell name must match
         ' a column Name from SetupGrid.
         e.Row.Cells("ServerId").Value = gnServerId

@@ -47,7 +47,7 @@ Public Class frmCustomEvents
         SetInterval(rdoInterval.Checked)
     End Sub
     Private Sub LoadCustomEvents()
-        Dim p As SqlClient.SqlParameter, sSQL As String
+        Dim oSqlParameter As SqlClient.SqlParameter, sSQL As String
 
         If chkEventClass.Enabled Then
             sSQL = "Update CustomEvents Set RecordType=@RecordType,Name=@Name,Description=@Description,TriggerCategoryId=@TriggerCategoryId,Expression=@Expression,TimeOfDay=@TimeOfDay,IntervalCount=@IntervalCount,Interval=@Interval,Flags=@Flags,EventText=@EventText,EventClassMask=@EventClassMask Where Id=@Id"
@@ -104,8 +104,8 @@ Public Class frmCustomEvents
         End If
         ' The output @Id is mapped to the Id column, and SCOPE_IDENTITY() fills it. Update copies
         ' it back into the new row, which is why btnInsert can read oRow("Id") right after saving.
-        p = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
-        p.Direction = ParameterDirection.Output
+        oSqlParameter = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
+        oSqlParameter.Direction = ParameterDirection.Output
 
         oSqlDataAdapter.Fill(oDataSet, "CustomEvents")
     End Sub
@@ -182,7 +182,7 @@ Public Class frmCustomEvents
     End Sub
 
     Private Sub cboEvents_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboEvents.SelectedIndexChanged
-        Dim oItem As ListItemWithId, sWhere As String, oRows() As DataRow, sTimes As Object, oTime As String, dTime As Date,
+        Dim oItem As ListItemWithId, sWhere As String, oRows() As DataRow, oTimes As Object, sTime As String, dTime As Date,
             nEventClassMask As Integer
 
         If cboEvents.SelectedItem Is Nothing Then Exit Sub
@@ -217,11 +217,11 @@ Public Class frmCustomEvents
             ' TimeOfDay is a comma-separated list such as "08:00:00,17:30:00". Empty entries and
             ' entries that do not parse as dates are dropped, and the rest are shown as 24-hour
             ' HH:mm:ss.
-            sTimes = Split((ADOSupport.GetCleanValue(oRows(0).Item("TimeOfDay"))), ",")
-            For Each oTime In sTimes
-                If oTime <> "" Then
-                    If IsDate(oTime) Then
-                        dTime = CType(oTime, Date)
+            oTimes = Split((ADOSupport.GetCleanValue(oRows(0).Item("TimeOfDay"))), ",")
+            For Each sTime In oTimes
+                If sTime <> "" Then
+                    If IsDate(sTime) Then
+                        dTime = CType(sTime, Date)
                         lstTimes.Items.Add(dTime.ToString("HH:mm:ss"))
                     End If
                 End If

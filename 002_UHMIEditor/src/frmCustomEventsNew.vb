@@ -24,7 +24,7 @@ Public Class frmCustomEventsNew
     ''' <summary>
     ''' Used with BeginInvoke to write a popup's value after the editing event has returned.
     ''' </summary>
-    Delegate Sub dDataGridEndEditInteger(ByVal oRowAndColumnIndexes As Point, ByVal sValue As Integer)
+    Delegate Sub dDataGridEndEditInteger(ByVal oRowAndColumnIndexes As Point, ByVal nValue As Integer)
 
     Delegate Sub dDataGridEndEditString(ByVal oRowAndColumnIndexes As Point, ByVal sValue As String)
 

@@ -7,7 +7,7 @@ Public Class frmEventTrendConfig
     Private oSqlDataAdapter As New SqlDataAdapter("Select * From Variables Where ServerId=" & UHMIEditorGlobal.gnServerId & " Order By Type Desc, SortOrder, Name", UHMIEditorGlobal.gsConnectionString)
 
     Private dsEventTrendConfig As New DataSet
-    Private oSqlDataAdapterdsEventTrendConfig As New SqlDataAdapter("Select * From EventTrendConfig Where ServerId=" & UHMIEditorGlobal.gnServerId & "", UHMIEditorGlobal.gsConnectionString)
+    Private oSqlDataAdapterEventTrendConfig As New SqlDataAdapter("Select * From EventTrendConfig Where ServerId=" & UHMIEditorGlobal.gnServerId & "", UHMIEditorGlobal.gsConnectionString)
 
     Private Sub BuildEventTagList(ByVal oTreeNodeCollection As TreeNodeCollection, ByVal nParent As Integer)
         Dim sFilter As String = Nothing
@@ -99,32 +99,32 @@ Public Class frmEventTrendConfig
 
         ' The builder supplies only the delete command. The update and insert commands below are
         ' replaced with explicit SQL.
-        oSqlCommandBuilder = New SqlCommandBuilder(oSqlDataAdapterdsEventTrendConfig)
+        oSqlCommandBuilder = New SqlCommandBuilder(oSqlDataAdapterEventTrendConfig)
 
         sSQL = "Update EventTrendConfig Set ServerId=@p1, EventName=@p2, TrendExpressions=@p3 Where Id = @Id"
         ' Reuses the connection object of the Variables adapter.
-        oSqlDataAdapterdsEventTrendConfig.UpdateCommand = New SqlCommand(sSQL, oSqlDataAdapter.SelectCommand.Connection)
-        oSqlDataAdapterdsEventTrendConfig.UpdateCommand.Parameters.Add("@p1", SqlDbType.Int, 0, "ServerId")
-        oSqlDataAdapterdsEventTrendConfig.UpdateCommand.Parameters.Add("@p2", SqlDbType.VarChar, 0, "EventName")
-        oSqlDataAdapterdsEventTrendConfig.UpdateCommand.Parameters.Add("@p3", SqlDbType.Text, 0, "TrendExpressions")
-        oSqlDataAdapterdsEventTrendConfig.UpdateCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
+        oSqlDataAdapterEventTrendConfig.UpdateCommand = New SqlCommand(sSQL, oSqlDataAdapter.SelectCommand.Connection)
+        oSqlDataAdapterEventTrendConfig.UpdateCommand.Parameters.Add("@p1", SqlDbType.Int, 0, "ServerId")
+        oSqlDataAdapterEventTrendConfig.UpdateCommand.Parameters.Add("@p2", SqlDbType.VarChar, 0, "EventName")
+        oSqlDataAdapterEventTrendConfig.UpdateCommand.Parameters.Add("@p3", SqlDbType.Text, 0, "TrendExpressions")
+        oSqlDataAdapterEventTrendConfig.UpdateCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
 
-        oSqlDataAdapterdsEventTrendConfig.DeleteCommand = oSqlCommandBuilder.GetDeleteCommand
+        oSqlDataAdapterEventTrendConfig.DeleteCommand = oSqlCommandBuilder.GetDeleteCommand
 
         ' The new key comes back through the output @Id mapped to the Id column, so a row inserted
         ' here can be found by the "Where Id = @Id" update on the next Add.
         sSQL = "INSERT INTO [EventTrendConfig] ([ServerId], [EventName], [TrendExpressions]) VALUES (@p1, @p2, @p3); Select @Id=SCOPE_IDENTITY();"
-        oSqlDataAdapterdsEventTrendConfig.InsertCommand = New SqlCommand(sSQL, oSqlDataAdapter.SelectCommand.Connection)
-        oSqlDataAdapterdsEventTrendConfig.InsertCommand.Parameters.Add("@p1", SqlDbType.Int, 0, "ServerId")
-        oSqlDataAdapterdsEventTrendConfig.InsertCommand.Parameters.Add("@p2", SqlDbType.VarChar, 0, "EventName")
-        oSqlDataAdapterdsEventTrendConfig.InsertCommand.Parameters.Add("@p3", SqlDbType.Text, 0, "TrendExpressions")
-        oParam = oSqlDataAdapterdsEventTrendConfig.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
+        oSqlDataAdapterEventTrendConfig.InsertCommand = New SqlCommand(sSQL, oSqlDataAdapter.SelectCommand.Connection)
+        oSqlDataAdapterEventTrendConfig.InsertCommand.Parameters.Add("@p1", SqlDbType.Int, 0, "ServerId")
+        oSqlDataAdapterEventTrendConfig.InsertCommand.Parameters.Add("@p2", SqlDbType.VarChar, 0, "EventName")
+        oSqlDataAdapterEventTrendConfig.InsertCommand.Parameters.Add("@p3", SqlDbType.Text, 0, "TrendExpressions")
+        oParam = oSqlDataAdapterEventTrendConfig.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
         oParam.Direction = ParameterDirection.Output
 
         ' Both tables must be filled before the trees are built, because the builders read
         ' dsUHMITags.
         oSqlDataAdapter.Fill(dsUHMITags, "Variables")
-        oSqlDataAdapterdsEventTrendConfig.Fill(dsEventTrendConfig, "EventTrendConfig")
+        oSqlDataAdapterEventTrendConfig.Fill(dsEventTrendConfig, "EventTrendConfig")
 
         LoadUHMIEventTags()
         LoadUHMITrendTags()
@@ -206,7 +206,7 @@ Public Class frmEventTrendConfig
 
         ' Each add is written to the database at once. AcceptChanges then marks the row unchanged
         ' so it is not sent again.
-        oSqlDataAdapterdsEventTrendConfig.Update(dsEventTrendConfig, "EventTrendConfig")
+        oSqlDataAdapterEventTrendConfig.Update(dsEventTrendConfig, "EventTrendConfig")
         dsEventTrendConfig.AcceptChanges()
     End Sub
 
@@ -230,7 +230,7 @@ Public Class frmEventTrendConfig
         Dim sExpression As String = Nothing
         Dim sNewExpression As String = Nothing
         Dim sResults As Object = Nothing
-        Dim sTemp As String = Nothing
+        Dim sSelected As String = Nothing
 
         If (lstExpressions.SelectedItem Is Nothing) Then Exit Sub
         If (tvUHMITags.SelectedNode Is Nothing) Then Exit Sub
@@ -246,10 +246,10 @@ Public Class frmEventTrendConfig
         ' case-insensitive match is dropped, duplicates included. Blank entries are dropped as
         ' well.
         sResults = Split(sExpression, ",")
-        sTemp = CStr(lstExpressions.SelectedItem)
+        sSelected = CStr(lstExpressions.SelectedItem)
         For Each sExpression In sResults
             If (Trim(sExpression) <> "") Then
-                If (LCase(sExpression) <> LCase(sTemp)) Then
+                If (LCase(sExpression) <> LCase(sSelected)) Then
                     If (sNewExpression <> "") Then sNewExpression &= ","
                     sNewExpression &= sExpression
                 End If
@@ -258,7 +258,7 @@ Public Class frmEventTrendConfig
         oDataRow("TrendExpressions") = sNewExpression
 
         ' The trimmed string is saved even when empty, so the row stays with no expressions.
-        oSqlDataAdapterdsEventTrendConfig.Update(dsEventTrendConfig, "EventTrendConfig")
+        oSqlDataAdapterEventTrendConfig.Update(dsEventTrendConfig, "EventTrendConfig")
         dsEventTrendConfig.AcceptChanges()
 
         ' Reloads the list from the saved row so it matches what was stored.

@@ -10,7 +10,7 @@ Public Class frmFlagsPopup
         If chkSQLEvent.Checked Then nFlags += 2 ^ nSQLEventBitNumber
     End Sub
 
-    Private Sub frmTimeOfDayPopup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmFlagsPopup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' An unset location keeps the form's default start position.
         If Not oLocation.IsEmpty Then
             Me.Location = oLocation

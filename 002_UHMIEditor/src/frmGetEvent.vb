@@ -66,7 +66,7 @@ Public Class frmGetEvent
 
     End Class
 
-    Private Sub frmAddTag_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmGetEvent_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' A missing table or column is caught below, which leaves the list empty or partly
             ' filled.
@@ -79,7 +79,7 @@ Public Class frmGetEvent
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
         End Try
-    End Sub '!frmAddTag_Load
+    End Sub '!frmGetEvent_Load
 
     Private Sub lstEvent_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstEvent.DoubleClick
         ' A double-click closes the form like OK, even if no item is selected.

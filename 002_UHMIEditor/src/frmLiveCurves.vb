@@ -33,7 +33,7 @@ Public Class frmLiveCurves
     Dim sScreenName As String
     Dim bScreensUpdatePending As Boolean = False
     Dim bLiveCurvesUpdatePending As Boolean = False
-    Dim bColumnsUpdatePending As Boolean = False
+    Dim bLiveCurveReferencesUpdatePending As Boolean = False
     Dim nCounter As Integer = 0
 
     Private Sub SetupScreensGrid()
@@ -616,7 +616,7 @@ Public Class frmLiveCurves
     ''' before its Load so AutoGenerateColumns is off and the saved widths are applied before the
     ''' grid is bound.
     ''' </summary>
-    Private Sub frmOverviews_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmLiveCurves_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         UpdateLiveCurvesDatabase()
 
         SetupScreensGrid()
@@ -751,8 +751,8 @@ Public Class frmLiveCurves
     End Sub
 
     Private Sub oBSLiveCurveReferences_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles oBSLiveCurveReferences.ListChanged
-        ' Pending changes in the references DataSet set bColumnsUpdatePending.
-        If dsLiveCurveReferences.HasChanges Then bColumnsUpdatePending = True
+        ' Pending changes in the references DataSet set bLiveCurveReferencesUpdatePending.
+        If dsLiveCurveReferences.HasChanges Then bLiveCurveReferencesUpdatePending = True
     End Sub
 
     ''' <summary>
@@ -785,10 +785,10 @@ Public Class frmLiveCurves
         ' nCounter only numbers these trace lines.
         Console.WriteLine("dgvLiveCurveReferences_RowValidated," & CStr(nCounter))
         nCounter += 1
-        If bColumnsUpdatePending Then
+        If bLiveCurveReferencesUpdatePending Then
             oSqlDataAdapterLiveCurveReferences.Update(dsLiveCurveReferences, "LiveCurveReferences")
             dsLiveCurveReferences.AcceptChanges()
-            bColumnsUpdatePending = False
+            bLiveCurveReferencesUpdatePending = False
 
             ' Attempt to keep display from scrolling to top after update
             If dgvLiveCurveReferences.FirstDisplayedScrollingRowIndex <> FirstDisplayedScrollingRowIndex Then

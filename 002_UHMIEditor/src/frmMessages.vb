@@ -77,7 +77,7 @@ Public Class frmMessages
     ''' If the probe fails, m_bIncludesEnabled stays False and the editor works without the Enabled
     ''' column. An empty Messages table still returns a schema.
     ''' </summary>
-    Private Sub IncludesColumn()
+    Private Sub ProbeEnabledColumn()
         Try
             ' We're going to do a temporary query for the table so we can see if the stored proc returns the Enabled column.
             ' We could have spent a lot of time figuring this out the first time, but this only costs a little performance.
@@ -240,7 +240,7 @@ Public Class frmMessages
     ''' Widths are stored under "dgvMessages_&lt;interface id&gt;_&lt;column index&gt;", the same
     ''' keys Load reads back. The window position is saved only in dialog mode.
     ''' </summary>
-    Private Sub frmOverviews_HandleDestroyed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
+    Private Sub frmMessages_HandleDestroyed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
         Dim x As KeyValuePair(Of Integer, InterfaceClass)
         For Each x In oInterfaces
             For c = 0 To x.Value.dgvGrid.Columns.Count - 1
@@ -374,8 +374,8 @@ Public Class frmMessages
         Try
             Select Case Trim(UCase(sType))
                 Case "BYTE" : oResult = oDataRow("Info")(nOffset)
-                Case "SHORT" : oResult = CType(BitConverter.ToInt16(oDataRow("Info"), nOffset), Short)
-                Case "USHORT" : oResult = CType(BitConverter.ToUInt16(oDataRow("Info"), nOffset), UShort)
+                Case "SHORT" : oResult = BitConverter.ToInt16(oDataRow("Info"), nOffset)
+                Case "USHORT" : oResult = BitConverter.ToUInt16(oDataRow("Info"), nOffset)
                 Case "LONG" : oResult = BitConverter.ToInt32(oDataRow("Info"), nOffset)
                 Case "SINGLE" : oResult = BitConverter.ToSingle(oDataRow("Info"), nOffset)
                 Case "DOUBLE" : oResult = BitConverter.ToDouble(oDataRow("Info"), nOffset)
@@ -448,7 +448,7 @@ Public Class frmMessages
 
                 ' Record the name
                 '
-                oInterface.sName = msNode.Name.ToString
+                oInterface.sName = msNode.Name
 
                 ' This needs to be a different XDG for each tab
                 '
@@ -695,12 +695,12 @@ Public Class frmMessages
     ''' The Enabled probe must run before LoadInterfaces. Widths are read after the grids exist,
     ''' with the current width as the default, so the first run keeps the built-in widths.
     ''' </summary>
-    Private Sub frmOverviews_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMessages_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
         ' Are we enabled?
         '
-        IncludesColumn()
+        ProbeEnabledColumn()
 
         ' Load up the interfaces
         '
@@ -728,11 +728,11 @@ Public Class frmMessages
 
             ' Set Message Type to OUTPUT (2)
             '
-            SetSelectedIndex(cboMessageType, 2)
+            SetSelectedIndex(cboMessageType, MessageTypeEnum.Output)
 
             For Each MyInterface In oInterfaces
 
-                If MyInterface.Key = 2 Then
+                If MyInterface.Key = MessageTypeEnum.Output Then
 
                     ' After doing the SetSelectIndex, create a new row for the output message
                     '
@@ -1047,15 +1047,15 @@ Public Class frmMessages
 
             ' Save the info blob if it is different
             ' 
-            If IsDBNull(CType(oDataRow, DataRow).Item("Info")) OrElse Not ByteArraysEqual(CType(oDataRow, DataRow).Item("Info"), nInfo) Then
-                CType(oDataRow, DataRow).Item("Info") = nInfo
+            If IsDBNull(oDataRow.Item("Info")) OrElse Not ByteArraysEqual(oDataRow.Item("Info"), nInfo) Then
+                oDataRow.Item("Info") = nInfo
             End If
 
         End If
 
         ' Fix the scrollbar weirdness.  Remember the original row count.
         '
-        Dim ncurrulers As Integer = oInterface.dgvGrid.FirstDisplayedScrollingRowIndex
+        Dim nFirstDisplayedRow As Integer = oInterface.dgvGrid.FirstDisplayedScrollingRowIndex
 
         ' Only notify the database if necessary
         '
@@ -1073,8 +1073,8 @@ Public Class frmMessages
 
             ' If the last scrolling row has changed index, reset it so that the datagridview doesn't do a scroll.
             '
-            If oInterface.dgvGrid.FirstDisplayedScrollingRowIndex <> ncurrulers Then
-                oInterface.dgvGrid.FirstDisplayedScrollingRowIndex = ncurrulers
+            If oInterface.dgvGrid.FirstDisplayedScrollingRowIndex <> nFirstDisplayedRow Then
+                oInterface.dgvGrid.FirstDisplayedScrollingRowIndex = nFirstDisplayedRow
             End If
         End If
     End Sub
@@ -1093,7 +1093,6 @@ Public Class frmMessages
     ''' Any error returns 0, which makes the delete prompt skip the question about assigned tags.
     ''' </summary>
     Private Function GetTagCountOnMessage(ByVal nId As Integer) As Integer
-        Dim nCount As Integer
         Dim oReader As SqlClient.SqlDataReader = Nothing
 
         Try
@@ -1102,8 +1101,7 @@ Public Class frmMessages
             oReader = ADOSupport.ExecuteSQLWithReturn("Select Count(*) From Variables Where MessageId=" & nId, gsConnectionString, 30)
 
             If oReader.Read Then
-                nCount = oReader(0)
-                Return nCount
+                Return oReader(0)
             End If
         Catch ex As Exception
 
@@ -1224,8 +1222,8 @@ Public Class frmMessages
     ''' saved cell by cell.
     ''' </summary>
     Private Sub oGeneric_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
-        Dim dgvGrid As BindingSourcePlusTag = CType(sender, BindingSourcePlusTag)
-        Dim oInterface As InterfaceClass = oInterfaces.Item(CType(dgvGrid.Tag, Integer))
+        Dim oBindingSource As BindingSourcePlusTag = CType(sender, BindingSourcePlusTag)
+        Dim oInterface As InterfaceClass = oInterfaces.Item(CType(oBindingSource.Tag, Integer))
         If oInterface.oDataSet.HasChanges() Then
             oInterface.bUpdatePending = True
         End If

@@ -130,7 +130,7 @@ Public Class frmRecipeConfiguration
 
         Dim oDataReader As SqlDataReader = Nothing
         Dim oDataTable As DataTable
-        Dim oDataColumn As DataGridViewComboBoxColumn
+        Dim oComboBoxColumn As DataGridViewComboBoxColumn
 
 
         'Get FieldNames
@@ -174,17 +174,17 @@ Public Class frmRecipeConfiguration
 
         ' Cell values are taken from the FieldNames list, so a stored DatabaseFieldName that is
         ' not in the list cannot be shown as a normal choice.
-        oDataColumn = New DataGridViewComboBoxColumn
-        oDataColumn.SortMode = DataGridViewColumnSortMode.Automatic
-        oDataColumn.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton
-        oDataColumn.DataSource = oDSFieldNames.Tables("FieldNames")
-        oDataColumn.DisplayMember = "Name"
-        oDataColumn.ValueMember = "Name"
+        oComboBoxColumn = New DataGridViewComboBoxColumn
+        oComboBoxColumn.SortMode = DataGridViewColumnSortMode.Automatic
+        oComboBoxColumn.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton
+        oComboBoxColumn.DataSource = oDSFieldNames.Tables("FieldNames")
+        oComboBoxColumn.DisplayMember = "Name"
+        oComboBoxColumn.ValueMember = "Name"
 
-        oDataColumn.Name = "DatabaseFieldName"
-        oDataColumn.HeaderText = "Database Field Name"
-        oDataColumn.DataPropertyName = "DatabaseFieldName"
-        oDataGridView.Columns.Add(oDataColumn)
+        oComboBoxColumn.Name = "DatabaseFieldName"
+        oComboBoxColumn.HeaderText = "Database Field Name"
+        oComboBoxColumn.DataPropertyName = "DatabaseFieldName"
+        oDataGridView.Columns.Add(oComboBoxColumn)
 
         oDataGridViewColumn = New DataGridViewTextBoxColumn
         oDataGridViewColumn.ValueType = GetType(Double) 'Only Numbers
@@ -287,7 +287,7 @@ Public Class frmRecipeConfiguration
 
     End Sub
 
-    Private Sub frmTrends_HandleDestroyed(sender As Object, e As EventArgs) Handles Me.HandleDestroyed
+    Private Sub _HandleDestroyed(sender As Object, e As EventArgs) Handles Me.HandleDestroyed
         ' Uses the same position-based keys that SetupGrid reads back.
         For i As Integer = 0 To oDataGridView.Columns.Count - 1
             SetUserRegistryValue("UHMI\Editor\RecipeConfiguration", "dgvRecipeConfiguration" & i, oDataGridView.Columns(i).Width)
@@ -388,7 +388,6 @@ Public Class frmRecipeConfiguration
             ' The scroll position is captured first and restored afterwards, because saving can
             ' scroll the grid.
             Dim nScrollRow As Integer = oDataGridView.FirstDisplayedScrollingRowIndex
-            Dim nColumnIndex As Integer = e.ColumnIndex
 
             oSqlDataAdapter.Update(oDataSet, "SimpleRecipeElement")
             oDataSet.AcceptChanges()

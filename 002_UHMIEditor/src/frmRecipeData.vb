@@ -86,9 +86,9 @@ Public Class frmRecipeData
 
     Private Sub LoadData()
         Dim sSQL As String
-        Dim sUpdateWhere As String
-        Dim oData As SqlClient.SqlCommandBuilder
-        oData = New SqlClient.SqlCommandBuilder(oSqlDataAdapter)
+        Dim sValues As String
+        Dim oSqlCommandBuilder As SqlClient.SqlCommandBuilder
+        oSqlCommandBuilder = New SqlClient.SqlCommandBuilder(oSqlDataAdapter)
 
         ' Only element columns are updated, matched by Id; ServerId and Id are never changed here.
         sSQL = "Update SimpleRecipeData Set "
@@ -117,26 +117,25 @@ Public Class frmRecipeData
         oSqlDataAdapter.DeleteCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
 
         sFields = "ServerId"
-        ' Despite its name this holds the VALUES list, e.g. "@ServerId,@D1,@D2" to match
-        ' "ServerId,D1,D2".
-        sUpdateWhere = "@ServerId"
+        ' The VALUES list, e.g. "@ServerId,@D1,@D2" to match "ServerId,D1,D2".
+        sValues = "@ServerId"
         For Each pair As KeyValuePair(Of Integer, FieldInfo) In oFieldInfo
             If sFields <> "" Then
                 sFields &= ","
             End If
             sFields &= pair.Value.ColumnName
 
-            If sUpdateWhere <> "" Then
-                sUpdateWhere &= ","
+            If sValues <> "" Then
+                sValues &= ","
             End If
-            sUpdateWhere &= "@" & pair.Value.ColumnName
+            sValues &= "@" & pair.Value.ColumnName
         Next
 
 
         sSQL = "Insert SimpleRecipeData ("
         sSQL &= sFields
         sSQL &= " ) Values ("
-        sSQL &= sUpdateWhere
+        sSQL &= sValues
         ' SCOPE_IDENTITY puts the new key into the output @Id, which the adapter writes back to
         ' the row's Id so later edits and deletes of that row find it.
         sSQL &= "); Select @Id=SCOPE_IDENTITY();"
@@ -147,8 +146,8 @@ Public Class frmRecipeData
         For Each pair As KeyValuePair(Of Integer, FieldInfo) In oFieldInfo
             oSqlDataAdapter.InsertCommand.Parameters.Add("@" & pair.Value.ColumnName, SqlDbType.VarChar, 0, pair.Value.ColumnName)
         Next
-        Dim oColumn As SqlClient.SqlParameter = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
-        oColumn.Direction = ParameterDirection.Output
+        Dim oParameter As SqlClient.SqlParameter = oSqlDataAdapter.InsertCommand.Parameters.Add("@Id", SqlDbType.Int, 0, "Id")
+        oParameter.Direction = ParameterDirection.Output
 
         oSqlDataAdapter.Fill(oDataSet, "RecipeData")
         oBindingSource.DataSource = oDataSet

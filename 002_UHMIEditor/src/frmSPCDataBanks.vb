@@ -24,7 +24,7 @@ Public Class frmSPCDataBanks
         ' Id
         oColumn = New DataGridViewTextBoxColumn
         ' The database assigns Id on insert.
-        CType(oColumn, DataGridViewTextBoxColumn).ReadOnly = True
+        oColumn.ReadOnly = True
         oColumn.Visible = True
         oColumn.Name = "Id"
         oColumn.HeaderText = "Id"
@@ -34,7 +34,7 @@ Public Class frmSPCDataBanks
         ' ServerId
         oColumn = New DataGridViewTextBoxColumn
         ' Set from gnServerId for new rows so they stay inside this form's filter.
-        CType(oColumn, DataGridViewTextBoxColumn).ReadOnly = True
+        oColumn.ReadOnly = True
         oColumn.Visible = True
         oColumn.Name = "ServerId"
         oColumn.HeaderText = "ServerId"

@@ -33,7 +33,7 @@ Public Class frmSPCTestConfig
         ' Id
         oColumn = New DataGridViewTextBoxColumn
         ' The database assigns Id. The insert returns it through the @Id output parameter.
-        CType(oColumn, DataGridViewTextBoxColumn).ReadOnly = True
+        oColumn.ReadOnly = True
         oColumn.Visible = True
         oColumn.Name = "Id"
         oColumn.HeaderText = "Id"
@@ -43,7 +43,7 @@ Public Class frmSPCTestConfig
         ' ServerId
         oColumn = New DataGridViewTextBoxColumn
         ' Filled in by DefaultValuesNeeded so new rows stay inside this form's server filter.
-        CType(oColumn, DataGridViewTextBoxColumn).ReadOnly = True
+        oColumn.ReadOnly = True
         oColumn.Visible = True
         oColumn.Name = "ServerId"
         oColumn.HeaderText = "ServerId"

@@ -41,8 +41,7 @@ Public Class frmSelectSQLServer
     End Sub
 
     Private Sub cboAuthentication_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboAuthentication.SelectedIndexChanged
-        Dim selText As String = cboAuthentication.Text
-        Select Case selText
+        Select Case cboAuthentication.Text
             Case "SQL Server Authentication"
                 Me.lblUser.Enabled = True
                 Me.lblPassword.Enabled = True
@@ -104,12 +103,11 @@ Public Class frmSelectSQLServer
     Private Sub BuildConnectionStringNoDatabase()
         Dim connStr As String = ""
         Dim Server As String = cboServerList.Text
-        Dim selText As String = cboAuthentication.Text
         Dim csb As New SqlConnectionStringBuilder()
 
         ' A port is joined with a comma, e.g. ".\SQLExpress,25858". Any other choice leaves the
         ' string empty.
-        Select Case selText
+        Select Case cboAuthentication.Text
             Case "SQL Server Authentication"
                 ' No Database
                 csb.DataSource = Server & IIf(txtPortNumber.Text = "", "", "," + txtPortNumber.Text)

@@ -180,7 +180,7 @@ Public Class frmUsers
 
     End Sub
 
-    Private Sub frmOverviews_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
+    Private Sub frmUsers_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
 
         If Not Me.RecreatingHandle AndAlso UHMIControls.Login.goLoginChanged IsNot Nothing AndAlso UHMIControls.Login.goLoginChanged.Target Is Me Then
             UHMIControls.Login.goLoginChanged = Nothing
@@ -276,14 +276,14 @@ Public Class frmUsers
 
 #Region " Private Sub "
 
-    Private Sub frmOverviews_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmUsers_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         UHMIControls.Login.goLoginChanged = AddressOf LoginChanged
 
         VerifyAdminUser()
 
         If Not UHMIControls.Login.CurrentlyLoggedInUserHasRight(gsServerName, "Admin") Then
-            UHMIControls.[Global].OnLogin(CInt(gnServerId), gsServerName, gsConnectionString)
+            UHMIControls.[Global].OnLogin(gnServerId, gsServerName, gsConnectionString)
         End If
         dgvUserList.ReadOnly = Not UHMIControls.Login.CurrentlyLoggedInUserHasRight(gsServerName, "Admin")
         dgvUsers.ReadOnly = dgvUserList.ReadOnly
@@ -308,13 +308,13 @@ Public Class frmUsers
 
         If dgvUserList.Columns(e.ColumnIndex).Name = "ChangePassword" Then
 
-            Dim Form As New frmNewPassword
-            Form.lblUser.Text = dgvUserList.Rows(e.RowIndex).Cells("UserName").Value
-            Form.sOldPasswordHash = dgvUserList.Rows(e.RowIndex).Cells("PasswordHash").Value
-            Form.ShowDialog()
+            Dim frmPassword As New frmNewPassword
+            frmPassword.lblUser.Text = dgvUserList.Rows(e.RowIndex).Cells("UserName").Value
+            frmPassword.sOldPasswordHash = dgvUserList.Rows(e.RowIndex).Cells("PasswordHash").Value
+            frmPassword.ShowDialog()
 
-            If Form.DialogResult = Windows.Forms.DialogResult.OK Then
-                dgvUserList.Rows(e.RowIndex).Cells("PasswordHash").Value = Form.sNewPasswordHash
+            If frmPassword.DialogResult = Windows.Forms.DialogResult.OK Then
+                dgvUserList.Rows(e.RowIndex).Cells("PasswordHash").Value = frmPassword.sNewPasswordHash
                 dgvUserList.InvalidateCell(dgvUserList.Columns("PasswordHash").DisplayIndex, e.RowIndex)
             End If
 
