@@ -1,9 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' Verification of variables against an AutoMAX export (frmVerify). Nothing in the files describes
-''' the AutoMAX files it would read, and no menu opens frmVerify: it stays the plainest form that
-''' compiles, and finds nothing to count.
+''' Verification of variables against an AutoMAX export (frmVerify). Not implemented: returns
+''' empty statistics and fills none of the lists.
 ''' </summary>
 Public Class ImportAutoMax
     Public Function VerifyVariables(ByVal sConnectionString As String, ByVal oReportFile As StreamWriter, ByVal prbProgress As ProgressBar,
@@ -15,8 +14,8 @@ Public Class ImportAutoMax
 End Class
 
 ''' <summary>
-''' The spreadsheet an AutoMAX import read from. Nothing in the files describes that spreadsheet or
-''' reads it, so no name is ever set: the plainest form that compiles.
+''' The spreadsheet an AutoMAX import reads from. Nothing sets the name, so GetExcelFileName
+''' always returns "".
 ''' </summary>
 Public Module ExcelRoutines
     Private sExcelFileName As String = ""

@@ -1,6 +1,5 @@
 ''' <summary>
-''' A plain form showing its title, for a screen that the program opens but whose job nothing in
-''' the files describes.
+''' A plain form that shows only its title, standing in for a screen that is not implemented.
 ''' </summary>
 Public Class PendingScreen
     Inherits System.Windows.Forms.Form
@@ -19,8 +18,8 @@ Public Class PendingScreen
 End Class
 
 ''' <summary>
-''' Imports tags from AutoMAX source files. Nothing in the files describes those files, and no menu
-''' command reaches it (only NonMdiMain.OnImportAutoMAX opens it), so it stays a plain form.
+''' Import of tags from AutoMAX source files. Not implemented: shows only its title. Only
+''' NonMdiMain.OnImportAutoMAX opens it.
 ''' </summary>
 Public Class frmImportAutoMAX
     Inherits PendingScreen

@@ -374,7 +374,7 @@ Module VerifySupport
     End Sub
 
     ' Calculates the raw and reduced trend file sizes.
-    Public Function TrendRegisterCount(ByVal sConn As String, ByVal TrendbyteCount As Integer, ByRef RawTrendFileSize As Long, ByRef ReducedTrendFileSize As Long) As Integer
+    Public Function TrendFileSizes(ByVal sConn As String, ByVal TrendbyteCount As Integer, ByRef RawTrendFileSize As Long, ByRef ReducedTrendFileSize As Long) As Integer
 
         Dim dRawHours As Double
         Dim dReducedHours As Double

@@ -11,9 +11,9 @@ Public Class frmVerify
   Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
     Dim VerifyInfo As New Dictionary(Of Integer, clsVerifyInfo)
     Dim DB As DBStatsType
-    Dim Adb As ImportAutoMax
-    Dim TrendRawRecordSize As Long
-    Dim TrendReducedRecordSize As Long
+    Dim oImportAutoMax As ImportAutoMax
+    Dim RawTrendFileSize As Long
+    Dim ReducedTrendFileSize As Long
 
     ' Refresh progress bar information.
     prbVerify.Value = 0
@@ -34,20 +34,20 @@ Public Class frmVerify
     ' set before Start is pressed.
     If Me.Tag.GetType.Name = "String" Then
       ' We have a SQL database.
-      Adb = New ImportAutoMax
+      oImportAutoMax = New ImportAutoMax
       ' This fills VerifyInfo, which VerifyMessages reads later, so this call has to run before
       ' it.
-      DB = Adb.VerifyVariables(Me.Tag, ReportFile, prbVerify, lstDuplicates, lstBadFormat,
+      DB = oImportAutoMax.VerifyVariables(Me.Tag, ReportFile, prbVerify, lstDuplicates, lstBadFormat,
              lstNoGroup, lstInvalidMessage, lstInvalidEvents, lstInvalidDatatype, _
              lstMessageOverlap, VerifyInfo)
-      If DB.VariableCount > 0 Then VerifySupport.TrendRegisterCount(Me.Tag, DB.TrendBytes, TrendRawRecordSize, TrendReducedRecordSize)
+      If DB.VariableCount > 0 Then VerifySupport.TrendFileSizes(Me.Tag, DB.TrendBytes, RawTrendFileSize, ReducedTrendFileSize)
     Else
       ' We have an Excel Spreadsheet
-      Adb = Me.Tag
-      DB = Adb.VerifyVariables("", ReportFile, prbVerify, lstDuplicates, lstBadFormat,
+      oImportAutoMax = Me.Tag
+      DB = oImportAutoMax.VerifyVariables("", ReportFile, prbVerify, lstDuplicates, lstBadFormat,
              lstNoGroup, lstInvalidMessage, lstInvalidEvents, lstInvalidDatatype, _
              lstMessageOverlap, VerifyInfo)
-      If DB.VariableCount > 0 Then VerifySupport.TrendRegisterCount("", DB.TrendBytes, TrendRawRecordSize, TrendReducedRecordSize)
+      If DB.VariableCount > 0 Then VerifySupport.TrendFileSizes("", DB.TrendBytes, RawTrendFileSize, ReducedTrendFileSize)
     End If
 
     If DB.VariableCount > 0 Then
@@ -62,11 +62,11 @@ Public Class frmVerify
       End With
 
       ' Estimate trend file sizes.
-      txtRawTrendSize.Text = Format(TrendRawRecordSize, "#,##0")
-      txtReducedTrendSize.Text = Format(TrendReducedRecordSize, "#,##0")
+      txtRawTrendSize.Text = Format(RawTrendFileSize, "#,##0")
+      txtReducedTrendSize.Text = Format(ReducedTrendFileSize, "#,##0")
       ' Rounds the total to the nearest MByte: &H80000 is half of 2^20. For example, 1,572,864
       ' bytes plus 524,288 is 2,097,152, and shifting right by 20 gives 2.
-      txtRqrdFree.Text = Format((TrendRawRecordSize + TrendReducedRecordSize + &H80000) >> 20, "#,##0") & " MBytes"
+      txtRqrdFree.Text = Format((RawTrendFileSize + ReducedTrendFileSize + &H80000) >> 20, "#,##0") & " MBytes"
 
       If ReportFile IsNot Nothing Then
         ReportFile.WriteLine()
