@@ -104,10 +104,10 @@ Public Class frmPermissives
             oN2.fdSortOrder = fTemp
 
             sSQL = ""
-            sSQL &= "Update PermissiveScreens Set SortOrder=" & oN1.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
+            sSQL &= "Update PermissiveScreens Set SortOrder=" & SqlNumber(oN1.fdSortOrder) &
                         " Where Id=" & CStr(oN1.nId)
             ' Both updates go to the server in one batch, separated by ';'.
-            sSQL &= ";Update PermissiveScreens Set SortOrder=" & oN2.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
+            sSQL &= ";Update PermissiveScreens Set SortOrder=" & SqlNumber(oN2.fdSortOrder) &
                         " Where Id=" & CStr(oN2.nId)
             ' oMe is the shared form reference, because this nested class has no form instance of
             ' its own. The text box shows the new value of whichever node is current.
@@ -204,9 +204,9 @@ Public Class frmPermissives
 
             Console.WriteLine("End SwapNodes: oN1.fdSortOrder=" & CStr(oN1.fdSortOrder) & ",oN2.fdSortOrder=" & CStr(oN2.fdSortOrder))
             sSQL = ""
-            sSQL &= "Update Permissives Set SortOrder=" & oN1.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
+            sSQL &= "Update Permissives Set SortOrder=" & SqlNumber(oN1.fdSortOrder) &
                         " Where Id=" & CStr(oN1.nId)
-            sSQL &= ";Update Permissives Set SortOrder=" & oN2.fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) &
+            sSQL &= ";Update Permissives Set SortOrder=" & SqlNumber(oN2.fdSortOrder) &
                         " Where Id=" & CStr(oN2.nId)
             If oMe.oTreeNodePermissiveCurrent IsNot Nothing Then oMe.txtSortOrder.Text = CStr(oMe.oTreeNodePermissiveCurrent.fdSortOrder)
 
@@ -265,7 +265,7 @@ Public Class frmPermissives
             End If
 
             sSQL = "Insert Permissives (Name, ServerId, ScreenId, ParentId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                       "," & Me.nScreenId & "," & CStr(nParentId) & "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
+                                       "," & Me.nScreenId & "," & CStr(nParentId) & "," & SqlNumber(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
             oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
             If oDataReader.Read Then
                 oTreeNodePermissive = New TreeNodePermissive
@@ -304,7 +304,7 @@ Public Class frmPermissives
                     fdSortOrder = (Me.fdSortOrder + oTreeNodePermissive.fdSortOrder) / 2
                 End If
                 sSQL = "Insert Permissives (Name, ServerId, ScreenId, ParentId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                           "," & Me.nScreenId & "," & CStr(Me.nParentId) & "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
+                                           "," & Me.nScreenId & "," & CStr(Me.nParentId) & "," & SqlNumber(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
                 oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
                 If oDataReader.Read Then
                     oTreeNodePermissive = New TreeNodePermissive
@@ -327,7 +327,7 @@ Public Class frmPermissives
                     fdSortOrder = (Me.fdSortOrder + oTreeNodePermissive.fdSortOrder) / 2
                 End If
                 sSQL = "Insert PermissiveScreens (Name, ServerId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                           "," & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
+                                           "," & SqlNumber(fdSortOrder) & "); Select SCOPE_IDENTITY() As Id;"
                 oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
                 If oDataReader.Read Then
                     oTreeNodePermissive = New TreeNodePermissive
@@ -401,7 +401,7 @@ Public Class frmPermissives
                 sSQL &= "," & "IsBlank=" & IIf(bIsBlank, 1, 0) & ""
                 sSQL &= "," & "IsHeader=" & IIf(bIsHeader, 1, 0) & ""
                 sSQL &= "," & "ExternalHelp=" & IIf(bExternalHelp, 1, 0) & ""
-                sSQL &= ",SortOrder=" & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & ""
+                sSQL &= ",SortOrder=" & SqlNumber(fdSortOrder) & ""
                 sSQL &= " Where Id=" & CStr(nId)
             Else
                 oMe.txtPermissiveName.Text = Strings.Left(oMe.txtPermissiveName.Text, 50)
@@ -412,7 +412,7 @@ Public Class frmPermissives
                     End If
                 End If
                 sSQL = "Update PermissiveScreens Set Name ='" & Replace(Text, "'", "''") & "'"
-                sSQL &= ",SortOrder=" & fdSortOrder.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & ""
+                sSQL &= ",SortOrder=" & SqlNumber(fdSortOrder) & ""
                 sSQL &= " Where Id=" & CStr(nId)
             End If
             Try
@@ -462,6 +462,14 @@ Public Class frmPermissives
     ''' always refers to the most recently constructed form.
     ''' </summary>
     Private Shared oMe As frmPermissives
+
+    ''' <summary>
+    ''' A sort value as a SQL literal: invariant and round-trippable, so a comma-decimal culture
+    ''' still writes 2.5.
+    ''' </summary>
+    Private Shared Function SqlNumber(ByVal fdValue As Double) As String
+        Return fdValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture)
+    End Function
     Private m_oPopupMenu As PopupMenu
     Private nTest As Integer = 0
     ''' <summary>
@@ -1019,7 +1027,7 @@ Public Class frmPermissives
         End If
 
         sSQL = "Insert PermissiveScreens (Name, ServerId, SortOrder) Values ('" & sText & "'," & gnServerId &
-                                       "," & fdValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & "); Select SCOPE_IDENTITY() As Id;"
+                                       "," & SqlNumber(fdValue) & "); Select SCOPE_IDENTITY() As Id;"
         oDataReader = ExecuteSQLWithReturn(sSQL, gsConnectionString, 30)
         If oDataReader.Read Then
             oTreeNodePermissive = New TreeNodePermissive
