@@ -15,6 +15,7 @@ Public Class ProphecyJobTests
             Assert.Equal(Prophecy.ConnectionState.LicenseFailed, oProphecy.oConnectionState)
             ' A failed event peek ends the polling loop, and an empty tag list reads no samples.
             Assert.False(oProphecy.PeekClientEvent(0, Date.MinValue, 0))
+            Assert.False(oProphecy.GetClientEventRaw(0, Date.MinValue, 0, New Integer(0) {}))
             Assert.Equal(0, oProphecy.GetRawStreamSamples(New Integer() {}, Date.Now, 1, 10, New Single(9) {}))
             oProphecy.Shutdown()
         End Using

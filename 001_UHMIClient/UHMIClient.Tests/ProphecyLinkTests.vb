@@ -33,4 +33,18 @@ Public Class ProphecyLinkTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A hello reply cut short by the server closing the link fails the hello and frees the link.
+    ''' </summary>
+    <Fact>
+    Public Sub AReplyCutShortByAClosedLinkFailsTheRequest()
+        Dim oPeer As New Peer
+        Dim oClient As New Prophecy("127.0.0.1", UHMI.LicenseType.Standard, oPeer.Port)
+        oPeer.Take(28)
+        oPeer.Send(Frame(1, Prophecy.ProphecyLicenseFailed).Take(10).ToArray())
+        oPeer.Dispose()
+        Assert.True(Threading.Tasks.Task.Run(Function() oClient.GetServerTime()).Wait(10000))
+        oClient.Shutdown()
+    End Sub
+
 End Class

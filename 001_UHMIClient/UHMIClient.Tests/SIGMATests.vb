@@ -131,4 +131,18 @@ Public Class SIGMATests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A reply cut short by the server closing the link fails the request and frees the link.
+    ''' </summary>
+    <Fact>
+    Public Sub AReplyCutShortByAClosedLinkFailsTheRequest()
+        Dim oPeer As New Peer
+        Dim oClient As New SIGMA("127.0.0.1", oPeer.Port)
+        oPeer.Take(34)
+        oPeer.Send(Frame(32, 1).Take(10).ToArray())
+        oPeer.Dispose()
+        Assert.True(Task.Run(Function() oClient.GetServerTime(Nothing, Nothing)).Wait(10000))
+        oClient.Shutdown()
+    End Sub
+
 End Class

@@ -181,6 +181,7 @@ Public Class SigmaJobTests
             oSigma.SetRawTagValue("LEVEL", 1)
             Assert.Equal(1S, oSigma.GetExceptionList(Date.MinValue, Date.MinValue, 0, Nothing, 0S, False, dCollection, oList))
             Assert.Equal("TEMP", oList(0).sTagName)
+            Assert.Equal(1S, oSigma.GetExceptionList(Date.MinValue, Date.MinValue, 0, Enumerable.Range(1, 100).Select(Function(n) n * 98).ToArray(), 0S, False, dCollection, New SIGMA.Exceptions(199) {}))
             Assert.Equal(5, oList(0).lTagId)
             Assert.Equal(SIGMA.Exceptions.ExceptionType.HighAlarm, oList(0).oExceptionType)
             Assert.Equal("TEMP = 95", oList(0).sExceptionMessage)
@@ -241,6 +242,9 @@ Public Class SigmaJobTests
             oSigma.SetRawTagValue("SPEED", 1400)
             Assert.False(oSigma.LogPeek(lLogId, dTime, nQuantity))
 
+            ' A raw log's poll, started first, leaves the scaled log's entries to the scaled poll.
+            oSigma.LogSetRaw(3, "HS_REQ", New String() {"TEMP"}, Sub(lId, dAt, lRaw)
+                                                                 End Sub)
             Dim fdReported() As Double = Nothing
             oSigma.LogSetScaled(2, Nothing, New String() {"LEVEL"}, Sub(lId, dAt, fdValues) fdReported = fdValues)
             oSigma.SetScaledTagValue("LEVEL", 50.0)
@@ -248,8 +252,22 @@ Public Class SigmaJobTests
             Assert.Equal(50.0, fdReported(0), 6)
             Thread.Sleep(300) ' lets the event timer's callback re-arm the timer before LogCancel drops it
             oSigma.LogCancel(2)
+            oSigma.LogCancel(3)
             oSigma.Shutdown()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AServerNeverReachedOpensNoTagDbAndPeeksNoLog()
+        Dim oPeer As New Peer
+        Dim nPort As Integer = oPeer.Port
+        oPeer.Dispose()
+        Dim oSigma As New SIGMA("127.0.0.1", nPort)
+        Dim oOpen = Tasks.Task.Run(Function() oSigma.OpenTagDb())
+        Assert.True(oOpen.Wait(10000))
+        Assert.False(oOpen.Result)
+        Assert.False(oSigma.LogPeek(0, Date.MinValue, 0))
+        oSigma.Shutdown()
     End Sub
 
     <Fact>

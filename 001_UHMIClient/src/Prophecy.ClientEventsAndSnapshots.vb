@@ -164,8 +164,7 @@ Partial Friend Class Prophecy
 
     ''' <summary>
     ''' Reads one queued event as integer values into the caller's array. Returns False when the
-    ''' server status is non-zero. Returns True when values were read, and also when the request
-    ''' itself failed, in which case the ByRef values are unchanged.
+    ''' server status is non-zero or the request itself failed, and True when values were read.
     ''' </summary>
     Public Function GetClientEventRaw(ByRef lEventId As Integer, ByRef dEventTime As DateTime, ByRef nTagQuantity As Short, ByVal lTagValue() As Integer) As Boolean
         'Builds command packet header
@@ -216,8 +215,9 @@ Partial Friend Class Prophecy
                     lCompoundState(nTagIndex) = 9
                 End If
             Next
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -264,8 +264,9 @@ Partial Friend Class Prophecy
                     lCompoundState(nTagIndex) = 9
                 End If
             Next
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     ''' <summary>
@@ -309,15 +310,16 @@ Partial Friend Class Prophecy
     End Function
 
     ''' <summary>
-    ''' Timer callback on a thread-pool thread. Drains every queued event and hands each to the
-    ''' delegate registered for its id. It then re-arms the one-shot timer, so polls never overlap.
+    ''' Timer callback on a thread-pool thread. Drains the queued events up to one that is
+    ''' registered as scaled, which the scaled poll reads, and hands each to the delegate
+    ''' registered for its id. It then re-arms the one-shot timer, so polls never overlap.
     ''' </summary>
     Private Sub CheckClientEventsRaw(ByVal oState As Object)
         Dim dEventTime As DateTime
         Dim lEventId As Integer
         Dim nTagQuantity As Short
 
-        While PeekClientEvent(lEventId, dEventTime, nTagQuantity)
+        While PeekClientEvent(lEventId, dEventTime, nTagQuantity) AndAlso oClientEventScaledList.IndexOfKey(lEventId) < 0
             ' The array is sized from the peeked count; a count of 0 gives an empty array.
             Dim lTagValue(nTagQuantity - 1) As Integer
             If GetClientEventRaw(lEventId, dEventTime, nTagQuantity, lTagValue) Then
@@ -353,7 +355,7 @@ Partial Friend Class Prophecy
         Dim lEventId As Integer
         Dim nTagQuantity As Short
 
-        While PeekClientEvent(lEventId, dEventTime, nTagQuantity)
+        While PeekClientEvent(lEventId, dEventTime, nTagQuantity) AndAlso oClientEventRawList.IndexOfKey(lEventId) < 0
             Dim fdTagValue(nTagQuantity - 1) As Double
             If GetClientEventScaled(lEventId, dEventTime, nTagQuantity, fdTagValue) Then
                 Dim oEvent As UHMI.ClientEventScaledDelegate = Nothing

@@ -407,11 +407,12 @@ Partial Friend Class Prophecy
 
             While lBytesReceived < nMsgRecvLength
 
-                lBytesReceived += oSocket.Receive(bMsgBuffer, lBytesReceived, nMsgRecvLength - lBytesReceived, SocketFlags.None)
+                Dim nReceived As Integer = oSocket.Receive(bMsgBuffer, lBytesReceived, nMsgRecvLength - lBytesReceived, SocketFlags.None)
+                lBytesReceived += nReceived
 
-                ' Receive returns 0 when the peer closes the connection, so an empty buffer
-                ' after a read is treated as a closed link.
-                If lBytesReceived = 0 Then
+                ' Receive returns 0 when the peer closes the connection, so a read of nothing
+                ' is treated as a closed link.
+                If nReceived = 0 Then
                     lTransportStatus = 5
                     Return 0
                 End If
@@ -536,9 +537,10 @@ Partial Friend Class Prophecy
 
             While lBytesReceived < nMsgRecvLength
 
-                lBytesReceived += oSocket.Receive(bMsgBuffer, lBytesReceived, nMsgRecvLength - lBytesReceived, SocketFlags.None)
+                Dim nReceived As Integer = oSocket.Receive(bMsgBuffer, lBytesReceived, nMsgRecvLength - lBytesReceived, SocketFlags.None)
+                lBytesReceived += nReceived
 
-                If lBytesReceived = 0 Then
+                If nReceived = 0 Then
                     lTransportStatus = 5
                     Return 0
                 End If

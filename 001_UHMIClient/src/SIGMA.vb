@@ -310,6 +310,8 @@ Class SIGMA
                 End If
 
                 oConnectionState = oLocalConnectionState
+            Else
+                bTagDbInquired = True
             End If
         Catch SocketError As SocketException
         Catch OtherError As Exception
@@ -398,11 +400,11 @@ Class SIGMA
                                 If Math.Abs(oTimeSpan.TotalMinutes) < 5 Then
                                     dCreateTime = dTrendBaseTime
                                     oFileInfo.CreationTime = dCreateTime
+                                Else
+                                    dCreateTime = Date.MinValue
+                                    oFTPThread = New Thread(New ThreadStart(AddressOf FTPStartupFiles))
+                                    oFTPThread.Start()
                                 End If
-                            Else
-                                dCreateTime = Date.MinValue
-                                oFTPThread = New Thread(New ThreadStart(AddressOf FTPStartupFiles))
-                                oFTPThread.Start()
                             End If
                         End If
                     End If
@@ -480,8 +482,9 @@ Class SIGMA
             Dim nMsgLength As Short
 
             Do While lMsgLength < nMsgRecvLength
-                lMsgLength += oSocket.Receive(bMsgBuffer, lMsgLength, nMsgRecvLength - lMsgLength, SocketFlags.None)
-                If lMsgLength = 0 Then
+                Dim nReceived As Integer = oSocket.Receive(bMsgBuffer, lMsgLength, nMsgRecvLength - lMsgLength, SocketFlags.None)
+                lMsgLength += nReceived
+                If nReceived = 0 Then
                     nRequestStatus = -1
                     Return 0
                 End If
@@ -565,8 +568,9 @@ Class SIGMA
             Dim nMsgLength As Short
 
             Do While lMsgLength < nMsgRecvLength
-                lMsgLength += oSocket.Receive(bMsgBuffer, lMsgLength, nMsgRecvLength - lMsgLength, SocketFlags.None)
-                If lMsgLength = 0 Then
+                Dim nReceived As Integer = oSocket.Receive(bMsgBuffer, lMsgLength, nMsgRecvLength - lMsgLength, SocketFlags.None)
+                lMsgLength += nReceived
+                If nReceived = 0 Then
                     nRequestStatus = -1
                     Return 0
                 End If
@@ -631,7 +635,7 @@ Class SIGMA
         Dim lTagVal() As Integer
         Dim lIndex As Integer
 
-        If LogPeek(lLogId, dTime, nTagQty) Then
+        If LogPeek(lLogId, dTime, nTagQty) AndAlso oClientEventScaledList.IndexOfKey(lLogId) < 0 Then
             ReDim lTagVal(nTagQty - 1)
             If LogGetRaw(lLogId, dTime, nTagQty, lTagVal) Then
                 SyncLock oClientEventRawList
@@ -657,7 +661,7 @@ Class SIGMA
         Dim fdTagVal() As Double
         Dim lIndex As Integer
 
-        If LogPeek(lLogId, dTime, nTagQty) Then
+        If LogPeek(lLogId, dTime, nTagQty) AndAlso oClientEventRawList.IndexOfKey(lLogId) < 0 Then
             ReDim fdTagVal(nTagQty - 1)
             If LogGetScaled(lLogId, dTime, nTagQty, fdTagVal) Then
                 SyncLock oClientEventScaledList
@@ -1193,6 +1197,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + j) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1238,6 +1244,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1283,6 +1291,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1328,6 +1338,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1373,6 +1385,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1416,6 +1430,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1459,6 +1475,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1502,6 +1520,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1545,6 +1565,8 @@ Class SIGMA
                         If nCompoundStatus = SIGMASuccess And nCompoundState(nIndex + k) <> SIGMASuccess Then nCompoundStatus = -1
                     Next
                     nIndex += nQuantity
+                Else
+                    Return nIndex
                 End If
                 nQuantity = 0
             End If
@@ -1702,7 +1724,7 @@ Class SIGMA
             i = CShort(IIf(lExceptionIdFilter.Length > nMaxQuantity, nMaxQuantity, lExceptionIdFilter.Length))
         End If
 
-        nMsgQty = CShort((SIGMAMaxMsgLength - SIGMAExceptionListRqstLength + i * 4) \ (SIGMAHeaderLength + 136))
+        nMsgQty = CShort((SIGMAMaxMsgLength - SIGMAExceptionListRqstLength - i * 4) \ (SIGMAHeaderLength + 136))
         nCount = CShort(oException.Length)
         ClearFunctionStatus()
         oSIGMAExceptionList = New SIGMAExceptionList(i)
@@ -1818,7 +1840,7 @@ Class SIGMA
             i = CShort(IIf(lExceptionIdFilter.Length > nMaxQuantity, nMaxQuantity, lExceptionIdFilter.Length))
         End If
 
-        nMsgQty = CShort((SIGMAMaxMsgLength - SIGMAExceptionListRqstLength + i * 4) \ (SIGMAHeaderLength + 136))
+        nMsgQty = CShort((SIGMAMaxMsgLength - SIGMAExceptionListRqstLength - i * 4) \ (SIGMAHeaderLength + 136))
         nCount = CShort(oException.Length)
         ClearFunctionStatus()
         oSIGMAExceptionList = New SIGMAExceptionList(i)
@@ -2135,8 +2157,9 @@ Class SIGMA
                 nCompoundState(k) = nFunctionStatus
                 If nCompoundStatus = SIGMASuccess And nCompoundState(k) <> SIGMASuccess Then nCompoundStatus = -1
             Next
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     Public Function LogGetScaled(ByRef lLogId As Integer, ByRef dLogTime As Date, ByRef nTagQuantity As Short, ByVal fdTagValue() As Double) As Boolean
@@ -2165,8 +2188,9 @@ Class SIGMA
                 nCompoundState(k) = nFunctionStatus
                 If nCompoundStatus = SIGMASuccess And nCompoundState(k) <> SIGMASuccess Then nCompoundStatus = -1
             Next
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     Public Function LogPeek(ByRef lLogId As Integer, ByRef dLogTime As Date, ByRef nTagQuantity As Short) As Boolean
@@ -2181,8 +2205,9 @@ Class SIGMA
             lLogId = oSIGMALogGet.LogRequestId(bMsgBuffer)
             dLogTime = oSIGMALogGet.LogTime(bMsgBuffer)
             nTagQuantity = CType(oSIGMALogGet.ReturnQuantity(bMsgBuffer), Short)
+            Return True
         End If
-        Return True
+        Return False
     End Function
 
     Private Class SIGMAHeader
