@@ -66,6 +66,13 @@ Public Class DatabaseJobTests
             RightClick(frm, oGroup, "Add Server")
             Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From Servers Where Parent = (Select Id From Servers Where LongName = 'New Group ...')"))
 
+            ' Leaving a server whose event count was cleared saves its other edits.
+            Ui.Raise(frm, "oTreeView_NodeMouseClick", New TreeNodeMouseClickEventArgs(oGroup.Nodes(0), MouseButtons.Left, 1, 0, 0))
+            frm.txtShortName.Text = "S9"
+            frm.txtEventCount.Text = ""
+            Ui.Raise(frm, "oTreeView_NodeMouseClick", New TreeNodeMouseClickEventArgs(oGroup, MouseButtons.Left, 1, 0, 0))
+            Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From Servers Where ShortName = 'S9'"))
+
             Ui.Raise(frm, "oTreeView_AfterLabelEdit", New NodeLabelEditEventArgs(oGroup, "Hall 2"))
             Assert.Equal(1, Ui.Sql(sConnection, "Select Count(*) From Servers Where LongName = 'Hall 2' And Type = 1"))
 

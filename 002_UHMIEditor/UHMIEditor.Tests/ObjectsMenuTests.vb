@@ -161,7 +161,14 @@ Public Class ObjectsMenuTests
                 Ui.Sql(sConnection, "Insert Variables (ServerId, Type, Parent, Name, TrendId) Values (" & gnServerId & ", 0, 0, 'Speed', 1)")
                 oUi.Click("Objects", "Event Trend Config")
                 Dim frm = oUi.Screen(Of UHMIEditor.frmEventTrendConfig)("EventTrendConfig")
+                ' The root, selected on load, is no event: nothing is stored for it.
+                frm.txtExpression.Text = "Speed*3"
+                frm.btnAdd.PerformClick()
+                Assert.Equal(0, Ui.Sql(sConnection, "Select Count(*) From EventTrendConfig"))
                 frm.tvUHMITags.SelectedNode = frm.tvUHMITags.Nodes(0).Nodes(0)
+                frm.txtExpression.Text = "Max(Speed,2)"
+                frm.btnAdd.PerformClick()
+                Assert.Equal("An expression can't hold a comma.", oUi.oMessages.Last())
                 frm.txtExpression.Text = "Speed*2"
                 frm.btnAdd.PerformClick()
                 frm.tvTrendTags.SelectedNode = frm.tvTrendTags.Nodes(0).Nodes(0)

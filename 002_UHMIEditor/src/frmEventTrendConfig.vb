@@ -179,8 +179,9 @@ Public Class frmEventTrendConfig
         Dim oDataRows() As DataRow = Nothing
         Dim sExpression As String = Nothing
 
-        ' Nothing is added until an event is selected.
+        ' Nothing is added until an event is selected; the root and folders are no events.
         If (tvUHMITags.SelectedNode Is Nothing) Then Exit Sub
+        If (tvUHMITags.SelectedNode.Tag = "1") Then Exit Sub
 
         sFilter = "[EventName]='" & Replace(tvUHMITags.SelectedNode.Text, "'", "''") & "'"
         oDataRows = dsEventTrendConfig.Tables("EventTrendConfig").Select(sFilter)
@@ -211,8 +212,13 @@ Public Class frmEventTrendConfig
     End Sub
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
-        ' Only a fully empty box is ignored.
+        ' Only a fully empty box is ignored. The expressions are stored comma-joined, so one
+        ' holding a comma is refused.
         If (txtExpression.Text = "") Then Exit Sub
+        If (InStr(txtExpression.Text, ",") > 0) Then
+            MsgBox("An expression can't hold a comma.")
+            Exit Sub
+        End If
         Add(txtExpression.Text)
     End Sub
 

@@ -93,9 +93,9 @@ Public Class frmSelectServer
                 sSql = sSql & ",TrendConfigDirectory='" & Replace(oMe.txtTrendConfigDirectory.Text, "'", "''") & "'"
                 sSql = sSql & ",EventDirectory='" & Replace(oMe.txtEventDirectory.Text, "'", "''") & "'"
                 sSql = sSql & ",SnapshotDirectory='" & Replace(oMe.txtSnapshotDirectory.Text, "'", "''") & "'"
-                ' The text must convert to Integer. Empty or non-numeric text throws here, before
-                ' the update is sent. CInt rounds half to even, so "12.5" gives 12.
-                sSql = sSql & ",EventHistoryCount=" & CInt(oMe.txtEventCount.Text)
+                ' Empty or non-numeric text leaves the stored count as it is. CInt rounds half to
+                ' even, so "12.5" gives 12.
+                If IsNumeric(oMe.txtEventCount.Text) Then sSql = sSql & ",EventHistoryCount=" & CInt(oMe.txtEventCount.Text)
                 sSql = sSql & " Where Id=" & nId
                 ADOSupport.ExecuteSQL(sSql, gsConnectionString)
                 Me.Text = oMe.txtServerName.Text
@@ -105,7 +105,7 @@ Public Class frmSelectServer
                 Me.sTrendConfigDir = oMe.txtTrendConfigDirectory.Text
                 Me.sEventsDir = oMe.txtEventDirectory.Text
                 Me.sSnapshotDir = oMe.txtSnapshotDirectory.Text
-                Me.nEventCount = CInt(oMe.txtEventCount.Text)
+                If IsNumeric(oMe.txtEventCount.Text) Then Me.nEventCount = CInt(oMe.txtEventCount.Text)
             Else
                 sSql = "Update Servers Set"
                 sSql = sSql & " LongName='" & Replace(oMe.txtServerName.Text, "'", "''") & "'"
