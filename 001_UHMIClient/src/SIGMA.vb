@@ -406,6 +406,7 @@ Class SIGMA
                                     oFTPThread.Start()
                                 End If
                             End If
+                            dTagFileCreateTime = dCreateTime
                         End If
                     End If
                 End If
